@@ -1,0 +1,3 @@
+Namespace Util.Diccionarios
+
+End Namespace

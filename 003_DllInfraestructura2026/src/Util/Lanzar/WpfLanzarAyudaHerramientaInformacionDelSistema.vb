@@ -1,0 +1,98 @@
+Imports System.Globalization
+Imports System.IO
+Imports Dll_Infraestructura2026.Util.Command
+Imports Dll_Infraestructura2026.Util.Log
+Imports Dll_Infraestructura2026.Util.Net
+
+Namespace Util.Lanzar
+
+    ''' <summary>
+    ''' GRACIAS 20_04_2026
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public NotInheritable Class WpfLanzarAyudaHerramientaInformacionDelSistema
+
+        ''' <summary>
+        ''' Inhabilitar el constructor para clases que contienen solo miembros static 
+        ''' https://learn.microsoft.com/es-es/dotnet/fundamentals/code-analysis/quality-rules/ca1053
+        ''' </summary>
+        ''' <remarks></remarks>
+        Private Sub New()
+            ' No debe utilizarse el constructor de instancias para esta clase
+            ' debe usarse el método miembro de clase estática
+            ' TryLanzarAyudaHerramienta
+        End Sub
+
+        ''' <summary>
+        ''' Herramienta lanzar  [Información del sistema] [msinfo32.exe]
+        ''' </summary>
+        ''' <returns></returns>
+        ''' <remarks></remarks>
+        Public Shared Function TryLanzarAyudaHerramienta() As ValidationResult2026
+
+
+            ' Cargar el fichero de la herramienta
+            Dim fichEjecutar As New System.IO.FileInfo(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.System), "msinfo32.exe"))
+
+            ' The lookup sits outside the Try, so errors from it propagate as they are. A missing
+            ' file only yields False with the full path searched.
+            If fichEjecutar.Exists = False Then
+
+                Using sw = New StringWriter(CultureInfo.CurrentCulture)
+                    ' No está en la carpeta del sistema buscar
+                    ' Realizar las opera
+                    sw.WriteLine("Proceso mostrar la [Información del sistema] [msinfo32.exe]")
+                    sw.WriteLine("No encuentro el programa [msinfo32.exe] en la carpeta del sistema")
+                    sw.WriteLine("La he buscado en el directorio del sistema ")
+                    sw.WriteLine("Buscando el fichero [{0}]", fichEjecutar.FullName)
+                    sw.Flush()
+
+                    Return New ValidationResult2026(False, sw.ToString())
+
+                End Using
+            End If
+
+            Try
+
+                Using objProceso = New InternetProcessStartUrlCommnad
+                    CType(objProceso, DelegateCommand).Execute(fichEjecutar.FullName)
+                    ' True is fixed once Execute returns, and the command's result lives only in
+                    ' the text. A Nothing ErrorContent throws and is wrapped below.
+                    Return New ValidationResult2026(True, objProceso.ResultadoOperacion.ErrorContent.ToString())
+                End Using
+
+            Catch ex As Exception
+
+                Dim salida As String = Nothing
+
+                Using sw = New StringWriter()
+
+                    sw.WriteLine("----")
+                    ' The label "Fecha local " (12 characters) is padded to 16, so four spaces
+                    ' follow it before the bracket.
+                    sw.WriteLine("{0,-16} [{1}]", "Fecha local ", DateTime.Now.ToString("F"))
+                    ' Module file, class and method names are read by reflection, so renames show
+                    ' up without editing the text.
+                    sw.WriteLine("ERROR {0} > {1} > {2}", Reflection.MethodBase.GetCurrentMethod().Module.Name,
+                                            Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name,
+                                            Reflection.MethodBase.GetCurrentMethod().Name)
+                    sw.WriteLine("Error no previsto.")
+                    sw.WriteLine("Proceso mostrar la [Información del sistema] [msinfo32.exe]")
+                    sw.WriteLine("Problemas al cargar el programa que muestra la version de Windows [msinfo32.exe]")
+                    sw.WriteLine("Mensaje de error del sistema:")
+                    sw.WriteLine("[{0}]", ex.Message)
+                    sw.WriteLine("/ Eof")
+                    sw.Flush()
+                    salida = sw.ToString()
+
+                End Using
+
+                ' This class writes no log entry. The report reaches callers only as this
+                ' exception's message, with the cause as InnerException.
+                Throw New InvalidOperationException(salida, ex)
+
+            End Try
+        End Function
+    End Class
+
+End Namespace
