@@ -1,4 +1,4 @@
-Namespace Util.Exception
+Namespace Util.Excepciones
 
     ''' <summary>
     ''' Raised when a business rule requires a file to be absent but it is present. Every
@@ -58,7 +58,7 @@ Namespace Util.Exception
 
             ' The writer uses the current culture, which governs how the format placeholders
             ' render their values.
-            Using sw As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
 
                 sw.WriteLine("")
 

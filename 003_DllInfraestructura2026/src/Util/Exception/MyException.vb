@@ -1,4 +1,4 @@
-Namespace Util.Exception
+Namespace Util.Excepciones
 
     ''' <summary>
     ''' Tratar como base <see cref="System.Exception"/>

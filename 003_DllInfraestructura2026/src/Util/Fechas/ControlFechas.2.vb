@@ -20,155 +20,9 @@ Namespace Util.Fechas
     ''' Sirve para chequear la validez/existencia de fechas 
     ''' </summary>
     ''' <remarks></remarks>
-    Public NotInheritable Class ControlFechas
-
-#Region "Constructor de esta clase muerte  OJO"
-
-        ''' <summary>
-        ''' Every member is Shared, so the class is never instantiated.
-        ''' </summary>
-        Private Sub New()
-            MyBase.New()
-        End Sub
-
-#End Region
+    Partial Public NotInheritable Class ControlFechas
 
 #Region "Métodos Públicos para la elaboracion de PRODUCTOS"
-
-        ''' <summary>
-        ''' Método para determinar si una fecha es correcta o no
-        ''' </summary>
-        ''' <param name="paramSoloUnaFechaSinHoras"></param>
-        ''' <returns></returns>
-        ''' <remarks></remarks>
-        Public Shared Function LaFechaEsCorrecta(ByVal paramSoloUnaFechaSinHoras As String) As Boolean
-            'Ejemplos
-            ' FechaPatrón            :  Dos mil quince-Mes uno-Dia quince
-            ' La cadena expresiva es : 2015-01-15
-            ' La cadena expresiva es : 2015_01_15
-            ' La cadena expresiva es : 2015/01/15
-
-            If paramSoloUnaFechaSinHoras.Length <> 10 Then
-
-                ' Only the form yyyy?mm?dd, exactly ten characters long, is accepted. The Length
-                ' check sits outside the Try, so Nothing throws instead of returning False.
-                Return False
-
-            Else
-                Try
-                    '
-                    Dim elAño As Integer = CType(paramSoloUnaFechaSinHoras.Substring(0, 4), Integer)
-                    ' A non-numeric part makes CType throw, and the Catch below turns that into
-                    ' False, as with "2015-AB-15".
-                    Dim elCaracterSep1 As Char = CType(paramSoloUnaFechaSinHoras.Substring(4, 1), Char)
-                    Dim elMes As Integer = CType(paramSoloUnaFechaSinHoras.Substring(5, 2), Integer)
-                    Dim elCaracterSep2 As Char = CType(paramSoloUnaFechaSinHoras.Substring(7, 1), Char)
-                    Dim elDia As Integer = CType(paramSoloUnaFechaSinHoras.Substring(8, 2), Integer)
-
-                    ' El valor de elSeparador, tiene que ser invariablemente el
-                    ' separador. si no fuera así, se debería de controlar.
-                    Dim esUnSepador1 As Boolean = (elCaracterSep1 = elCaracterSep1)
-                    If esUnSepador1 Then
-
-                        ' The character at index 4 must be '-', '_' or '/'. For example,
-                        ' "2015.01.15" returns False.
-                        Select Case elCaracterSep1
-                            Case "-"c, "_"c, "/"c
-                                ' Estamos OK.... todo bien...
-                            Case Else
-                                Return False
-                        End Select
-                    End If
-
-                    ' The calendar rules live in the integer overload. "2016-02-29" gives True,
-                    ' and "2015-02-29" gives False.
-                    Return LaFechaEsCorrecta(elAño, elMes, elDia)
-
-                Catch ex As Exception
-                    Return False
-
-                End Try
-
-            End If
-
-        End Function
-
-        ''' <summary>
-        ''' Checks a Gregorian date with no time. Only year 0 is refused, so negative years and
-        ''' years above 9999 pass even though DateTime cannot hold them. A True result does not
-        ''' promise that New DateTime(año, mes, dia) succeeds.
-        ''' </summary>
-        Public Shared Function LaFechaEsCorrecta(ByVal año As Integer, ByVal mes As Integer, ByVal dia As Integer) As Boolean
-            '
-            '____________                 ____________                  ____________
-            ' Comprobaciones de los límites.
-            ' Para saber si "una" fecha es correcta
-            ' Elementos a chequear
-            ' ---------------------
-            ' 1.- fecha <> 0 --> largo 8
-            ' 2.- día  > 1
-            ' 3.- mes  > 1
-            ' 4.- año  > 1
-            ' 5.- dia  < 31
-            ' 6.- mes  < 12
-            ' 7.- año  = siempre
-
-            If año = 0 Then
-                ' ERROR:
-                ' No existe el año 0
-                Return False
-
-            ElseIf (mes < 1) Or (mes > 12) Or (dia < 1) Then
-                ' ERROR: Día o mes fuera de sus límites
-                ' O el mes es inferior o igual a cero, o superior a 12
-                ' O el día es inferior o igual a cero
-                Return False
-
-            Else
-                ' AQUÍ... Control*1
-                ' El año es siempre mayor de cero
-                '
-                ' Control X Mes 
-                If mes = 2 Then
-                    ' Para mes 2 solo hay 2 límites
-                    If ((año Mod 4 = 0) And ((año Mod 100 <> 0) Or (año Mod 400 = 0))) Then
-                        ' Estas dentro de un año bisiesto
-                        ' 29 días
-                        If dia > 29 Then
-                            ' Leap years are divisible by 4, except centuries, which must be
-                            ' divisible by 400. So 2000 allows 29 February and 1900 does not.
-                            Return False
-                        End If
-                    Else
-                        ' estamos en un año normal... 28 días
-                        If dia > 28 Then
-                            Return False
-                        End If
-                    End If
-                End If
-                ' February never matches the two Select blocks below, so each month is limited by
-                ' exactly one rule.
-                Select Case mes
-                    Case 4, 6, 9, 11
-                        ' Estamos en meses que tiene limitados los días a 30
-                        If dia > 30 Then
-                            Return False
-                        End If
-                End Select
-                Select Case mes
-                    Case 1, 3, 5, 7, 8, 10, 12
-                        ' Meses con 31 días de límite
-                        If dia > 31 Then
-                            Return False
-                        End If
-                End Select
-                ' Si llegamos hasta aquí... 
-                ' esto se acabó....
-                Return True
-
-            End If
-
-        End Function
 
         ''' <summary>
         ''' Método que permite obtener si una fecha expresada  "fechaFinal"
@@ -184,7 +38,7 @@ Namespace Util.Fechas
         ''' <param name="outputException"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Shared Function LaFechaEsCorrecta(ByVal año As Integer,
+        Public Overloads Shared Function LaFechaEsCorrecta(ByVal año As Integer,
                                                  ByVal mes As Integer,
                                                  ByVal dia As Integer,
                                                  ByVal hora As Integer,
@@ -313,7 +167,7 @@ Namespace Util.Fechas
         ''' <param name="outputException"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Shared Function LaFechaEsCorrecta(ByVal año As Integer,
+        Public Overloads Shared Function LaFechaEsCorrecta(ByVal año As Integer,
                                                  ByVal mes As Integer,
                                                  ByVal dia As Integer,
                                                  ByRef outputException As ArgumentOutOfRangeException

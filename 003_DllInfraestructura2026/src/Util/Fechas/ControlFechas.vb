@@ -15,7 +15,7 @@ Namespace Util.Fechas
 '---------
 'https://learn.microsoft.com/es-es/dotnet/standard/datetime/customizing-format-strings
 
-Public NotInheritable Class ControlFechas
+Partial Public NotInheritable Class ControlFechas
     ''' <summary>
     ''' The private constructor keeps the class from being instantiated; every member is Shared and
     ''' is called as ControlFechas.LaFechaEsCorrecta.
