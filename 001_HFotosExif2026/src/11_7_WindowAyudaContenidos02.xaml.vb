@@ -176,11 +176,11 @@ Public Class WindowAyudaContenidos02
                 Dim DecimalZoom As Double
                 ' Double.TryParse uses the current culture, and the save formats with the current
                 ' culture as well, so the text round-trips only while the culture is unchanged. A
-                ' saved "125" gives a zoom of 125; text that does not parse gives 10.
-                If Double.TryParse(ZoLdr_iniFile.GetString(ZsNomSeccion, CADENA_WIN_ZOOM, "10"), DecimalZoom) Then
+                ' saved "125" gives a zoom of 125; text that does not parse gives 100.
+                If Double.TryParse(ZoLdr_iniFile.GetString(ZsNomSeccion, CADENA_WIN_ZOOM, "100"), DecimalZoom) Then
                     Zzoom = DecimalZoom
                 Else
-                    Zzoom = 10
+                    Zzoom = 100
                 End If
 
             End Using
@@ -401,7 +401,7 @@ Public Class WindowAyudaContenidos02
     ''' </summary>
     ''' <param name="sender">Objeto que produce el evento</param>
     ''' <param name="e">ExecutedRoutedEventArgs</param>
-    Private Sub CloseCommandBinding_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub CloseCommandBinding_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
 
         'Cerrar la ventana
         AccionCerrarVentana()
@@ -415,7 +415,7 @@ Public Class WindowAyudaContenidos02
     ''' </summary>
     ''' <param name="sender">Objeto que produce el evento</param>
     ''' <param name="e">CanExecuteRoutedEventArgs</param>
-    Private Sub CloseCommandBinding_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub CloseCommandBinding_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
 
         '1 - Activar de forma incondicional - Siempre activo el botón salir
         e.CanExecute = True

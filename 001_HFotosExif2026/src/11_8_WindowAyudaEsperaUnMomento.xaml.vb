@@ -309,7 +309,7 @@ Public Class WindowAyudaEsperaUnMomento
     ''' </summary>
     ''' <param name="sender">Objeto que produce el evento</param>
     ''' <param name="e">ExecutedRoutedEventArgs</param>
-    Private Sub CloseCommandBinding_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub CloseCommandBinding_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
 
         'Cerrar la ventana
         AccionCerrarVentana()
@@ -323,7 +323,7 @@ Public Class WindowAyudaEsperaUnMomento
     ''' </summary>
     ''' <param name="sender">Objeto que produce el evento</param>
     ''' <param name="e">CanExecuteRoutedEventArgs</param>
-    Private Sub CloseCommandBinding_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub CloseCommandBinding_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
 
         '1 - Activar de forma incondicional - Siempre activo el botón salir
         e.CanExecute = True

@@ -44,7 +44,7 @@ Public Class ExifMetadatosModeloVista
 
         RaiseEvent(sender As Object, e As System.Windows.RoutedEventArgs)
             ' Handlers run in the order they were added, and Nothing entries are skipped.
-            For Each handler As Windows.RoutedEventHandler In EventHandlerList
+            For Each handler As System.Windows.RoutedEventHandler In EventHandlerList
                 If handler IsNot Nothing Then
 
                     Try
@@ -126,6 +126,8 @@ Public Class ExifMetadatosModeloVista
             ' Forwarded unchanged. The view learns of the new value only if the model raises
             ' PropertyChanged, which the handler at the end of the class relays.
             ObjExifMetadatosModelo.RutaEntradaFI = value
+            ' The output name is derived again from the new input when the photo is saved.
+            ObjExifMetadatosModelo.RutaSalidaFI = Nothing
         End Set
     End Property
 

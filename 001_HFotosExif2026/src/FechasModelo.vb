@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.IO.Path
 Imports System.Text.Json.Serialization
 Imports Dll_Infraestructura2026
-Imports Dll_Infraestructura2026.Util.Exception
+Imports Dll_Infraestructura2026.Util.Excepciones
 Imports Dll_Infraestructura2026.Util.Fechas
 Imports Dll_Infraestructura2026.Util.Exif
 Imports Dll_Infraestructura2026.Util.Interfaces
@@ -158,8 +158,8 @@ Public Class FechasModelo : Inherits ModeloBase
             Return campoRutaSalidaFI
         End Get
         Set(value As FileInfo)
-            ' Same Nothing filter as the input path: once an output path is stored it stays until
-            ' Reset. SaveDatosToDisco generates a name only while this is still Nothing.
+            ' Same Nothing filter as the input path. SaveDatosToDisco generates the name again
+            ' from the current input on every save.
             If value Is Nothing OrElse UtilFicheroFI.Equals(campoRutaSalidaFI, value) Then
                 Return
             End If
@@ -1050,12 +1050,10 @@ Public Class FechasModelo : Inherits ModeloBase
             End If
 
 
-            ' Si no existe fichero de salida, se crea uno nuevo
-            If RutaSalidaFI Is Nothing Then
-                ' GenerarNuevoNombreSalida already stores the path. This assignment passes the
-                ' same reference, and the setter's equality check ignores it.
-                RutaSalidaFI = GenerarNuevoNombreSalida()
-            End If
+            ' El fichero de salida se genera a partir del fichero de entrada actual
+            ' GenerarNuevoNombreSalida already stores the path. This assignment passes the
+            ' same reference, and the setter's equality check ignores it.
+            RutaSalidaFI = GenerarNuevoNombreSalida()
 
             ' Actualizamos el estado del fichero de salida
             RutaSalidaFI.Refresh()

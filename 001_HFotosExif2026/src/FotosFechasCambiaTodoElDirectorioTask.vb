@@ -560,7 +560,9 @@ Public Class FotosFechasCambiaTodoElDirectorioTask_Informe
     ''' fixes the header timestamp at construction time.
     ''' </summary>
     Public Sub New(paramNombreFicheroFileInfo As FileInfo)
-        MyBase.New(paramNombreFicheroFileInfo)
+        MyBase.New()
+        ' The report is saved at the file received, here inside the photo folder.
+        Me.objetoContenidoGeneradorNombres.SalidaNombreFicheroGeneradoFI = paramNombreFicheroFileInfo
         Me._ClienteQueEjecutaEsteLog = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
         Me.campoTextoEncabezadoInfome = Me.TextoEncabezadoDelInfome
 
@@ -570,7 +572,9 @@ Public Class FotosFechasCambiaTodoElDirectorioTask_Informe
     ''' constructor.
     ''' </summary>
     Public Sub New(paramDirectorioDirectoryInfo As DirectoryInfo)
-        MyBase.New(paramDirectorioDirectoryInfo)
+        MyBase.New()
+        ' The report is saved in the folder received, under the fixed name and the default extension.
+        Me.objetoContenidoGeneradorNombres.SalidaNombreFicheroGeneradoFI = New FileInfo(Path.Combine(paramDirectorioDirectoryInfo.FullName, Me.SoloNombreDeFicheroSinRutaSinExtension & Me.ExtensionPorDefectoConPunto))
         Me._ClienteQueEjecutaEsteLog = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
         Me.campoTextoEncabezadoInfome = Me.TextoEncabezadoDelInfome
 

@@ -35,8 +35,8 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
     ''' A cancelled source stays cancelled, so AccionBotonAceptarAsync replaces this source and the
     ''' cached token together before each run.
     ''' </summary>
-    Private sourceCancellationToken As New Threading.CancellationTokenSource()
-    Private tokenCancellation As Threading.CancellationToken = sourceCancellationToken.Token
+    Private sourceCancellationToken As New System.Threading.CancellationTokenSource()
+    Private tokenCancellation As System.Threading.CancellationToken = sourceCancellationToken.Token
 
 
     ''' <summary>
@@ -138,7 +138,7 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
     End Sub
     Private Sub ControlBotonesAceptarCancelar_ZBotonCancelarPulsado(sender As Object, e As RoutedEventArgs)
         System.Media.SystemSounds.Asterisk.Play()
-        Throw New NotImplementedException(String.Format("[{0}/{1}]", MethodBase.GetCurrentMethod.DeclaringType.Name, MethodBase.GetCurrentMethod.Name))
+        AccionBotonCancelar()
     End Sub
     Private Sub ControlBotonesAceptarCancelar_ZBotonTerminarPulsado(sender As Object, e As RoutedEventArgs)
         System.Media.SystemSounds.Asterisk.Play()
@@ -196,7 +196,7 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
             ' Disposes the previous source and builds a fresh one, so a Cancel from an earlier run
             ' does not cancel this one at once.
             Me.sourceCancellationToken.Dispose()
-            Me.sourceCancellationToken = New Threading.CancellationTokenSource()
+            Me.sourceCancellationToken = New System.Threading.CancellationTokenSource()
             Me.tokenCancellation = Me.sourceCancellationToken.Token
 
             Dim DatosFechas As FechasModelo
@@ -204,10 +204,10 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
             Dim Resultado As Dll_Infraestructura2026.ValidationResult2026
             Dim Mensaje As String
 
-            ' The backup is started before the date task is created, and its returned result is
+            ' The backup is awaited before the date task is created, and its returned result is
             ' not inspected here.
             If ControlOpenFolderMasCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True Then
-                AccionCopiarDirectorios()
+                Await AccionCopiarDirectorios()
             End If
 
             ' The model copies the four values as entered, including any MinValue left in unset
@@ -258,7 +258,7 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
         Await Task.Delay(50)
     End Function
 
-    Private Function AccionCopiarDirectorios() As Dll_Infraestructura2026.ValidationResult2026
+    Private Async Function AccionCopiarDirectorios() As Task(Of Dll_Infraestructura2026.ValidationResult2026)
 
         ' The box is checked again here, so this method reports a failed result by itself whenever
         ' the backup is not requested.
@@ -268,9 +268,9 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
             ControlOpenFolderMasCopiaSeguridad.Progress = progress
             ControlOpenFolderMasCopiaSeguridad.TokenCancelacion = Me.tokenCancellation
             'Acción realizada por el CONTROL de forma interna
-            ControlOpenFolderMasCopiaSeguridad.AccionCopiaDirectorio()
+            Dim ResultadoCopia As Dll_Infraestructura2026.ValidationResult2026 = Await ControlOpenFolderMasCopiaSeguridad.AccionCopiaDirectorio()
             'Fin
-            Dim ValidationResult_ As New Dll_Infraestructura2026.ValidationResult2026(ControlOpenFolderMasCopiaSeguridad.ResultadoValidacion.IsValid, ControlOpenFolderMasCopiaSeguridad.ResultadoValidacion.ErrorContent)
+            Dim ValidationResult_ As New Dll_Infraestructura2026.ValidationResult2026(ResultadoCopia.IsValid, ResultadoCopia.ErrorContent)
             If ValidationResult_.IsValid = True Then
                 ControlMensajesInformativosTask.ZTextoInformes = "Directorios copiados"
             Else

@@ -118,7 +118,7 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
 
     ''' <summary>
     ''' Every entry is read with a fallback. A missing file or key therefore yields position 20,20,
-    ''' size 460 by 460, Normal state, Visible, not Topmost, Page view mode and zoom 10.
+    ''' size 460 by 460, Normal state, Visible, not Topmost, Page view mode and zoom 100.
     ''' </summary>
     Private Sub LeerDatosVentanaDeIni()
         '
@@ -192,13 +192,13 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                 End If
 
                 ' Text such as "112" parses under the current culture. Anything unparsable becomes
-                ' 10, and in both cases Zzoom rounds the value before it reaches the reader.
-                valor = ini.GetString(varia, CADENA_WIN_ZOOM, "10")
+                ' 100, and in both cases Zzoom rounds the value before it reaches the reader.
+                valor = ini.GetString(varia, CADENA_WIN_ZOOM, "100")
                 resultado2 = Double.TryParse(valor, valor2)
                 If resultado2 Then
                     Me.Zzoom = valor2
                 Else
-                    Me.Zzoom = 10
+                    Me.Zzoom = 100
                 End If
 
             End Using

@@ -119,7 +119,7 @@ Public Class UC_FotosFechas_WindowAyuda
 
     ''' <summary>
     ''' Each value is read with a default beside it. A first run therefore gets 20,20, 460 by 460,
-    ''' Normal, Visible, not Topmost, Page view mode and zoom 10.
+    ''' Normal, Visible, not Topmost, Page view mode and zoom 100.
     ''' </summary>
     Private Sub LeerDatosVentanaDeIni()
         '
@@ -192,13 +192,13 @@ Public Class UC_FotosFechas_WindowAyuda
                 End If
 
                 ' Numeric text such as "95" parses under the current culture. Unparsable text
-                ' gives 10, and in either case Zzoom rounds before the reader receives it.
-                valor = ini.GetString(varia, CADENA_WIN_ZOOM, "10")
+                ' gives 100, and in either case Zzoom rounds before the reader receives it.
+                valor = ini.GetString(varia, CADENA_WIN_ZOOM, "100")
                 resultado2 = Double.TryParse(valor, valor2)
                 If resultado2 Then
                     Me.Zzoom = valor2
                 Else
-                    Me.Zzoom = 10
+                    Me.Zzoom = 100
                 End If
 
             End Using

@@ -23,7 +23,7 @@ Partial Public Class Uc_ControlPrincipal01
     ''' <summary>
     ''' Evento emitido al pusar el botón Aceptar.
     ''' </summary>
-    Public Custom Event ZBotonAceptarPulsado As RoutedEventHandler
+    Public Custom Event ZBotonAceptarPulsado As RoutedEventHandler Implements IMisUC_TresBotonesAceptarCancelarTerminar.ZBotonAceptarPulsadoEvent
         AddHandler(value As RoutedEventHandler)
             ' Handlers go into the WPF routed-event store on this element, not into a VB delegate
             ' field, so only UIElement.RaiseEvent reaches them.
@@ -48,7 +48,7 @@ Partial Public Class Uc_ControlPrincipal01
     ''' <summary>
     ''' Evento emitido al pusar el botón Cancelar.
     ''' </summary>
-    Public Custom Event ZBotonCancelarPulsado As RoutedEventHandler
+    Public Custom Event ZBotonCancelarPulsado As RoutedEventHandler Implements IMisUC_TresBotonesAceptarCancelarTerminar.ZBotonCancelarPulsadoEvent
         AddHandler(value As RoutedEventHandler)
             Me.AddHandler(ZBotonCancelarPulsadoEventArgs, value)
         End AddHandler
@@ -69,7 +69,7 @@ Partial Public Class Uc_ControlPrincipal01
     ''' <summary>
     ''' Evento emitido al pulsar el botón salir sin salvar, es decir, vale (terminar) pero se pierden los cambios.
     ''' </summary>
-    Public Custom Event ZBotonTerminarPulsado As RoutedEventHandler
+    Public Custom Event ZBotonTerminarPulsado As RoutedEventHandler Implements IMisUC_TresBotonesAceptarCancelarTerminar.ZBotonTerminarPulsadoEvent
         AddHandler(value As RoutedEventHandler)
             Me.AddHandler(ZBotonTerminarPulsadoEventArgs, value)
         End AddHandler
@@ -176,18 +176,18 @@ Partial Public Class Uc_ControlPrincipal01
 
     ''' <summary>
     ''' # Requerido por: IMisUC_TresBotonesAceptarCancelarTerminar
-    ''' Invocada al pulsar el botón "Aceptar".
+    ''' Invocada al pulsar el botón "Aceptar"; emite el evento ZBotonAceptarPulsado.
     ''' </summary>
     Private Sub AccionAceptar() Implements IMisUC_TresBotonesAceptarCancelarTerminar.AccionAceptar
-        Throw New System.NotImplementedException("Acción [Aceptar]  no implementada.")
+        Me.OnBotonAceptarPulsado()
     End Sub
 
     ''' <summary>
     ''' # Requerido por: IMisUC_TresBotonesAceptarCancelarTerminar
-    ''' Invocada al pulsar el botón "Cancelar".
+    ''' Invocada al pulsar el botón "Cancelar"; emite el evento ZBotonCancelarPulsado.
     ''' </summary>
     Private Sub AccionCancelar() Implements IMisUC_TresBotonesAceptarCancelarTerminar.AccionCancelar
-        Throw New System.NotImplementedException("Acción [Cancelar]  no implementada.")
+        Me.OnBotonCancelarPulsado()
     End Sub
 
     ''' <summary>
@@ -236,7 +236,7 @@ Partial Public Class Uc_ControlPrincipal01
 #End Region ' SECCION_MENU_FICHERO
 
 
-    Public Sub AccionPrint() Implements IMisUCMenuFichero.AccionPrint
+    Public Sub AccionPrint()
         Throw New System.NotImplementedException("Acción [Imprimir] llamada pero no implementada.")
     End Sub
 

@@ -38,8 +38,7 @@ Public Class Uc_FotosDatosExif
     Public Sub New()
         InitializeComponent()
         ' Must follow InitializeComponent, because the picker only exists once the markup is
-        ' loaded, and by then the markup's ZValorTb_1 and ZValorTb_2 values have already been
-        ' applied to it.
+        ' loaded.
         ControlOpenFileOriginal.ZClear() 'Clear
     End Sub
 #End Region
@@ -430,10 +429,9 @@ Public Class Uc_FotosDatosExif
 
             If ObjExifMetadatosModeloVista IsNot Nothing Then
 
-                ' For example, 5 March 2024 at 14:07:09 becomes "2024/03/05T14:07:09" when the
-                ' culture's date separator is "/", because "/" stands for that separator and "T"
-                ' is copied as it is.
-                ObjExifMetadatosModeloVista.DateTaken = localFecha.ToString("yyyy/MM/ddTHH:mm:ss")
+                ' For example, 5 March 2024 at 14:07:09 becomes "2024-03-05T14:07:09", the same
+                ' form as the control's ZText that AccionBotonAceptar writes.
+                ObjExifMetadatosModeloVista.DateTaken = localFecha.ToString("yyyy-MM-ddTHH:mm:ss")
 
                 If ObjExifMetadatosModeloVista.IsHayModificacionesDeLosMetaDatos Then
                     ControlBotonesAceptarCancelar.ZBotones_TrueTrueTrue()

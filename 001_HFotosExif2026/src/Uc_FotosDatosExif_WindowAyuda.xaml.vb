@@ -138,7 +138,7 @@ Public Class Uc_FotosDatosExif_WindowAyuda
                 End If
 
                 Dim valorLeidoString As String
-                valorLeidoString = archivoIni.GetString(NombreSeccion, CADENA_WIN_ZOOM, "10")
+                valorLeidoString = archivoIni.GetString(NombreSeccion, CADENA_WIN_ZOOM, "100")
                 Dim parseDouble As Double
                 ' Double.TryParse uses the current culture, like String.Format on save. Because
                 ' Zzoom is rounded to a whole number, the text carries no decimal separator and
@@ -147,7 +147,7 @@ Public Class Uc_FotosDatosExif_WindowAyuda
                     Zzoom = parseDouble
                 Else
                     ' The fallback goes through the Zzoom setter, just as a parsed value does.
-                    Zzoom = 10
+                    Zzoom = 100
                 End If
 
             End Using

@@ -158,12 +158,12 @@ Partial Public Class WindowAyudaLicencia02
                 Dim ok As Boolean
                 ' Parsing uses the current culture, the same one that formats the value on save;
                 ' the saved value is already a whole number, such as "125".
-                ok = Double.TryParse(ini.GetString(nombreSeccion, CADENA_WIN_ZOOM, "10"), Zoom)
+                ok = Double.TryParse(ini.GetString(nombreSeccion, CADENA_WIN_ZOOM, "100"), Zoom)
                 If ok Then
                     ' Zzoom rounds before applying, so a hand-edited 112.5 becomes 113.
                     Me.Zzoom = Zoom
                 Else
-                    Me.Zzoom = 10
+                    Me.Zzoom = 100
                 End If
 
             End Using

@@ -135,7 +135,7 @@ Public Class WindowMetadatosCambioFechasDirectorioDialog
 				' stored 2 reopens the window maximized and a stored 1 reopens it minimized.
 				Me.WindowState = CType(ini.GetInt32(sectionName, CADENA_WIN_WINDOW_STATE, CInt(WindowState.Normal)), WindowState)
 				' Visibility is restored the same way, as 0 Visible, 1 Hidden or 2 Collapsed.
-				Me.Visibility = CType(ini.GetInt32(sectionName, CADENA_WIN_WINDOW_VISIBILITY, CInt(Windows.Visibility.Visible)), Windows.Visibility)
+				Me.Visibility = CType(ini.GetInt32(sectionName, CADENA_WIN_WINDOW_VISIBILITY, CInt(System.Windows.Visibility.Visible)), System.Windows.Visibility)
 			End Using
 
 		Catch ex As Exception

@@ -348,11 +348,11 @@ Partial Public Class UC_FotosFechas
     ''' Menu Save and menu Aceptar both call ZAccionAceptar directly, without raising
     ''' ZBotonAceptarPulsado.
     ''' </summary>
-    Public Sub ZAccionMenuArchivoSave() Implements IMisUCMenuFichero.ZAccionMenuFicheroSave
+    Public Sub ZAccionMenuArchivoSave()
         ZAccionAceptar()
     End Sub
 
-    Public Sub ZAccionMenuArchivoAceptar() Implements IMisUCMenuFichero.ZAccionMenuFicheroAceptar
+    Public Sub ZAccionMenuArchivoAceptar()
         ZAccionAceptar()
     End Sub
 

@@ -25,7 +25,7 @@ Public Class LabelTitulo
         Me.HorizontalContentAlignment = HorizontalAlignment.Center
         Me.VerticalContentAlignment = VerticalAlignment.Center
         Me.FontSize = 24
-        Me.FontWeight = Windows.FontWeights.Bold
+        Me.FontWeight = System.Windows.FontWeights.Bold
         ' Gives the same background as setting ZFondoDegradado to AzulDegradado.
         AplicarDegradadoAzul()
         ' Goes through the shadowing Content property, so the label shows "TITULO A CAMBIAR".

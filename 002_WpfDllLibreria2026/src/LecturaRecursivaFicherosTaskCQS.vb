@@ -195,7 +195,7 @@ Public Class LecturaRecursivaFicherosTaskCQS
             ' The inner task is disposed when this Using ends, so its file collection and its
             ' counts are read only inside the block.
             Using objLecturaRecursivaFicherosTask =
-                New BuscarFicherosCqsTask(Me.DirectorioInicialDeBusquedaDI)
+                New BuscarFicherosCqsTask(New OpcionesDeBusquedaVO, Me.DirectorioInicialDeBusquedaDI)
 
                 ' 002 Primero, mandar la orden a los parametro
                 objLecturaRecursivaFicherosTask.OpcionesDeBusqueda.PermitirBusquedasRecursivasEnSubdirectorios = PermitirBusquedasRecursivasEnSubdirectorios
@@ -250,10 +250,8 @@ Public Class LecturaRecursivaFicherosTaskCQS
 
                 Me.IsBusy = False
                 Me.TaskStatus = TaskStatus.RanToCompletion
-                ' Replaces the text left by Validate with the run summary, marked valid. The cast
-                ' to ImplementacionValidationResult is the route used throughout to reach the base
-                ' class's result.
-                CType(Me, ImplementacionValidationResult).SetResultadoValidacion = New ValidationResult2026(True, miStringOut)
+                ' Replaces the text left by Validate with the run summary, marked valid.
+                Me.SetResultadoValidacion = New ValidationResult2026(True, miStringOut)
 
             End Using
         Catch ex As Exception
@@ -278,7 +276,7 @@ Public Class LecturaRecursivaFicherosTaskCQS
 
             ' Stored as an invalid result. The next CanExecute call overwrites it, because
             ' CanExecute re-validates on every call.
-            CType(Me, ImplementacionValidationResult).SetResultadoValidacion = New ValidationResult2026(False, miStringError)
+            Me.SetResultadoValidacion = New ValidationResult2026(False, miStringError)
         End Try
     End Sub
 
@@ -289,9 +287,9 @@ Public Class LecturaRecursivaFicherosTaskCQS
     ''' Re-checks on every call and stores the result before returning it, so ResultadoValidacion
     ''' and IsValid hold the outcome of the latest check.
     ''' </summary>
-    Public Function Validate() As ValidationResult2026 Implements ICommandSencilla.Validate
+    Public Function Validate() As ValidationResult2026
         ' A metodo esto le asigno ResultadoValidacion2026
-        CType(Me, ImplementacionValidationResult).SetResultadoValidacion = AuxFuncionValidadora()
+        Me.SetResultadoValidacion = AuxFuncionValidadora()
         Return CType(Me, ImplementacionValidationResult).ResultadoValidacion
     End Function
 
@@ -351,7 +349,7 @@ Public Class LecturaRecursivaFicherosTaskCQS
     ''' Shadows hides any CanExecuteChanged event of the base class. Handlers attached here are
     ''' raised only from CanExecute.
     ''' </summary>
-    Public Shadows Event CanExecuteChanged As EventHandler Implements ICommandSencilla.CanExecuteChanged
+    Public Shadows Event CanExecuteChanged As EventHandler
 
     ''' <summary>
     ''' Starts True, so the first CanExecute raises the event only if validation fails. For example,

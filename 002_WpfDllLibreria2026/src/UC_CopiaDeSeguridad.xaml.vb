@@ -135,6 +135,16 @@ Partial Public Class UC_CopiaDeSeguridad
         End Set
     End Property
 
+    ''' <summary>Visibility of the backup checkbox.</summary>
+    Public Property ZCheckBoxHacerCopiasDeSeguridadVisibility As Visibility
+        Get
+            Return CheckBoxHacerCopiasDeSeguridad.Visibility
+        End Get
+        Set(value As Visibility)
+            CheckBoxHacerCopiasDeSeguridad.Visibility = value
+        End Set
+    End Property
+
     Private Shared Sub OnZcheckBoxCopiarNombreChanged(target As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim control As UC_CopiaDeSeguridad = TryCast(target, UC_CopiaDeSeguridad)
         ' Setting IsChecked fires the Checked or Unchecked handler below whenever the tick really
@@ -365,7 +375,7 @@ Partial Public Class UC_CopiaDeSeguridad
         e.Handled = True
     End Sub
 
-    Private Sub TextBoxNombreDirectorioDondeSeHaceLaCopia_ZBotonExaminarDiscoPulsado(sender As Object, e As RoutedEventArgs)
+    Private Sub TextBoxNombreDirectorioDondeSeHaceLaCopia_ZBotonExaminarDiscoPulsado(sender As Object, e As RoutedEventArgs) Handles TextBoxNombreDirectorioDondeSeHaceLaCopia.ZBotonExaminarDiscoPulsado
         OnZBotonExaminarDiscoPulsado()
         e.Handled = True
     End Sub

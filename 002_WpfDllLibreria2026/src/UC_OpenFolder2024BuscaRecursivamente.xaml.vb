@@ -140,6 +140,16 @@ Public Class UC_OpenFolder2024BuscaRecursivamente
         End Set
     End Property
 
+    ''' <summary>Visibility of the recursive-search checkbox.</summary>
+    Public Property ZCheckBoxBusquedasRecursivasDeDirectoriosVisibility As Visibility
+        Get
+            Return CheckBoxExploracionRecursivaDeDirectorios.Visibility
+        End Get
+        Set(value As Visibility)
+            CheckBoxExploracionRecursivaDeDirectorios.Visibility = value
+        End Set
+    End Property
+
     ''https://stackoverflow.com/questions/33450413/how-to-catch-if-usercontrol-check-box-is-checked-vb-net
     Private Sub CheckBoxExploracionRecursivaDeDirectorios_Unchecked(sender As Object, e As RoutedEventArgs) Handles CheckBoxExploracionRecursivaDeDirectorios.Unchecked
         OnUnChecked()

@@ -292,7 +292,7 @@ Public Class Uc_TextBoxMultilineaConTitulo2026
         End Set
     End Property
 
-    Private Sub ControlLocalTextBox_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
+    Private Sub ControlLocalTextBox_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs) Handles ControlLocalTextBox.MouseDoubleClick
         OnZBotonExpandirPulsado()
         ' Opening the dialog after raising the event means handlers run first, and the modal
         ' dialog then blocks until it closes.

@@ -171,11 +171,11 @@ Partial Public Class Uc_Wpf_TextBoxMultilineaMensajesInformativosTask
                                  End Sub)
         End Set
     End Property
-    Public Property ZTextoInformesBackground As Windows.Media.Brush
+    Public Property ZTextoInformesBackground As System.Windows.Media.Brush
         Get
             Return ControlTextBoxMultilinea.ZBackground
         End Get
-        Set(value As Windows.Media.Brush)
+        Set(value As System.Windows.Media.Brush)
             Me.Dispatcher.Invoke(Sub()
                                      Me.ControlTextBoxMultilinea.ZBackground = value
                                  End Sub)
@@ -188,11 +188,11 @@ Partial Public Class Uc_Wpf_TextBoxMultilineaMensajesInformativosTask
     ''' This property colours all four parts of the panel, while ZTextoInformesBackground only
     ''' colours the log.
     ''' </summary>
-    Public Property ZBackground As Windows.Media.Brush
+    Public Property ZBackground As System.Windows.Media.Brush
         Get
             Return ControlTextBoxMultilinea.ZBackground
         End Get
-        Set(value As Windows.Media.Brush)
+        Set(value As System.Windows.Media.Brush)
             Me.Dispatcher.Invoke(Sub()
                                      Me.ControlTextBoxMultilinea.ZBackground = value
                                      Me.ControlProgressBarConPorcentaje.ZBackground = value
@@ -299,9 +299,9 @@ Partial Public Class Uc_Wpf_TextBoxMultilineaMensajesInformativosTask
         TextBoxElementosRestantes.Clear()
         TextBoxTiempoRestante.Clear()
 
-        ControlTextBoxMultilinea.ZBackground = Windows.Media.Brushes.White
-        Me.TextBoxElementosRestantes.Background = Windows.Media.Brushes.White
-        Me.TextBoxTiempoRestante.Background = Windows.Media.Brushes.White
+        ControlTextBoxMultilinea.ZBackground = System.Windows.Media.Brushes.White
+        Me.TextBoxElementosRestantes.Background = System.Windows.Media.Brushes.White
+        Me.TextBoxTiempoRestante.Background = System.Windows.Media.Brushes.White
     End Sub
     ''' <summary>
     ''' Unlike the other writers, this does not marshal through the Dispatcher, so it must be called

@@ -13,11 +13,11 @@ Imports System.Windows.Media
 ''' ZValueChanged. The delete command in the XAML clears the inner box whenever it holds any
 ''' text.
 ''' </summary>
-Public Class Uc_Wpf_TxtBoxMultiLinea2019
+Public Class Uc_Wpf_TxtBoxMultiLinea2020
     Implements IMyTextBox
 
     'agregar ZAppendline
-    Public Sub ZAppendLine(paramTextoQueSeAñade As String) Implements IMyTextBox.ZAppendLine
+    Public Sub ZAppendLine(paramTextoQueSeAñade As String)
         ' The check means a call made before the named element is assigned is silently
         ' ignored.
         If ControlLocalTextBox IsNot Nothing Then
@@ -30,7 +30,7 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2019
     ''' Handlers are kept by WPF's routed-event store, and OnValueChanged is the only place this
     ''' event is raised.
     ''' </summary>
-    Public Custom Event ZValueChanged As RoutedEventHandler Implements IMyTextBox.ZValueChanged
+    Public Custom Event ZValueChanged As RoutedEventHandler
 
         AddHandler(value As RoutedEventHandler)
             Me.AddHandler(ZValueChangedEventArgs, value)
@@ -51,7 +51,7 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2019
     ''' The owner type is this class, so the same name can also be registered by
     ''' Uc_TextBoxMultilineaConTitulo2026.
     ''' </summary>
-    Private Shared ReadOnly ZValueChangedEventArgs As RoutedEvent = EventManager.RegisterRoutedEvent("ZValueChanged", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_Wpf_TxtBoxMultiLinea2019))
+    Private Shared ReadOnly ZValueChangedEventArgs As RoutedEvent = EventManager.RegisterRoutedEvent("ZValueChanged", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_Wpf_TxtBoxMultiLinea2020))
 #End Region
     Private Sub ControlLocalTextBox_ZValueChanged(sender As Object, e As RoutedEventArgs) Handles ControlLocalTextBox.ZValueChanged
         ' The event is raised again with this control as its source, then the inner one is
@@ -198,6 +198,52 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2019
         If ControlLocalTextBox IsNot Nothing Then
             ControlLocalTextBox.ZSelectAll()
         End If
+    End Sub
+#End Region
+#Region "Label, Multiline and Print"
+    ''' <summary>
+    ''' Text of the label above the box; with no text the label is collapsed.
+    ''' </summary>
+    Public Property Label As String
+        Get
+            Return CStr(ControlLabel.Content)
+        End Get
+        Set(value As String)
+            ControlLabel.Content = value
+            ControlLabel.Visibility = If(String.IsNullOrEmpty(value), Visibility.Collapsed, Visibility.Visible)
+        End Set
+    End Property
+
+    Public Property ForegroundLabel As Brush
+        Get
+            Return ControlLabel.Foreground
+        End Get
+        Set(value As Brush)
+            ControlLabel.Foreground = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' True (the XAML default): the box accepts line breaks and wraps. False: a single line.
+    ''' </summary>
+    Public Property Multiline As Boolean
+        Get
+            Return ControlLocalTextBox.AcceptsReturn
+        End Get
+        Set(value As Boolean)
+            ControlLocalTextBox.AcceptsReturn = value
+            ControlLocalTextBox.TextWrapping = If(value, TextWrapping.Wrap, TextWrapping.NoWrap)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Prints the text through the print preview, as the project prints its texts.
+    ''' </summary>
+    Public Sub ZPrint()
+        Using objPrint As Dll_Infraestructura2026.Util.IO.Printer.Wpf_ImpresionFlowDocumentCQS2027 = Dll_Infraestructura2026.Util.IO.Printer.Wpf_ImpresionFlowDocumentCQS2027.CreateNew
+            objPrint.TextoParaImprimir = ZText
+            objPrint.PrintVistaPrevia()
+        End Using
     End Sub
 #End Region
 #Region "MenuEdicionDeleteCmd"

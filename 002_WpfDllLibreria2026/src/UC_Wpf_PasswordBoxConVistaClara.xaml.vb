@@ -45,6 +45,26 @@ Partial Public Class UC_Wpf_PasswordBoxConVistaClara
     ''' <summary>
     ''' The setter writes both boxes so whichever view is visible shows the new value.
     ''' </summary>
+    ''' <summary>Texto de la etiqueta que va delante de la contraseña.</summary>
+    Public Property Label As String
+        Get
+            Return Me.controlTextBlockLabel.Text
+        End Get
+        Set(value As String)
+            Me.controlTextBlockLabel.Text = value
+        End Set
+    End Property
+
+    ''' <summary>Color del texto de la etiqueta.</summary>
+    Public Property ForegroundLabel As Brush
+        Get
+            Return Me.controlTextBlockLabel.Foreground
+        End Get
+        Set(value As Brush)
+            Me.controlTextBlockLabel.Foreground = value
+        End Set
+    End Property
+
     Public Property ZPassword As String
         Get
             Return Me.controlPassword.Password
@@ -83,7 +103,7 @@ Partial Public Class UC_Wpf_PasswordBoxConVistaClara
 
     Public Sub ZAccionMenuAyudaHelp() Implements IMisUC_MenuAyuda.ZAccionMenuAyudaHelp
         Dim sbIntro As String
-        Using swIntro As New IO.StringWriter
+        Using swIntro As New System.IO.StringWriter
             swIntro.WriteLine("El control 'PasswordBox' es un control específico para la entrada de contraseñas en aplicaciones WPF.")
             swIntro.WriteLine("A diferencia del control 'TextBox', el 'PasswordBox' oculta el texto ingresado por el usuario, mostrando una máscara de caracteres (generalmente asteriscos) para proteger la confidencialidad de la contraseña.")
             swIntro.Flush()

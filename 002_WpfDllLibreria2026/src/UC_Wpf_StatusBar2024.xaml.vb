@@ -127,21 +127,21 @@ Public Class UC_Wpf_StatusBar2024
         Try
             ' VER SI TENEMOS PERMISOS DE ADMNISTRADOR
             If IsAdministrador.IsRunningAsLocalAdmin() Then
-                Me.RedOnLine.Visibility = Windows.Visibility.Visible
-                Me.RedOffLine.Visibility = Windows.Visibility.Collapsed
+                Me.RedOnLine.Visibility = System.Windows.Visibility.Visible
+                Me.RedOffLine.Visibility = System.Windows.Visibility.Collapsed
             Else
-                Me.RedOnLine.Visibility = Windows.Visibility.Collapsed
-                Me.RedOffLine.Visibility = Windows.Visibility.Visible
+                Me.RedOnLine.Visibility = System.Windows.Visibility.Collapsed
+                Me.RedOffLine.Visibility = System.Windows.Visibility.Visible
             End If
             ' VER SI TENEMOS CONEXIÓN A INTERNET
             Using internet As ConexionInternetCqs2023 = ConexionInternetCqs2023.CreateNew()
                 internet.Execute()
                 If internet.IsAvailable Then
-                    Me.CloudNormal.Visibility = Windows.Visibility.Visible
-                    Me.CloudAlerta.Visibility = Windows.Visibility.Collapsed
+                    Me.CloudNormal.Visibility = System.Windows.Visibility.Visible
+                    Me.CloudAlerta.Visibility = System.Windows.Visibility.Collapsed
                 Else
-                    Me.CloudNormal.Visibility = Windows.Visibility.Collapsed
-                    Me.CloudAlerta.Visibility = Windows.Visibility.Visible
+                    Me.CloudNormal.Visibility = System.Windows.Visibility.Collapsed
+                    Me.CloudAlerta.Visibility = System.Windows.Visibility.Visible
                 End If
             End Using
         Catch ex As Exception

@@ -126,7 +126,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
     ''' <summary>
     ''' Part of IMyTextBox. OnValueChanged raises it whenever the inner box reports a value change.
     ''' </summary>
-    Public Custom Event ZValueChanged As RoutedEventHandler Implements IMyTextBox.ZValueChanged
+    Public Custom Event ZValueChanged As RoutedEventHandler
         AddHandler(value As RoutedEventHandler)
             MyBase.AddHandler(ZValueChangedEventArgs, value)
         End AddHandler
@@ -198,7 +198,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
     ''' Blank or whitespace-only text gives Nothing. Any other text is turned into a FileInfo
     ''' without checking that the file exists.
     ''' </summary>
-    Public Property ZValueToFileInfo As Global.System.IO.FileInfo Implements IMyTextBox.ZValueToFileInfo
+    Public Property ZValueToFileInfo As Global.System.IO.FileInfo
         Get
             Dim fInfo As Global.System.IO.FileInfo = Nothing
 
@@ -430,7 +430,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
         e.Handled = True
     End Sub
 
-    Public Function ZIsEmpty() As Boolean Implements IMyTextBox.ZIsEmpty
+    Public Function ZIsEmpty() As Boolean
         ' Whitespace-only text such as three spaces counts as empty.
         Return String.IsNullOrWhiteSpace(ZText)
     End Function
@@ -451,7 +451,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
         End Set
     End Property
 
-    Public ReadOnly Property ZHayErrores As Boolean Implements IMyTextBox.ZHayErrores
+    Public ReadOnly Property ZHayErrores As Boolean
         Get
             Return String.IsNullOrWhiteSpace(Me.DescripcionDelError)
         End Get
@@ -461,7 +461,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
     ''' Stores the message for the error button's click and tooltip and makes the button visible. It
     ''' does not validate anything itself.
     ''' </summary>
-    Public Sub ZSetError(mensaje As String) Implements IMyTextBox.ZSetError
+    Public Sub ZSetError(mensaje As String)
         Me.DescripcionDelError = mensaje
         Me.ButtonError.ToolTip = mensaje
         Me.ButtonError.Visibility = Visibility.Visible
@@ -470,7 +470,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
     ''' <summary>
     ''' Empties the message, restores the default tooltip and hides the button again.
     ''' </summary>
-    Public Sub ZResetError() Implements IMyTextBox.ZResetError
+    Public Sub ZResetError()
 
         Me.DescripcionDelError = String.Empty
         Me.ButtonError.ToolTip = "[Error] El nombre de fichero tiene algún error [Normalmente esta vacío]"
@@ -482,7 +482,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
     ''' unchanged. If the inner box is missing, it returns an invalid result with its own message
     ''' instead of throwing.
     ''' </summary>
-    Public Function ZValidate() As ValidationResult2026 Implements IMyTextBox.ZValidate
+    Public Function ZValidate() As ValidationResult2026
 
         If ControlLocalTextBox Is Nothing Then
             Return New ValidationResult2026(False, "El control (ControlLocalTextBox) tiene un valor NULL")
@@ -499,7 +499,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
     ''' <summary>
     ''' Runs ZValidate again on every read, so the answer always reflects the current text.
     ''' </summary>
-    Public ReadOnly Property ZIsValid As Boolean Implements IMyTextBox.ZIsValid
+    Public ReadOnly Property ZIsValid As Boolean
         Get
             Return ZValidate().IsValid
         End Get

@@ -233,7 +233,7 @@ Public Class VisorTextoFlowDocumentCQS2027
                     mensaje = sWriter.ToString()
                 End Using
 ' ReSharper restore LocalizableElement
-                Windows.MessageBox.Show(mensaje, "PROBLEMA", MessageBoxButton.OK, MessageBoxImage.Error)
+                System.Windows.MessageBox.Show(mensaje, "PROBLEMA", MessageBoxButton.OK, MessageBoxImage.Error)
             End Try
         End If
         'La respuesta es [fuenteImpresion]
@@ -407,7 +407,7 @@ Public Class VisorTextoFlowDocumentCQS2027
         Else
             ' CanExecute already built this message once; calling the helper again rebuilds the
             ' same text, rewrites ResultadoValidacion and hands the text to the box.
-            Windows.MessageBox.Show(AuxGenerarMensajeDeError(), "PROBLEMA", MessageBoxButton.OK, MessageBoxImage.Error)
+            System.Windows.MessageBox.Show(AuxGenerarMensajeDeError(), "PROBLEMA", MessageBoxButton.OK, MessageBoxImage.Error)
         End If
     End Sub
 
@@ -470,7 +470,7 @@ Public Class VisorTextoFlowDocumentCQS2027
                 sSalida = sWriter.ToString()
             End Using
 ' ReSharper restore LocalizableElement
-            Windows.MessageBox.Show(sSalida, "PROBLEMA", MessageBoxButton.OK, MessageBoxImage.Error)
+            System.Windows.MessageBox.Show(sSalida, "PROBLEMA", MessageBoxButton.OK, MessageBoxImage.Error)
         End If
     End Sub
 

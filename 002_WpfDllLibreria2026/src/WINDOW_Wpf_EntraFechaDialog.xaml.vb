@@ -401,7 +401,7 @@ Friend Class Window_Wpf_EntraFechaDialog
     End Sub
 
 
-    Private Sub ControlTimePicker2020_ZTextChanged(sender As Object, e As EventArgs)
+    Private Sub ControlTimePicker2020_ZTextChanged(sender As Object, e As EventArgs) Handles ControlTimePicker2020.ZTextChanged
         EscribeTextoHora()
     End Sub
 

@@ -171,7 +171,7 @@ Class WindowAydaUriDialog
                     ' Only in the Normal state do Left, Top, Width and Height hold the size the
                     ' user chose. When maximized or minimized, the restored rectangle from
                     ' RestoreBounds is stored instead of the full-screen values.
-                    If WindowState = Windows.WindowState.Normal Then
+                    If WindowState = System.Windows.WindowState.Normal Then
                         .WriteValue(strNombreSeccion, CADENA_WIN_LEFT, Left)
                         .WriteValue(strNombreSeccion, CADENA_WIN_TOP, Top)
                         .WriteValue(strNombreSeccion, CADENA_WIN_WIDTH, Width)

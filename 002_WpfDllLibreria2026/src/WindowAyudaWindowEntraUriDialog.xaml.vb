@@ -167,7 +167,7 @@ Public Class WindowAyudaWindowEntraUriDialog
                     ' Left, Top, Width and Height match the user's chosen size only in the Normal
                     ' state. A maximized or minimized window has its restored rectangle saved
                     ' instead.
-                    If Me.WindowState = Windows.WindowState.Normal Then
+                    If Me.WindowState = System.Windows.WindowState.Normal Then
                         .WriteValue(strNombreSeccion, CADENA_WIN_LEFT, Me.Left)
                         .WriteValue(strNombreSeccion, CADENA_WIN_TOP, Me.Top)
                         .WriteValue(strNombreSeccion, CADENA_WIN_WIDTH, Me.Width)

@@ -352,7 +352,7 @@ Public Class WindowColorTextoDialog
         Dim paramCaption As String = "Ayuda"
         Dim paramMensaje As String
 
-        Using paramSW As IO.StringWriter = New IO.StringWriter()
+        Using paramSW As System.IO.StringWriter = New System.IO.StringWriter()
 
             paramSW.WriteLine("Esta pantalla de dialogo permite cambiar")
             paramSW.WriteLine("los colores de fondo y del texto de un control TextBox.")
@@ -391,7 +391,7 @@ Public Class WindowColorTextoDialog
 
     End Sub
 
-    Private Sub ControlEligeColorFondo_ZValueChanged(sender As Object, e As RoutedEventArgs)
+    Private Sub ControlEligeColorFondo_ZValueChanged(sender As Object, e As RoutedEventArgs) Handles ControlEligeColorFondo.ZValueChanged
 
         ' Copies the background picker's brush into the preview so the sample shows the
         ' current choice.
@@ -399,7 +399,7 @@ Public Class WindowColorTextoDialog
 
     End Sub
 
-    Private Sub ControlEligeColorTexto_ZValueChanged(sender As Object, e As RoutedEventArgs)
+    Private Sub ControlEligeColorTexto_ZValueChanged(sender As Object, e As RoutedEventArgs) Handles ControlEligeColorTexto.ZValueChanged
 
         TextBoxMuestraResultado.Foreground = Me.ControlEligeColorTexto.ZColorBrocha
 

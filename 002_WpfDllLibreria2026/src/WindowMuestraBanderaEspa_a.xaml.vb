@@ -110,7 +110,7 @@ Public Class WindowMuestraBanderaEspaña
 
                 ' The integer is the enum's numeric value written on close, for example 2 for
                 ' Maximized.
-                Me.WindowState = DatosIni.GetInt32(nombreClase, CADENA_WIN_WINDOW_STATE, CInt(Windows.WindowState.Normal))
+                Me.WindowState = DatosIni.GetInt32(nombreClase, CADENA_WIN_WINDOW_STATE, CInt(System.Windows.WindowState.Normal))
 
                 ' The stored value is the numeric Visibility, for example 0 for Visible and 2 for
                 ' Collapsed.
@@ -165,7 +165,7 @@ Public Class WindowMuestraBanderaEspaña
                 ' While maximized or minimized, Left, Top, Width and Height do not describe the
                 ' normal window, so RestoreBounds is saved instead and the window reopens at its
                 ' pre-maximize size.
-                If (Me.WindowState = Windows.WindowState.Normal) Then
+                If (Me.WindowState = System.Windows.WindowState.Normal) Then
                     DatosIni.WriteValue(nombreClase, CADENA_WIN_LEFT, Me.Left)
                     DatosIni.WriteValue(nombreClase, CADENA_WIN_TOP, Me.Top)
 

@@ -352,7 +352,7 @@ Public Class Uc_TextBoxUnaLineaConTitulo2026
 
 #Region "APERTURA DE UNA VENTANA AUXILIAR PARA VER EL CONTENIDO COMPLETO"
     ' CLICK DERECHO, 1 BOTON ROJO EDICION Menu Abrir ventana Auxiliar 
-    Private Sub ControlLocalTextBox_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
+    Private Sub ControlLocalTextBox_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs) Handles ControlLocalTextBox.MouseDoubleClick
         'AQUI ESTA EL BOTON POSTERIOREMNTE GESTIONADO POR EL COMMADNDO
         AccionOpenVentanaAuxiliar()
     End Sub

@@ -23,9 +23,9 @@ Partial Public Class Uc_Wpf_ColeccionUris2024
     ''' </summary>
     Public Property ZDireccionSalida As String = String.Empty
 
-    Private Sub UcListBoxDatos_ZEventoBotonAyudaPulsado(sender As Object, e As EventArgs)
+    Private Sub UcListBoxDatos_ZEventoBotonAyudaPulsado(sender As Object, e As EventArgs) Handles UcListBoxDatos.ZEventoBotonAyudaPulsado
     End Sub
-    Private Sub UcListBoxDatos_ZEventoDarDeAlta(sender As Object, e As EventArgs)
+    Private Sub UcListBoxDatos_ZEventoDarDeAlta(sender As Object, e As EventArgs) Handles UcListBoxDatos.ZEventoDarDeAlta
         ' New entries always start as Relativa and take ZDireccionSalida from this control.
         Dim vPantallaWindow = New WindowEntraUriDialog() With {.WindowStartupLocation = WindowStartupLocation.CenterScreen, .ZTipoDireccionQueSeGenera = ETipoDireccion.Relativa, .ZDireccionSalida = Me.ZDireccionSalida}
 
@@ -46,7 +46,7 @@ Partial Public Class Uc_Wpf_ColeccionUris2024
     ''' The dialog is filled only from the selected item. The list changes only when the dialog is
     ''' accepted, by replacing the original with the edited copy.
     ''' </summary>
-    Private Sub UcListBoxDatos_ZEventoModificar(ByVal sender As Object, e As Uc_Wpf_listboxEventArgs)
+    Private Sub UcListBoxDatos_ZEventoModificar(ByVal sender As Object, e As Uc_Wpf_listboxEventArgs) Handles UcListBoxDatos.ZEventoModificar
 
         Dim vCeldaOriginal As UnaUriVO = CType(e.ZObjeto, UnaUriVO)
 

@@ -71,7 +71,7 @@ Partial Public Class WindowsVisorDeUnTexto
                 'Si no hay valor almacenado en el fichero ini todos los valores leidos son cero
                 '--- Para evitarlo incluimos la condicion de no leer en ini la posicion de la ventana si 
                 '--- forzamos a que el window aparezca siempre en el centro de la ventana propietaria
-                If (objDatosDeConfiguracionAplicacion.GetDouble(psCurrentMethodDeclaringTypeName, CADENA_WIN_LEFT, 0) > 0 AndAlso WindowStartupLocation <> Windows.WindowStartupLocation.CenterOwner) Then
+                If (objDatosDeConfiguracionAplicacion.GetDouble(psCurrentMethodDeclaringTypeName, CADENA_WIN_LEFT, 0) > 0 AndAlso WindowStartupLocation <> System.Windows.WindowStartupLocation.CenterOwner) Then
                     ' Position is applied only when a stored Left above 0 exists and the window is
                     ' not centred on its owner. With no stored value the read returns 0, so the
                     ' default position stays. Top is never applied without Left.

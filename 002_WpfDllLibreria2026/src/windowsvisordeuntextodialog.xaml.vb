@@ -73,7 +73,7 @@ Partial Public Class WindowsVisorDeUnTextoDialog
                 'Si no hay valor almacenado en el fichero ini todos los valores leidos son cero
                 '--- Para evitarlo incluimos la condicion de no leer en ini la posicion de la ventana si 
                 '--- forzamos a que el window aparezca siempre en el centro de la ventana propietaria
-                If (objDatosDeConfiguracionAplicacion.GetDouble(psCurrentMethodDeclaringTypeName, CADENA_WIN_LEFT, 0) > 0 AndAlso WindowStartupLocation <> Windows.WindowStartupLocation.CenterOwner) Then
+                If (objDatosDeConfiguracionAplicacion.GetDouble(psCurrentMethodDeclaringTypeName, CADENA_WIN_LEFT, 0) > 0 AndAlso WindowStartupLocation <> System.Windows.WindowStartupLocation.CenterOwner) Then
                     ' Position is applied only for a stored Left above 0 and when the window is
                     ' not centred on its owner. A missing value reads as 0 and leaves the default
                     ' position. Top is never applied without Left.

@@ -19,7 +19,7 @@ Public Class FileCopyToBackFileTest2025
         System.IO.File.WriteAllText(loFichero, "This is a test file.")
         Dim foFileCopyToBackFile As New Util.IO.Varios.FileCopyToBackFile2025(New System.IO.FileInfo(loFichero))
         foFileCopyToBackFile.Execute()
-        Dim loNombreDeFicheroBackFI As IO.FileInfo = foFileCopyToBackFile.NombreDeFicheroBackFI
+        Dim loNombreDeFicheroBackFI As System.IO.FileInfo = foFileCopyToBackFile.NombreDeFicheroBackFI
         If loNombreDeFicheroBackFI.Exists Then
             Console.WriteLine("File copied successfully.")
         Else

@@ -48,7 +48,7 @@ Partial Public Class WindowMenuHerramientasOpciones
         Try
             Dim loMiFicheroIniSinExtensionString = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
             Dim loMiSeccionDeFicheroIniString = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
-            Using loMiIF As New Util.Ini.IniFile(loMiFicheroIniSinExtensionString)
+            Using loMiIF As New Util.Ini.IniFileXml(loMiFicheroIniSinExtensionString)
                 ''Aquí hay que poner todas las variables que se quieran mostrar
                 If loMiIF.GetDouble(loMiSeccionDeFicheroIniString, "Left", 0) > 0.0 Then
                     ' With CenterScreen the stored Left and Top are skipped so centring still
@@ -86,9 +86,9 @@ Partial Public Class WindowMenuHerramientasOpciones
         Try
             Dim loMiFicheroIniSinExtensionString = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
             Dim loMiSeccionDeFicheroIniString = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
-            Using loMiIF As New Util.Ini.IniFile(loMiFicheroIniSinExtensionString)
+            Using loMiIF As New Util.Ini.IniFileXml(loMiFicheroIniSinExtensionString)
                 ''Aquí hay que poner todas las variables que se quieran guardar
-                If Me.WindowState = Windows.WindowState.Normal Then
+                If Me.WindowState = System.Windows.WindowState.Normal Then
                     loMiIF.WriteValue(loMiSeccionDeFicheroIniString, "Left", Me.Left)
                     loMiIF.WriteValue(loMiSeccionDeFicheroIniString, "Top", Me.Top)
                     loMiIF.WriteValue(loMiSeccionDeFicheroIniString, "Width", Me.Width)
@@ -103,7 +103,7 @@ Partial Public Class WindowMenuHerramientasOpciones
                     loMiIF.WriteValue(loMiSeccionDeFicheroIniString, "Height", Me.RestoreBounds.Height)
                 End If
                 loMiIF.WriteValue(loMiSeccionDeFicheroIniString, "Topmost", Me.Topmost)
-                loMiIF.WriteValue(loMiSeccionDeFicheroIniString, "WindowState", Me.WindowState.ToString)
+                loMiIF.WriteValue(loMiSeccionDeFicheroIniString, "WindowState", CInt(Me.WindowState))
                 ' Flush commits the pending values before the Using block disposes the IniFile.
                 loMiIF.Flush()
             End Using

@@ -217,7 +217,7 @@ Public Class CifraTextoCQS
 #End Region
 
 #Region "2.3 Generales del Objeto"
-    Public Event CanExecuteChanged As EventHandler Implements ICommandSencilla.CanExecuteChanged
+    Public Event CanExecuteChanged As EventHandler
 
     Private campoCanExecuteAnterior As Boolean
 
@@ -278,10 +278,10 @@ Public Class CifraTextoCQS
     ''' </summary>
     Public Sub Cifra()
         'Doy por hecho que la clave si tiene un valor, es un dato INTOCABLE, (está validado y cargado dentro de la instancia del objeto [Clave] en la propiedad [Clave])
-        If Me.EntradaClave Is Nothing OrElse Me.EntradaClave.a = 0 Then
+        If Me.EntradaClave Is Nothing OrElse Me.EntradaClave.Clave = 0 Then
             ' This is reached when Cifra is called directly, without Execute. Failures are
             ' written into SalidaTextoCifrado as text rather than thrown, and a zero in
-            ' EntradaClave.a is treated like a missing key.
+            ' EntradaClave.Clave is treated like a missing key.
             Me._SalidaTextoCifrado = " - ERROR - Regla de negocio - La [Clave] No puede tener un valor NULL, Empty o WhiteSpace"
             Return
         End If

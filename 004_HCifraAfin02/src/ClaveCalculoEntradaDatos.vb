@@ -76,6 +76,7 @@ Public Class ClaveCalculoEntradaDatos
     Dim lngSumaTodosLosDigitos As Integer = 0
     ' The key depends only on the sum of character codes, so reordered passphrases give the same
     ' key. For example "AB" and "BA" both sum 65 + 66 = 131.
+    System.Text.Encoding.RegisterProvider(System.Text.CodePagesEncodingProvider.Instance)
     For I As Integer = 0 To paramClaveString.Length - 1
       Dim chrCaracterActual As Char = paramClaveString.Chars(I)
       Dim lngValorNumericoCarácter As Integer = Strings.Asc(chrCaracterActual)

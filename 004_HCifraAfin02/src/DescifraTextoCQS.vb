@@ -213,7 +213,7 @@ Public Class DescifraTextoCQS
 #End Region
 
 #Region "2.3 Generales del Objeto"
-    Public Event CanExecuteChanged As EventHandler Implements ICommandSencilla.CanExecuteChanged
+    Public Event CanExecuteChanged As EventHandler
 
     Private campoCanExecuteAnterior As Boolean
 
@@ -276,10 +276,10 @@ Public Class DescifraTextoCQS
     ''' </summary>
     Public Sub Descifra()
         'Doy por hecho que la clave si tiene un valor, es un dato INTOCABLE, (está validado y cargado dentro de la instancia del objeto [Clave] en la propiedad [Clave])
-        If Me.EntradaClave Is Nothing OrElse Me.EntradaClave.a = 0 Then
+        If Me.EntradaClave Is Nothing OrElse Me.EntradaClave.Clave = 0 Then
             ' This is reached when Descifra is called directly, without Execute. Failures are
             ' written into SalidaTextoClaro as text rather than thrown, and a zero in
-            ' EntradaClave.a is treated like a missing key.
+            ' EntradaClave.Clave is treated like a missing key.
             Me._SalidaTextoClaro = " - ERROR - Regla de negocio - La [Clave] No puede tener un valor NULL, Empty o WhiteSpace"
             Return
         End If

@@ -117,7 +117,7 @@ Public Class DiccionarioCifradoSingleton
         ' Entry i of the encrypted list holds the original character at (i * clave +
         ' desplazamiento) Mod Count. For example, with clave 3 and desplazamiento 5, entry 2
         ' holds original index 11. Cifra and Descifra rely on both lists being index-aligned.
-        ' Add appends, so that alignment holds only while this list starts empty.
+        Me.DiccionarioCifrado.Clear()
         Dim diccionarioOriginal As DiccionarioOriginalSingleton = Nothing
         Dim clave As Integer, desplazamiento As Integer, modulo As Integer
         Try

@@ -1,3 +1,4 @@
+Namespace Util.Menus
 ''' <summary>
 ''' Un atributo a medida que contiene la FECHA de compilación del proyecto.
 ''' Se agrega como propiedad del Assembly, 21 Julio 2009
@@ -30,3 +31,4 @@ Public Class FechaCompilacionAttribute
     End Sub
 
 End Class
+End Namespace

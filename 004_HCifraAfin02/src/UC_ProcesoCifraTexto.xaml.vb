@@ -56,9 +56,9 @@ Public Class UC_ProcesoCifraTexto
 
     Private Sub BotonCifraCmd_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs)
 
-        ' An empty key blocks encryption, but a key of only spaces does not. The text must contain
-        ' at least one non-whitespace character.
-        If ControlClaveCifrado.ZPassword.Length = 0 OrElse
+        ' Key and text must each contain at least one non-whitespace character, the rule the
+        ' constructors enforce.
+        If String.IsNullOrWhiteSpace(ControlClaveCifrado.ZPassword) OrElse
                String.IsNullOrWhiteSpace(TextBoxClaro.ZText) Then
             e.CanExecute = False
         Else

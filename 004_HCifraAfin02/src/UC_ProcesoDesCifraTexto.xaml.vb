@@ -53,9 +53,9 @@ Public Class UC_ProcesoDesCifraTexto
 
 
     Private Sub BotondesCifraCmd_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs)
-        ' This check uses Length only, so whitespace-only cipher text enables decryption, unlike
-        ' the blank-text rule on the encrypt tab.
-        If (ControlClaveCifrado.ZPassword.Length = 0) OrElse (TextBoxCifrado.Text.Length = 0) Then
+        ' Key and cipher text must each contain at least one non-whitespace character, the rule
+        ' the constructors enforce.
+        If String.IsNullOrWhiteSpace(ControlClaveCifrado.ZPassword) OrElse String.IsNullOrWhiteSpace(TextBoxCifrado.Text) Then
             e.CanExecute = False
         Else
             e.CanExecute = True

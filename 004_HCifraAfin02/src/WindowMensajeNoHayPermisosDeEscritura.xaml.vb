@@ -3,11 +3,11 @@ Option Strict On
 
 Public Class WindowMensajeNoHayPermisosDeEscritura
 
-    Private Sub ButtonTerminar_Click(sender As Object, e As Windows.RoutedEventArgs)
+    Private Sub ButtonTerminar_Click(sender As Object, e As System.Windows.RoutedEventArgs)
         Me.Close()
     End Sub
 
-    Private Sub HiperlinkMyGueb_Click(sender As Object, e As Windows.RoutedEventArgs)
+    Private Sub HiperlinkMyGueb_Click(sender As Object, e As System.Windows.RoutedEventArgs)
         ExecuteHypeLink(sender)
     End Sub
 
@@ -15,9 +15,9 @@ Public Class WindowMensajeNoHayPermisosDeEscritura
         ' Any exception is swallowed, including an InvalidCastException when sender is not a
         ' Hyperlink. The help window stays open either way.
         Try
-            Dim hp As Windows.Documents.Hyperlink
+            Dim hp As System.Windows.Documents.Hyperlink
 
-            hp = CType(sender, Windows.Documents.Hyperlink)
+            hp = CType(sender, System.Windows.Documents.Hyperlink)
             If hp IsNot Nothing Then
                 Dim myUriNavigateUri As New Uri(hp.NavigateUri.AbsoluteUri)
                 Dim miURI As Uri = myUriNavigateUri

@@ -270,7 +270,7 @@ Public Class WindowMuestraFotoJalvavel
             carga.Execute()
 
             If System.IO.File.Exists(carga.ValorSalidaNombreCompletoFicheroString) Then
-                Me.ImageYoElProgramadorAmpliado.Source = DirectCast(FileInfoToBitmapImageConverter.ConvertFileInfoToBitmapImage(carga.ValorSalidaNombreCompletoFicheroString), ImageSource)
+                Me.ImageYoElProgramadorAmpliado.Source = New System.Windows.Media.Imaging.BitmapImage(New Uri(carga.ValorSalidaNombreCompletoFicheroString))
             Else
                 'El software NUNCA deberia llegar a esta situación, 
                 '¡Si las cosas están bien programadas!

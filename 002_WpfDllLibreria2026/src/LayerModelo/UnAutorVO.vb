@@ -557,21 +557,21 @@ Public Class UnAutorVO
                     s_MetaDatas.Append("<!--  '  --> " & vbNewLine)
                     s_MetaDatas.Append("<!-- Autor, El autor del documento  --> " & vbNewLine)
                 End If
-                s_MetaDatas.Append(String.Format("< meta name={0}author{0} content={0}{1}{0} />",
+                s_MetaDatas.Append(String.Format("<meta name={0}author{0} content={0}{1}{0} />",
                                          eComillas, s_Autor.ToString))
             Case EnumTipoAutor.Publicador
                 If MostrarComentarios Then
                     s_MetaDatas.Append("<!--  '  --> " & vbNewLine)
                     s_MetaDatas.Append("<!-- Publicador (editor), quien lo pone en la red  --> " & vbNewLine)
                 End If
-                s_MetaDatas.Append(String.Format("< meta name={0}Publisher{0} content={0}{1}{0} />",
+                s_MetaDatas.Append(String.Format("<meta name={0}Publisher{0} content={0}{1}{0} />",
                                                eComillas, s_Autor.ToString))
             Case EnumTipoAutor.Colaborador
                 If MostrarComentarios Then
                     s_MetaDatas.Append("<!--  '  --> " & vbNewLine)
                     s_MetaDatas.Append("<!-- Contribuidor (Contributor), alguien que contribuye a escribir el documento --> " & vbNewLine)
                 End If
-                s_MetaDatas.Append(String.Format("< meta name={0}Contributor{0} content={0}{1}{0} />",
+                s_MetaDatas.Append(String.Format("<meta name={0}Contributor{0} content={0}{1}{0} />",
                                                eComillas, s_Autor.ToString))
             ' Reached only if EnumTipoAutor gains a member not handled above; throws with a report
             ' naming the module, class, method and received value.
@@ -675,21 +675,21 @@ EndExit:
                     s_MetaDatas.Append("<!--  '  --> " & vbNewLine)
                     s_MetaDatas.Append("<!-- Autor, El autor del documento  --> " & vbNewLine)
                 End If
-                s_MetaDatas.Append(String.Format("< meta name={0}DC.creator{0} content={0}{1}{0} />",
+                s_MetaDatas.Append(String.Format("<meta name={0}DC.creator{0} content={0}{1}{0} />",
                                                eComillas, s_Autor.ToString))
             Case EnumTipoAutor.Publicador
                 If MostrarComentarios Then
                     s_MetaDatas.Append("<!--  '  --> " & vbNewLine)
                     s_MetaDatas.Append("<!-- Publicador (editor), quien lo pone en la red  --> " & vbNewLine)
                 End If
-                s_MetaDatas.Append(String.Format("< meta name={0}DC.publisher{0} content={0}{1}{0} />",
+                s_MetaDatas.Append(String.Format("<meta name={0}DC.publisher{0} content={0}{1}{0} />",
                                                eComillas, s_Autor.ToString))
             Case EnumTipoAutor.Colaborador
                 If MostrarComentarios Then
                     s_MetaDatas.Append("<!--  '  --> " & vbNewLine)
                     s_MetaDatas.Append("<!-- Contribuidor, alguien que contribuye en el documento --> " & vbNewLine)
                 End If
-                s_MetaDatas.Append(String.Format("< meta name={0}DC.contributor{0} content={0}{1}{0} />",
+                s_MetaDatas.Append(String.Format("<meta name={0}DC.contributor{0} content={0}{1}{0} />",
                                                eComillas, s_Autor.ToString))
             Case EnumTipoAutor.None
                 'Nada de nada, no se hace nada.

@@ -62,7 +62,7 @@ Namespace LayerAccesoDatos
         If soundPlayerFichero.Exists Then
           ' Execute returns before playback ends. Exceptions raised inside the task do not reach
           ' this method's Catch.
-          Task.Run(
+          System.Threading.Tasks.Task.Run(
             Sub()
               Using soundPlayer As UtilMediaPlayer = New UtilMediaPlayer(soundPlayerFichero)
                 soundPlayer.NombreCompletoFicheroFI = soundPlayerFichero

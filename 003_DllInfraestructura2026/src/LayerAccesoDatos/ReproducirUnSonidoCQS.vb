@@ -225,7 +225,7 @@ Namespace LayerAccesoDatos
           Dim soundPlayer As UtilMediaPlayer = UtilMediaPlayer.CreateNew
           Dim ficheroParaTocar As FileInfo = soundPlayerFichero
           ' Exceptions raised inside the task do not reach the Catch of this method.
-          Task.Run(
+          System.Threading.Tasks.Task.Run(
         Sub()
 
           soundPlayer = UtilMediaPlayer.CreateNew

@@ -15,5 +15,10 @@ Public Enum EConvertir
   SoloCaracteres = 16
   SoloVocalesAcentuadas = 32
   Todo = 64
+  Ninguno = None
+  Ampersand = SoloAmpersand
+  MenorQueMayorQue = SoloAngulitos
+  ComillasDobles = SoloComilasDobles
+  ComillasSencillas = SoloComilasSencillas
 End Enum
 End Namespace

@@ -31,12 +31,10 @@ Namespace Util.Converter
             'Conversion simple en la que se borran caracteres especiales
             Dim caracterRetornoCarro As Char = CChar(Char.ConvertFromUtf32(&HD))
             Dim caracterSaltoLinea As Char = CChar(Char.ConvertFromUtf32(&HA))
-            Dim caracterVacio As Char = CChar(Char.ConvertFromUtf32(&H0))
             Dim textoSaneadoCaracteSinEspeciales As String = paramTextoNormal
-            ' Replace(Char, Char) keeps the length, so each carriage return and line feed becomes
-            ' a U+0000 character: "A", CR, LF, "B" gives A, two U+0000 characters and B.
-            textoSaneadoCaracteSinEspeciales = textoSaneadoCaracteSinEspeciales.Replace(caracterRetornoCarro, caracterVacio)
-            textoSaneadoCaracteSinEspeciales = textoSaneadoCaracteSinEspeciales.Replace(caracterSaltoLinea, caracterVacio)
+            ' Each carriage return and line feed is deleted: "A", CR, LF, "B" gives "AB".
+            textoSaneadoCaracteSinEspeciales = textoSaneadoCaracteSinEspeciales.Replace(caracterRetornoCarro.ToString, String.Empty)
+            textoSaneadoCaracteSinEspeciales = textoSaneadoCaracteSinEspeciales.Replace(caracterSaltoLinea.ToString, String.Empty)
 
             'Quito el Marcador (#) que me ha puesto el usuario en el texto entrante.
             Dim caraterQueSeVaAQuitar As String = "#"
@@ -94,10 +92,6 @@ Namespace Util.Converter
             ArgumentException.ThrowIfNullOrWhiteSpace(paramTextoUnicode, NameOf(paramTextoUnicode))
 
             Dim unicodeString As String = paramTextoUnicode
-            ' Text that begins with '#' is returned exactly as given, with no group decoded.
-            If unicodeString.StartsWith("#"c) Then
-                Return (unicodeString)
-            End If
 
             Dim i As Integer
             Dim arrUnicode As String()

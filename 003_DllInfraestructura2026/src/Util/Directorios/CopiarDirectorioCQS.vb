@@ -35,18 +35,18 @@ Public Class CopiarDirectorioCQS
         ''' </summary>
         CopiaRecursiva
     End Enum
-    Private campoValorEntradaDirectorioOriginal As IO.DirectoryInfo
-    Private campoValorEntradaDirectorioCopia As IO.DirectoryInfo
+    Private campoValorEntradaDirectorioOriginal As System.IO.DirectoryInfo
+    Private campoValorEntradaDirectorioCopia As System.IO.DirectoryInfo
     Private Const ESCRIBO_EL_INFORME_LOG As Boolean = True
 
-    Public Property ValorEntradaDirectorioOriginalDI As IO.DirectoryInfo
+    Public Property ValorEntradaDirectorioOriginalDI As System.IO.DirectoryInfo
         Get
             If campoValorEntradaDirectorioOriginal Is Nothing Then Return Nothing
 
             Return campoValorEntradaDirectorioOriginal
         End Get
 
-        Set(paramValue As IO.DirectoryInfo)
+        Set(paramValue As System.IO.DirectoryInfo)
             Dim SeCambioValorEntradaDirectorioCopia As Boolean = False
 
             If campoValorEntradaDirectorioOriginal Is Nothing AndAlso paramValue Is Nothing Then
@@ -57,7 +57,7 @@ Public Class CopiarDirectorioCQS
             If campoValorEntradaDirectorioOriginal Is Nothing AndAlso Not paramValue Is Nothing Then
                 ' A new DirectoryInfo is built from FullName, so the stored object is not the
                 ' caller's instance.
-                campoValorEntradaDirectorioOriginal = New IO.DirectoryInfo(paramValue.FullName)
+                campoValorEntradaDirectorioOriginal = New System.IO.DirectoryInfo(paramValue.FullName)
                 SeCambioValorEntradaDirectorioCopia = True
             End If
 
@@ -74,7 +74,7 @@ Public Class CopiarDirectorioCQS
                 ' in case keeps the stored instance.
                 If Not String.Equals(campoValorEntradaDirectorioOriginal.FullName, paramValue.FullName, StringComparison.CurrentCultureIgnoreCase) Then
                     'Son objetos distintos actualizo
-                    campoValorEntradaDirectorioOriginal = New IO.DirectoryInfo(paramValue.FullName)
+                    campoValorEntradaDirectorioOriginal = New System.IO.DirectoryInfo(paramValue.FullName)
                     SeCambioValorEntradaDirectorioCopia = True
                 End If
             End If
@@ -82,13 +82,13 @@ Public Class CopiarDirectorioCQS
             End If
         End Set
     End Property
-    Public Property ValorEntradaDirectorioDestinoDI As IO.DirectoryInfo
+    Public Property ValorEntradaDirectorioDestinoDI As System.IO.DirectoryInfo
         Get
             If campoValorEntradaDirectorioCopia Is Nothing Then Return Nothing
 
             Return campoValorEntradaDirectorioCopia
         End Get
-        Set(paramValue As IO.DirectoryInfo)
+        Set(paramValue As System.IO.DirectoryInfo)
             Dim SeCambioValorEntradaDirectorioDestino As Boolean = False
 
             If campoValorEntradaDirectorioCopia Is Nothing AndAlso paramValue Is Nothing Then
@@ -99,7 +99,7 @@ Public Class CopiarDirectorioCQS
             If campoValorEntradaDirectorioCopia Is Nothing AndAlso Not paramValue Is Nothing Then
                 ' As with the origin, a copy built from FullName is stored instead of the caller's
                 ' object.
-                campoValorEntradaDirectorioCopia = New IO.DirectoryInfo(paramValue.FullName)
+                campoValorEntradaDirectorioCopia = New System.IO.DirectoryInfo(paramValue.FullName)
                 SeCambioValorEntradaDirectorioDestino = True
             End If
 
@@ -115,7 +115,7 @@ Public Class CopiarDirectorioCQS
                 ' culture, keeps the stored instance.
                 If Not String.Equals(campoValorEntradaDirectorioCopia.FullName, paramValue.FullName, StringComparison.CurrentCultureIgnoreCase) Then
                     'Son objetos distintos actualizo
-                    campoValorEntradaDirectorioCopia = New IO.DirectoryInfo(paramValue.FullName)
+                    campoValorEntradaDirectorioCopia = New System.IO.DirectoryInfo(paramValue.FullName)
                     SeCambioValorEntradaDirectorioDestino = True
                 End If
             End If
@@ -136,7 +136,7 @@ Public Class CopiarDirectorioCQS
     ''' <summary>
     ''' Set on each run and compared with every source file, so the run's own log is never copied.
     ''' </summary>
-    Protected NOMBRE_FICHERO_LOG_FI As IO.FileInfo
+    Protected NOMBRE_FICHERO_LOG_FI As System.IO.FileInfo
     Private Contadores As DiccionarioContadores
     Private textoMensajeLogNumeroFicherosCopiados As String = String.Empty
     Private textoMensajeParaErrorContent As String = String.Empty
@@ -165,8 +165,8 @@ Public Class CopiarDirectorioCQS
     End Function
 
     Public Shared Function Create(
-            ByVal paramDirectorioOriginalDI As IO.DirectoryInfo,
-            ByVal paramDirectorioDestinoDI As IO.DirectoryInfo,
+            ByVal paramDirectorioOriginalDI As System.IO.DirectoryInfo,
+            ByVal paramDirectorioDestinoDI As System.IO.DirectoryInfo,
             ByVal paramFormaDeHacerlaCopiaE As FormaDeHacerlaCopiaE) As CopiarDirectorioCQS
         ' Unlike the public constructor, nulls pass through here unchecked.
         Dim ElObjeto As New CopiarDirectorioCQS() With {
@@ -178,8 +178,8 @@ Public Class CopiarDirectorioCQS
     End Function
 
     Public Sub New(
-             ByVal paramDirectorioOriginalDI As IO.DirectoryInfo,
-            ByVal paramDirectorioDestinoDI As IO.DirectoryInfo,
+             ByVal paramDirectorioOriginalDI As System.IO.DirectoryInfo,
+            ByVal paramDirectorioDestinoDI As System.IO.DirectoryInfo,
             ByVal paramFormaDeHacerlaCopiaE As FormaDeHacerlaCopiaE)
         ' The protected constructor runs first, so the defaults and the "not yet run" result are
         ' set before the arguments are assigned.
@@ -231,8 +231,8 @@ Public Class CopiarDirectorioCQS
     ''' <param name="paramDirectorioDestinoDI">directorio de copia</param>
     ''' <param name="paramFormaDeHacerlaCopiaE">Forma de hacer la copia</param>
     ''' <remarks></remarks>
-    Private Sub AuxCopyDirectory(ByVal paramDirectorioOriginalDI As IO.DirectoryInfo,
-                                 ByVal paramDirectorioDestinoDI As IO.DirectoryInfo,
+    Private Sub AuxCopyDirectory(ByVal paramDirectorioOriginalDI As System.IO.DirectoryInfo,
+                                 ByVal paramDirectorioDestinoDI As System.IO.DirectoryInfo,
                                  ByVal paramFormaDeHacerlaCopiaE As FormaDeHacerlaCopiaE)
 
         'Se lleva una relación de los ficheros copiados
@@ -242,10 +242,10 @@ Public Class CopiarDirectorioCQS
 
             'Obtengo una referenia a los sub directorios
             'Para el caso en el que se trate de un proceso recursivo
-            Dim losSubdirectoriosDI() As IO.DirectoryInfo = paramDirectorioOriginalDI.GetDirectories()
+            Dim losSubdirectoriosDI() As System.IO.DirectoryInfo = paramDirectorioOriginalDI.GetDirectories()
 
             'Creo el directorio destino
-            IO.Directory.CreateDirectory(paramDirectorioDestinoDI.FullName)
+            System.IO.Directory.CreateDirectory(paramDirectorioDestinoDI.FullName)
 
             ' The subfolder list was read before the destination was created, so a destination
             ' nested inside the source is not in that list and this level does not copy it into
@@ -315,7 +315,7 @@ Public Class CopiarDirectorioCQS
             campoPorcentajeTareaRealizada = 0
 
             'Copy all the files of the current directory.
-            For Each flNext As IO.FileInfo In paramDirectorioOriginalDI.GetFiles()
+            For Each flNext As System.IO.FileInfo In paramDirectorioOriginalDI.GetFiles()
                 'Si el fichero es el propio fichero LOG del proceso
                 'no se copia
                 If UtilExtension.Equals(flNext, Me.NOMBRE_FICHERO_LOG_FI) Then
@@ -339,7 +339,7 @@ Public Class CopiarDirectorioCQS
                 Else
                     ' Only the file name is kept, so files land directly in this level's
                     ' destination folder.
-                    Dim destinoFile As String = IO.Path.Combine(paramDirectorioDestinoDI.FullName, flNext.Name)
+                    Dim destinoFile As String = System.IO.Path.Combine(paramDirectorioDestinoDI.FullName, flNext.Name)
                     'Copio el fichero
                     Try
                         ' Counted as treated before the copy, so every file not skipped adds one
@@ -437,11 +437,11 @@ Public Class CopiarDirectorioCQS
                 ' Si la copia es recursiva, debo
                 ' Añadir aquí la llamada recursiva a 
                 'todos los subdirectorios
-                For Each diSourceSubDir As IO.DirectoryInfo In losSubdirectoriosDI
+                For Each diSourceSubDir As System.IO.DirectoryInfo In losSubdirectoriosDI
                     ' Each subfolder goes under the current destination with the same name; a
                     ' subfolder "a" goes to Path.Combine(destination, "a").
-                    Dim nextTargetSubDir As String = IO.Path.Combine(paramDirectorioDestinoDI.FullName, diSourceSubDir.Name)
-                    Dim nextTargetSubDirDI As New IO.DirectoryInfo(nextTargetSubDir)
+                    Dim nextTargetSubDir As String = System.IO.Path.Combine(paramDirectorioDestinoDI.FullName, diSourceSubDir.Name)
+                    Dim nextTargetSubDirDI As New System.IO.DirectoryInfo(nextTargetSubDir)
                     AuxCopyDirectory(diSourceSubDir, nextTargetSubDirDI, FormaDeHacerlaCopiaE.CopiaRecursiva)
 
                 Next
@@ -530,7 +530,7 @@ Public Class CopiarDirectorioCQS
         Dim strBuilder As String = String.Empty
 
         'Meto en el string Builder todo el texto del error
-        Using sw As New IO.StringWriter(CultureInfo.CurrentCulture)
+        Using sw As New System.IO.StringWriter(CultureInfo.CurrentCulture)
             sw.WriteLine("----")
             sw.WriteLine("{0,-16} [{1}]", "Fecha local ", Date.Now.ToString("F", CultureInfo.CurrentCulture))
             sw.WriteLine("ERROR {0} > {1} > {2}", System.Reflection.MethodInfo.GetCurrentMethod.Module.Name, System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name)
@@ -690,7 +690,7 @@ Public Class CopiarDirectorioCQS
             Dim directorioDelLog As String = Me.ValorEntradaDirectorioOriginalDI.FullName
             Dim nombreDelLog As String = "Informe_CopiaDeDirectorios"
             Dim extensionDelLog As String = "LandavelLog"
-            Me.NOMBRE_FICHERO_LOG_FI = New IO.FileInfo($"{directorioDelLog}{nombreDelLog}.{extensionDelLog}")
+            Me.NOMBRE_FICHERO_LOG_FI = New System.IO.FileInfo($"{directorioDelLog}{nombreDelLog}.{extensionDelLog}")
             ' With logging off, a null logger is used, so every CampoLog call below works without
             ' a check.
             If Me.SeEscribeElLog Then

@@ -29,21 +29,21 @@ Namespace Util.Directorios
         ''' DirectoryInfo built from value.FullName, so Get returns the wrapper's copy, not the
         ''' object that was set.
         ''' </summary>
-        Property ValorEntradaNombreDirectorioViejoFI As IO.DirectoryInfo
+        Property ValorEntradaNombreDirectorioViejoFI As System.IO.DirectoryInfo
             Get
                 Return objetoContenidoValorEntradaNombreDirectorioViejoFI.ValorEntradaNombreDirectorioDI
             End Get
-            Set(ByVal value As IO.DirectoryInfo)
+            Set(ByVal value As System.IO.DirectoryInfo)
                 objetoContenidoValorEntradaNombreDirectorioViejoFI.ValorEntradaNombreDirectorioDI = value
             End Set
         End Property
 
         Private ReadOnly objetoContenidoValorEntradaNombreDirectorioNuevoFI As NombreDirectorioDirectoryInfo
-        Property ValorEntradaNombreDirectorioNuevoFI As IO.DirectoryInfo
+        Property ValorEntradaNombreDirectorioNuevoFI As System.IO.DirectoryInfo
             Get
                 Return objetoContenidoValorEntradaNombreDirectorioNuevoFI.ValorEntradaNombreDirectorioDI
             End Get
-            Set(ByVal value As IO.DirectoryInfo)
+            Set(ByVal value As System.IO.DirectoryInfo)
                 objetoContenidoValorEntradaNombreDirectorioNuevoFI.ValorEntradaNombreDirectorioDI = value
             End Set
         End Property
@@ -69,8 +69,8 @@ Namespace Util.Directorios
         ''' Unlike the public constructor, this factory and CreateNew do not reject Nothing paths.
         ''' </summary>
         Public Shared Function Create(
-                                     paramValorEntradaNombreDirectorioViejoFI As IO.DirectoryInfo,
-                                     paramValorEntradaNombreDirectorioNuevoFI As IO.DirectoryInfo) As DirectorioRename2024Cqs
+                                     paramValorEntradaNombreDirectorioViejoFI As System.IO.DirectoryInfo,
+                                     paramValorEntradaNombreDirectorioNuevoFI As System.IO.DirectoryInfo) As DirectorioRename2024Cqs
 
             Dim rVal As New DirectorioRename2024Cqs() With {
                 .ValorEntradaNombreDirectorioViejoFI = paramValorEntradaNombreDirectorioViejoFI,
@@ -80,8 +80,8 @@ Namespace Util.Directorios
         End Function
 
         Public Sub New(
-            paramValorEntradaNombreDirectorioViejoFI As IO.DirectoryInfo,
-            paramValorEntradaNombreDirectorioNuevoFI As IO.DirectoryInfo)
+            paramValorEntradaNombreDirectorioViejoFI As System.IO.DirectoryInfo,
+            paramValorEntradaNombreDirectorioNuevoFI As System.IO.DirectoryInfo)
             Me.New()
 
             ' Both paths are required when building through this constructor.

@@ -36,8 +36,8 @@ Namespace Util.Directorios
 
 #End Region
 
-        Private campoNombreDirectorioDI As IO.DirectoryInfo
-        Property ValorEntradaNombreDirectorioDI As IO.DirectoryInfo
+        Private campoNombreDirectorioDI As System.IO.DirectoryInfo
+        Property ValorEntradaNombreDirectorioDI As System.IO.DirectoryInfo
             Get
                 If campoNombreDirectorioDI Is Nothing Then
                     Return Nothing
@@ -45,7 +45,7 @@ Namespace Util.Directorios
                     Return campoNombreDirectorioDI
                 End If
             End Get
-            Set(value As IO.DirectoryInfo)
+            Set(value As System.IO.DirectoryInfo)
                 ' Four cases. Nothing to Nothing raises no event. Nothing to a value stores a copy
                 ' and raises. A value to Nothing clears and raises. A value to another value
                 ' raises only when FullName differs ignoring case, so "C:\Datos" followed by
@@ -59,7 +59,7 @@ Namespace Util.Directorios
                 If campoNombreDirectorioDI Is Nothing AndAlso value IsNot Nothing Then
                     ' Stored as a new instance built from FullName, so the caller's object is
                     ' never held here.
-                    campoNombreDirectorioDI = New IO.DirectoryInfo(value.FullName)
+                    campoNombreDirectorioDI = New System.IO.DirectoryInfo(value.FullName)
 
                     coment = True
                 End If
@@ -74,7 +74,7 @@ Namespace Util.Directorios
                     ' Case-insensitive comparison under the current culture.
                     If String.Equals(campoNombreDirectorioDI.FullName, value.FullName, StringComparison.CurrentCultureIgnoreCase) = False Then
 
-                        campoNombreDirectorioDI = New IO.DirectoryInfo(value.FullName)
+                        campoNombreDirectorioDI = New System.IO.DirectoryInfo(value.FullName)
 
                         coment = True
                     End If
@@ -101,7 +101,7 @@ Namespace Util.Directorios
 
         End Sub
 
-        Public Sub New(paramNombreDirectorioDI As IO.DirectoryInfo)
+        Public Sub New(paramNombreDirectorioDI As System.IO.DirectoryInfo)
             Me.New()
 
             Me.ValorEntradaNombreDirectorioDI = paramNombreDirectorioDI
@@ -114,7 +114,7 @@ Namespace Util.Directorios
             Return rVal
         End Function
 
-        Public Shared Function Create(paramNombreDirectorioDI As IO.DirectoryInfo) As NombreDirectorioDirectoryInfo
+        Public Shared Function Create(paramNombreDirectorioDI As System.IO.DirectoryInfo) As NombreDirectorioDirectoryInfo
 
             Dim rVal As New NombreDirectorioDirectoryInfo() With {
                .ValorEntradaNombreDirectorioDI = paramNombreDirectorioDI

@@ -97,7 +97,7 @@ Namespace Util.Directorios
             If String.IsNullOrWhiteSpace(paramTextoInfo) Then
                 paramTextoInfo = "Directorio Inicial"
             End If
-            Dim t As Task = New Task(Sub()
+            Dim t As System.Threading.Tasks.Task = New System.Threading.Tasks.Task(Sub()
                                          Dim _raiz As String = String.Empty
                                          Dim _remainder As String = String.Empty
                                          Dim _result As Boolean = True
@@ -136,7 +136,7 @@ Namespace Util.Directorios
                                              ' GetPathRoot and the root tests share this Try. Any
                                              ' unexpected exception becomes a [18] entry instead
                                              ' of leaving the task.
-                                             _raiz = IO.Path.GetPathRoot(paramDirectorio.FullName)
+                                             _raiz = System.IO.Path.GetPathRoot(paramDirectorio.FullName)
                                              If _result Then
                                                  If _raiz Is Nothing Then
                                                      _result = False
@@ -218,7 +218,7 @@ Namespace Util.Directorios
                                                                  If _raiz.Chars(1) = ":"c Then
                                                                      ' Either separator is accepted, so both "C:\" and
                                                                      ' "C:/" pass.
-                                                                     If _raiz.EndsWith(IO.Path.DirectorySeparatorChar) OrElse _raiz.EndsWith(IO.Path.AltDirectorySeparatorChar) Then
+                                                                     If _raiz.EndsWith(System.IO.Path.DirectorySeparatorChar) OrElse _raiz.EndsWith(System.IO.Path.AltDirectorySeparatorChar) Then
                                                                          _result = True
                                                                      Else
                                                                          _result = False
@@ -333,7 +333,7 @@ Namespace Util.Directorios
                                          ' tercer chequeo que la Ruta NO es una Archivo, directamente
                                          If _result Then
                                              Try
-                                                 Dim _extension = IO.Path.GetExtension(paramDirectorio.FullName)
+                                                 Dim _extension = System.IO.Path.GetExtension(paramDirectorio.FullName)
                                                  If String.IsNullOrWhiteSpace(_extension) Then
                                                  Else
                                                      _result = False

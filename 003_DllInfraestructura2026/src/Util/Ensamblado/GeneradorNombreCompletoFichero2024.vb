@@ -112,7 +112,7 @@ Public Class GeneradorNombreCompletoFichero2024
 
         ' One text is built here and used three times: as the log entry, as the text shown to the
         ' user, and as the exception message.
-        Using writer As New IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
+        Using writer As New System.IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
 
             writer.WriteLine("----")
 
@@ -170,12 +170,12 @@ Public Class GeneradorNombreCompletoFichero2024
         End Using
 
         Using miLog As New Dll_Infraestructura2026.Util.Log.LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-            miLog.WriteEntryError(informeError:=localMsj, nombreFuente:="D:\NET\Definitivos2026\Wpf_Dll_Infraestructura2026\04_Entity_Layer\04_22_Infraestructura\04_22_48_Ensamblado\GeneradorNombreCompletoFichero2024.vb")
+            miLog.WriteEntryError(localMsj, "D:\NET\Definitivos2026\Wpf_Dll_Infraestructura2026\04_Entity_Layer\04_22_Infraestructura\04_22_48_Ensamblado\GeneradorNombreCompletoFichero2024.vb")
         End Using
 
 
         ' The report is shown through MostarTextoToNotePad before the exception is thrown.
-        Call Dll_Infraestructura2026.Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(Texto:=localMsj)
+        Call Dll_Infraestructura2026.Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(localMsj)
 
         ' This method always throws; it never returns normally. The report is written to the log
         ' and shown before the throw, so it stays visible even if a caller catches the exception.
@@ -289,7 +289,7 @@ Public Class GeneradorNombreCompletoFichero2024
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property GetNombreFicheroFileInfo As IO.FileInfo
+    Public ReadOnly Property GetNombreFicheroFileInfo As System.IO.FileInfo
         Get
 
             ' Returns Nothing before the first successful generation and after Dispose. Every read
@@ -297,7 +297,7 @@ Public Class GeneradorNombreCompletoFichero2024
             If (String.IsNullOrWhiteSpace(Me.GetNombreCompletoFicheroString)) Then
                 Return Nothing
             Else
-                Return New IO.FileInfo(Me.GetNombreCompletoFicheroString)
+                Return New System.IO.FileInfo(Me.GetNombreCompletoFicheroString)
             End If
 
         End Get
@@ -375,7 +375,7 @@ Public Class GeneradorNombreCompletoFichero2024
             If (String.IsNullOrWhiteSpace(localRuta)) Then
 
                 Dim mensaje As String
-                Using writer As New IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
+                Using writer As New System.IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
 
                     'Hay un error al calcular la ruta 
                     writer.WriteLine()
@@ -411,7 +411,7 @@ Public Class GeneradorNombreCompletoFichero2024
                 ' "pololo", so its own extension is dropped and replaced.
                 Dim mensaje As String
 
-                Using writer As New IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
+                Using writer As New System.IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
 
                     'Hay un error al calcular el nombre 
                     writer.WriteLine()
@@ -458,10 +458,10 @@ Public Class GeneradorNombreCompletoFichero2024
 
 
             'Comprobar que la carpeta exista.
-            If (Not IO.Directory.Exists(path:=localRuta)) Then
+            If (Not System.IO.Directory.Exists(path:=localRuta)) Then
 
                 'No existe la carpeta de destino, la creamos
-                Call IO.Directory.CreateDirectory(path:=localRuta)
+                Call System.IO.Directory.CreateDirectory(path:=localRuta)
 
             End If
 
@@ -496,7 +496,7 @@ Public Class GeneradorNombreCompletoFichero2024
             ' The report lists the parameters and every working value. The first value shown as
             ' [NULL] points to the step that failed.
             Dim miDebug As String
-            Using writer As New IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
+            Using writer As New System.IO.StringWriter(formatProvider:=System.Globalization.CultureInfo.CurrentCulture)
 
 
                 'Informamos de datos básicos del error en el LOG del sistema 
@@ -607,20 +607,20 @@ Public Class GeneradorNombreCompletoFichero2024
             '
             'Almacemos el informe de error en el LOG del ensamblado
             '
-            Using miLog As New Dll_Infraestructura2026.Util.Log.LogAplicacion2020(nombreFuente:="ErroresEnInfraestructura")
+            Using miLog As New Dll_Infraestructura2026.Util.Log.LogAplicacion2020("ErroresEnInfraestructura")
                 ' The same report is written twice: once under the source
                 ' "ErroresEnInfraestructura", and once under the module name used by the
                 ' application log.
-                miLog.WriteEntryError(informeError:=miDebug, nombreFuente:="D:\NET\Definitivos2026\Wpf_Dll_Infraestructura2026\04_Entity_Layer\04_22_Infraestructura\04_22_48_Ensamblado\GeneradorNombreCompletoFichero2024.vb")
+                miLog.WriteEntryError(miDebug, "D:\NET\Definitivos2026\Wpf_Dll_Infraestructura2026\04_Entity_Layer\04_22_Infraestructura\04_22_48_Ensamblado\GeneradorNombreCompletoFichero2024.vb")
             End Using
 
             'Almacenamos el informe de error en el LOG del programador
-            Using miLog As New Dll_Infraestructura2026.Util.Log.LogAplicacion2020(nombreFuente:=System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-                miLog.WriteEntryError(informeError:=miDebug, nombreFuente:="D:\NET\Definitivos2026\Wpf_Dll_Infraestructura2026\04_Entity_Layer\04_22_Infraestructura\04_22_48_Ensamblado\GeneradorNombreCompletoFichero2024.vb")
+            Using miLog As New Dll_Infraestructura2026.Util.Log.LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
+                miLog.WriteEntryError(miDebug, "D:\NET\Definitivos2026\Wpf_Dll_Infraestructura2026\04_Entity_Layer\04_22_Infraestructura\04_22_48_Ensamblado\GeneradorNombreCompletoFichero2024.vb")
             End Using
 
             'Mostramos el informe de error
-            Call Dll_Infraestructura2026.Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(Texto:=miDebug)
+            Call Dll_Infraestructura2026.Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(miDebug)
 
 
             ' Every failure inside the Try leaves as an ArgumentException whose message is the
@@ -646,7 +646,7 @@ Public Class GeneradorNombreCompletoFichero2024
         Dim rpta As String
         Try
 
-            Using writer As New IO.StringWriter()
+            Using writer As New System.IO.StringWriter()
 
                 Dim miCaja As GeneradorNombreCompletoFichero2024 = CreateNew()
 

@@ -1437,7 +1437,7 @@ Public Class ExifMetadatosModelo
 
                     End If
 
-                Catch excEs As IO.IOException
+                Catch excEs As System.IO.IOException
 
                     ' I/O failures, including an existing output file, are written only to the
                     ' report text. They are not sent to either log here, but they still make the

@@ -76,15 +76,15 @@ Namespace Util.Exif
                     Dim carpetaOriginal As String = paramFechaTomaExif.RutaEntradaFI.DirectoryName
                     ' Adds the trailing separator only when it is missing, so the file name can be
                     ' appended by plain concatenation.
-                    If carpetaOriginal.EndsWith(IO.Path.DirectorySeparatorChar) = False Then
-                        carpetaOriginal = $"{carpetaOriginal}{IO.Path.DirectorySeparatorChar}"
+                    If carpetaOriginal.EndsWith(System.IO.Path.DirectorySeparatorChar) = False Then
+                        carpetaOriginal = $"{carpetaOriginal}{System.IO.Path.DirectorySeparatorChar}"
                     End If
 
                     'nombre original --> Obtener el nombre sin extensión
-                    Dim nombreArchivoSinExtension As String = IO.Path.GetFileNameWithoutExtension(paramFechaTomaExif.RutaEntradaFI.FullName)
+                    Dim nombreArchivoSinExtension As String = System.IO.Path.GetFileNameWithoutExtension(paramFechaTomaExif.RutaEntradaFI.FullName)
 
                     'Extensión del fichero
-                    Dim extensionFichero = IO.Path.GetExtension(paramFechaTomaExif.RutaEntradaFI.FullName)
+                    Dim extensionFichero = System.IO.Path.GetExtension(paramFechaTomaExif.RutaEntradaFI.FullName)
 
 
                     'Se añade el calificador [modificada]

@@ -247,7 +247,7 @@ Namespace Util.IO
           ' LoadFileAsync is started on a pool thread. Its awaits then capture no WPF dispatcher
           ' context, and blocking on Result from the UI thread waits for the read instead of
           ' waiting on the dispatcher.
-          Dim auxTareaParaEsperarCierre As New Task( _
+          Dim auxTareaParaEsperarCierre As New System.Threading.Tasks.Task( _
             Sub()
               auxTareaLoad = Me.LoadFileAsync( _
                  Me.ValorEntradaNombreFicheroFI, _

@@ -56,9 +56,9 @@ Namespace Util.IO
         ''' The Async forms return a Task with no value; awaiting it surfaces any exception from
         ''' the write.
         ''' </summary>
-        Function ExecuteSaveFileAsync() As Task
-        Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As FileInfo, paramTextoQueSeGrabaEnDisco As String) As Task
-        Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As FileInfo, paramTextoQueSeGrabaEnDisco As String, paramCodificacion As System.Text.Encoding) As Task
+        Function ExecuteSaveFileAsync() As System.Threading.Tasks.Task
+        Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As FileInfo, paramTextoQueSeGrabaEnDisco As String) As System.Threading.Tasks.Task
+        Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As FileInfo, paramTextoQueSeGrabaEnDisco As String, paramCodificacion As System.Text.Encoding) As System.Threading.Tasks.Task
 
         ReadOnly Property IsDisposed As Boolean
 

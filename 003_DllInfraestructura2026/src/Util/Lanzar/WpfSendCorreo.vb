@@ -187,7 +187,7 @@ Namespace Util.Lanzar
         ' rethrown.
         MessageBox.Show(errorTexto, tituloError, MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
 
-        result = New ValidationResult2026(esValido:=False, info:=ex.Message)
+        result = New ValidationResult2026(False, ex.Message)
       End Try
 
       ' Stored on success and failure alike, so it always reflects the last send.

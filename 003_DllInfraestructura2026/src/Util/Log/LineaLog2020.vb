@@ -111,7 +111,7 @@ Namespace Util.Log
         ''' <remarks>La función tiene que ser la que conoce el ancho de los campos para formatearlo</remarks>
         Public Function WriteCabeceras() As String
             Dim Msg As String
-            Using sw As New IO.StringWriter(CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(CultureInfo.CurrentCulture)
                 '/// Me gustaria poder poner estos parametros de alguna forma en la clase master
                 sw.Write("┌")
                 ' Border segments are the width plus 2 for the hour and type columns and plus 1
@@ -174,7 +174,7 @@ Namespace Util.Log
             Select Case ContadorLineas
                 Case Is = 0
                     '/// Estado no deseable
-                    Using swE As New IO.StringWriter
+                    Using swE As New System.IO.StringWriter
                         swE.WriteLine("Función WriteLineaLog(")
                         swE.WriteLine("{0-30] - [{1}] ", "contadorLineas   ", ContadorLineas)
                         swE.WriteLine("{0-30] - [{1}] ", " Me.Hora   ", Me.Hora)
@@ -199,7 +199,7 @@ Namespace Util.Log
                     End Using
                 Case Is = 1
                     '/// Estado  habitual
-                    Using swe As New IO.StringWriter
+                    Using swe As New System.IO.StringWriter
                         '/// Siempre deberá existir la cabecera ya que proviene de grabar un error producido
                         swe.Write(CadenaFormatoHora, Me.Hora)
                         ' Columns are written only when present, so an entry with type None or no
@@ -228,7 +228,7 @@ Namespace Util.Log
                     End Using
                 Case Else
                     '/// [ContadorLineas>1] Caso excepcional
-                    Using swe As New IO.StringWriter
+                    Using swe As New System.IO.StringWriter
                         ' i numbers the pieces from 1; it decides which piece gets the full first
                         ' row and supplies the Linea label.
                         Dim i As Integer = 0

@@ -32,7 +32,7 @@ Namespace Util.Log
         ''' Each constructor creates the pending-lines buffer after the base constructor has run.
         ''' The list is ReadOnly, so it is never replaced, only emptied.
         ''' </summary>
-        Public Sub New(paramNombreFicheroFileInfo As IO.FileInfo)
+        Public Sub New(paramNombreFicheroFileInfo As System.IO.FileInfo)
             '/// No hacemos nada mas que llamar a la clase padre
             MyBase.New(paramNombreFicheroFileInfo)
             Me.campoAlmacenLineasPendientesEscribir = New List(Of LineaLog2020)
@@ -95,19 +95,19 @@ Namespace Util.Log
             End If
             ' A missing directory is created first, because opening the StreamWriter below in a
             ' missing folder fails.
-            If IO.Directory.Exists(MyBase.NombreDeFicheroLogUsadoFI.Directory.FullName) Then
+            If System.IO.Directory.Exists(MyBase.NombreDeFicheroLogUsadoFI.Directory.FullName) Then
                 '/// Ya existe el directorio
                 '/// Hacemos nada    
             Else
                 '/// No existe el directorio, tenemos que crearlo nosotros previamente
-                IO.Directory.CreateDirectory(MyBase.NombreDeFicheroLogUsadoFI.Directory.FullName)
+                System.IO.Directory.CreateDirectory(MyBase.NombreDeFicheroLogUsadoFI.Directory.FullName)
             End If
             '/// Si el fichero [NombreDeFicheroLog] no existe lo creamos con las cabeceras
             Dim ExisteFichero As Boolean = MyBase.NombreDeFicheroLogUsadoFI.Exists
             ' ExisteFichero was read just above because this append-mode StreamWriter creates a
             ' missing file. After that point, the check could no longer tell whether the file is
             ' new.
-            MyBase.campoObjEscritor = New IO.StreamWriter(MyBase.NombreDeFicheroLogUsadoFI.FullName, True)
+            MyBase.campoObjEscritor = New System.IO.StreamWriter(MyBase.NombreDeFicheroLogUsadoFI.FullName, True)
             '/// Ahora hay que comprobar si se han escrito las cabeceras
             If ExisteFichero = False Then
                 ' The flag is Shared, so headers are written once per process: only into the first
@@ -184,7 +184,7 @@ Namespace Util.Log
                         ' size limit and the count of pending lines, and the original exception is
                         ' passed along.
                         Dim AniadidoAlError As String
-                        Using SwInner As New IO.StringWriter
+                        Using SwInner As New System.IO.StringWriter
                             SwInner.WriteLine("Función EscibeTodoElAlmacen(")
                             SwInner.WriteLine("{0,-30} - [{1}] ", "TAMAÑO_MAXIMO_EN_BYTES   ", TAMAÑO_MAXIMO_EN_BYTES)
                             If campoAlmacenLineasPendientesEscribir Is Nothing Then
@@ -207,7 +207,7 @@ Namespace Util.Log
         ''' <summary>
         ''' Obliga a vaciar el buffer de escrituras en disco de log
         ''' </summary>
-        Public Sub Flush()
+        Public Overrides Sub Flush()
             ' Writes every buffered line now and releases the file; it does nothing when the
             ' buffer is empty.
             EscibeTodoElAlmacen()

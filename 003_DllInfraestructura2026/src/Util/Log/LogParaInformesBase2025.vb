@@ -99,6 +99,8 @@ Namespace Util.Log
         ''' A partir de un nombre de ensamblado existente
         ''' </summary>
         Protected MustOverride ReadOnly Property SoloNombreDeFicheroSinRutaSinExtension As String
+        Protected Friend MustOverride ReadOnly Property ClienteQueEjecutaEsteLog As String
+        Protected Friend MustOverride ReadOnly Property TextoEncabezadoDelInfome As String
 #Enable Warning IDE1006 ' Estilos de nombres
 
         ''' <summary>

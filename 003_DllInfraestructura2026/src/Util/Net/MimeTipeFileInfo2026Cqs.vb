@@ -54,11 +54,11 @@ Public Class MimeTipeFileInfo2026CQS
     ''' Para usar el programa usar esta propiedad
     ''' </summary>
     ''' <returns></returns>
-    Public Property ValorEntradaNombreFicheroFI As IO.FileInfo
+    Public Property ValorEntradaNombreFicheroFI As System.IO.FileInfo
         Get
             Return campoValorEntradaNombreFicheroFI
         End Get
-        Set(value As IO.FileInfo)
+        Set(value As System.IO.FileInfo)
             campoValorEntradaNombreFicheroFI = value
             ' Going through the property strips the dot, so foto.CR2 stores CR2. Assigning the
             ' extension directly later replaces it without touching the stored FileInfo.
@@ -90,8 +90,8 @@ Public Class MimeTipeFileInfo2026CQS
         Dim varNombreMetodo = Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
         Dim mensajeError As String = $"Identificación [{varNombreMetodo}]. Proceso [Validate] no ejecutado"
         Me.SetResultadoValidacion = New ValidationResult2026(
-            esValido:=False,
-            contenidoError:=mensajeError)
+            False,
+            mensajeError)
 
         campoValorEntradaExtensionString = String.Empty
         campoValorEntradaNombreFicheroFI = Nothing
@@ -144,7 +144,7 @@ Public Class MimeTipeFileInfo2026CQS
         Return varSalida
     End Function
 
-    Public Sub New(ByVal ValorEntradaNombreFicheroFI As IO.FileInfo)
+    Public Sub New(ByVal ValorEntradaNombreFicheroFI As System.IO.FileInfo)
         Me.New()
         Me.ValorEntradaNombreFicheroFI = ValorEntradaNombreFicheroFI
     End Sub
@@ -239,7 +239,7 @@ Public Class MimeTipeFileInfo2026CQS
             ' Inside CanExecute the declaring type is this class, so the message names it.
             Dim varNombreMetodo = Reflection.MethodBase.GetCurrentMethod
 
-            Using strwr As New IO.StringWriter
+            Using strwr As New System.IO.StringWriter
                 If varNombreMetodo IsNot Nothing Then
                     strwr.WriteLine("Clase: [{0}]", Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name)
                 Else
@@ -254,10 +254,10 @@ Public Class MimeTipeFileInfo2026CQS
             End Using
             ' Every call overwrites the validation result, so it always reflects the latest
             ' CanExecute.
-            Me.SetResultadoValidacion = New ValidationResult2026(esValido:=False, contenidoError:=varString2)
+            Me.SetResultadoValidacion = New ValidationResult2026(False, varString2)
         Else
             varBoolCanExecute = True
-            Me.SetResultadoValidacion = New ValidationResult2026(esValido:=True, contenidoError:="Todo correcto")
+            Me.SetResultadoValidacion = New ValidationResult2026(True, "Todo correcto")
         End If
 
 
@@ -292,7 +292,7 @@ Public Class MimeTipeFileInfo2026CQS
             ' The log is named after the module that contains this method and is disposed right
             ' after the entry is written.
             Using varlog As New LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
-                varlog.WriteEntryError(paramStrMensajeError:=varMensajeError)
+                varlog.WriteEntryError(varMensajeError)
             End Using
         End If
 

@@ -185,7 +185,7 @@ Namespace Util.NomFic
             'paramNuevaExtensionConPunto: mas.log
             '
             Dim nombreYExtensionSinCarpeta As String = System.IO.Path.GetFileName(paramNombreFicheroSinExtension)
-            Dim nombreSinExtensionNiCarpeta As String = IO.Path.GetFileNameWithoutExtension(nombreYExtensionSinCarpeta)
+            Dim nombreSinExtensionNiCarpeta As String = System.IO.Path.GetFileNameWithoutExtension(nombreYExtensionSinCarpeta)
             '
             'SOLO NOMBRE
             Me.EntradaSoloNuevoNombreFichero = paramNombreFicheroSinExtension

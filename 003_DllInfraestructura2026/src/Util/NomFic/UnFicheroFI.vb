@@ -340,6 +340,17 @@ Namespace Util.NomFic
       End Get
     End Property
 
+    ''' <summary>
+    ''' Looks at the disk on every read, so a file created or deleted after the path was set is
+    ''' seen; an empty instance gives False.
+    ''' </summary>
+    <JsonIgnore>
+    Public ReadOnly Property Exists As Boolean
+      Get
+        Return campoNombreFicheroFI IsNot Nothing AndAlso System.IO.File.Exists(campoNombreFicheroFI.FullName)
+      End Get
+    End Property
+
 
 #Region "Validate"
 

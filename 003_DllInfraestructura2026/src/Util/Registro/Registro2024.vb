@@ -99,7 +99,7 @@ Namespace Util.Registro
             ' Builds a multi-line report in memory using the current culture, then sends it to two
             ' logs and throws it.
             Dim Msg As String
-            Using swError As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using swError As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 swError.WriteLine()
                 swError.WriteLine("----")
                 ' The label is left-aligned in 16 characters, followed by the local date and time
@@ -183,7 +183,7 @@ Namespace Util.Registro
             ' Uses the same report layout as the helper above, with a fixed description of the
             ' failed key creation and no exception details.
             Dim Msg As String
-            Using swError As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using swError As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 swError.WriteLine()
                 swError.WriteLine("----")
                 swError.WriteLine("{0,-16} [{1}]", "Fecha local ", DateTime.Now.ToString("F", Globalization.CultureInfo.CurrentCulture))
@@ -220,7 +220,7 @@ Namespace Util.Registro
             ' Uses the same report layout, adding the application name that was used for the
             ' subkey.
             Dim Msg As String
-            Using swError As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using swError As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 swError.WriteLine()
                 swError.WriteLine("----")
                 swError.WriteLine("{0,-16} [{1}]", "Fecha local ", DateTime.Now.ToString("F", Globalization.CultureInfo.CurrentCulture))

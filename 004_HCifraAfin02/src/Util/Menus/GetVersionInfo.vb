@@ -84,7 +84,7 @@ Public Class GetVersionInfo
 
 
         miAssemblyGetEntryAssembly = Reflection.Assembly.GetEntryAssembly
-        finfo = New IO.FileInfo(miAssemblyGetEntryAssembly.FullName)
+        finfo = New IO.FileInfo(miAssemblyGetEntryAssembly.Location)
         _NombreEnsamblado = IO.Path.GetFileNameWithoutExtension(finfo.Name)
 
         ' The version comes from the executing assembly, which holds this class. The name and the

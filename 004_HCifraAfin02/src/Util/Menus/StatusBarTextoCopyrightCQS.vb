@@ -64,7 +64,7 @@ Public Class StatusBarTextoCopyrightCQS
         Return txtCopyright
     End Function
 
-    Public Event CanExecuteChanged As EventHandler Implements ICommandSencilla.CanExecuteChanged
+    Public Event CanExecuteChanged As EventHandler
 
     ''' <summary>
     ''' Always returns True, and CanExecuteChanged is never raised here.

@@ -142,7 +142,7 @@ Namespace Util.Ficheros.Busquedas
 
             ' Clears any failure left by an earlier run, so only this run's problems are reported.
             ' The collection and the counters are not cleared here, however.
-            DirectCast(Me, ImplementacionValidationResult).SetResultadoValidacion = ValidationResult2026.ValidResult
+            Me.SetResultadoValidacion = ValidationResult2026.ValidResult
             Me.TaskStatus = Threading.Tasks.TaskStatus.WaitingForActivation
             Me.IsBusy = True
 
@@ -151,7 +151,7 @@ Namespace Util.Ficheros.Busquedas
                 If Me.TokenCancelacion <> Nothing Then
                     If Me.TokenCancelacion.IsCancellationRequested Then
                         Me.TaskStatus = Threading.Tasks.TaskStatus.Canceled
-                        DirectCast(Me, ImplementacionValidationResult).SetResultadoValidacion = New ValidationResult2026(False, "Tarea cancelada por el usuario")
+                        Me.SetResultadoValidacion = New ValidationResult2026(False, "Tarea cancelada por el usuario")
                         ' This exit happens before the log is created, which is why the Finally
                         ' block checks the log for Nothing before closing it.
                         Exit Sub
@@ -224,7 +224,7 @@ Namespace Util.Ficheros.Busquedas
                     ' The same text is written to the log and to the validation result, so the log
                     ' and the result show the same message.
                     Me.log.WriteEntryError(informeError)
-                    DirectCast(Me, ImplementacionValidationResult).SetResultadoValidacion = New ValidationResult2026(False, informeError)
+                    Me.SetResultadoValidacion = New ValidationResult2026(False, informeError)
 
                     Me.log.Close()
                     Exit Sub
@@ -295,7 +295,7 @@ Namespace Util.Ficheros.Busquedas
                 If Me.TokenCancelacion <> Nothing Then
                     If Me.TokenCancelacion.IsCancellationRequested Then
                         Me.TaskStatus = Threading.Tasks.TaskStatus.Canceled
-                        DirectCast(Me, ImplementacionValidationResult).SetResultadoValidacion = New ValidationResult2026(False, "Tarea cancelada por el usuario")
+                        Me.SetResultadoValidacion = New ValidationResult2026(False, "Tarea cancelada por el usuario")
                         Me.log.WriteEntryWarning("Tarea cancelada por el usuario")
                         Exit Sub
                     End If
@@ -385,7 +385,7 @@ Namespace Util.Ficheros.Busquedas
                 End If
 
                 Me.log.WriteEntryError(informeError)
-                DirectCast(Me, ImplementacionValidationResult).SetResultadoValidacion = New ValidationResult2026(False, informeError)
+                Me.SetResultadoValidacion = New ValidationResult2026(False, informeError)
 
 
             Finally
@@ -479,7 +479,7 @@ Namespace Util.Ficheros.Busquedas
         ''' <summary>
         ''' Raised only from CanExecute, and only when its answer differs from the previous call.
         ''' </summary>
-        Public Event CanExecuteChanged As EventHandler Implements ICommandSencilla.CanExecuteChanged
+        Public Event CanExecuteChanged As EventHandler
 
         ''' <summary>
         ''' Holds the last answer from CanExecute. It starts at True, so the first call made without

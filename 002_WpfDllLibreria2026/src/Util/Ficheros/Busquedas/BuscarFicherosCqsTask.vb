@@ -39,7 +39,7 @@ Public Class BuscarFicherosCqsTask
     ''' <returns></returns>
     Public Property OpcionesDeBusqueda As OpcionesDeBusquedaVO
 
-    Public Property DirectorioInicialDeBusquedaDI As IO.DirectoryInfo
+    Public Property DirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo
 
     ''' <summary>
     ''' Objeto que se utiliza para realizar la búsqueda de directorios
@@ -49,7 +49,7 @@ Public Class BuscarFicherosCqsTask
 
     Public ReadOnly Property Contadores As IDiccionarioContadores
 
-    Public ReadOnly Property ColeccionFicherosObservableFI As Collections.ObjectModel.ObservableCollection(Of IO.FileInfo)
+    Public ReadOnly Property ColeccionFicherosObservableFI As Collections.ObjectModel.ObservableCollection(Of System.IO.FileInfo)
         Get
             Return campoObservableCollectionFicherosEncontradosFI
         End Get
@@ -59,7 +59,7 @@ Public Class BuscarFicherosCqsTask
     ''' Returns a fresh copy on each call; changing the list does not touch the observable
     ''' collection. It needs the backing collection, which is Nothing after Dispose.
     ''' </summary>
-    Public ReadOnly Property ListaFicherosOfFileInfo As List(Of IO.FileInfo)
+    Public ReadOnly Property ListaFicherosOfFileInfo As List(Of System.IO.FileInfo)
         Get
             Dim resultado As New Generic.List(Of FileInfo)
             For Each objFileInfo As FileInfo In campoObservableCollectionFicherosEncontradosFI
@@ -114,7 +114,7 @@ Public Class BuscarFicherosCqsTask
     ''' <param name="paramOpcionesBusqueda"></param>
     ''' <param name="paramDirectorioInicialDeBusquedaDI"></param>
     Public Sub New(paramOpcionesBusqueda As OpcionesDeBusquedaVO,
-                   paramDirectorioInicialDeBusquedaDI As IO.DirectoryInfo)
+                   paramDirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo)
         ' Nothing for the token gives the default CancellationToken, which turns off every
         ' cancellation check.
         Me.New(paramOpcionesBusqueda, paramDirectorioInicialDeBusquedaDI, Nothing, Nothing)
@@ -136,7 +136,7 @@ Public Class BuscarFicherosCqsTask
     ''' validator. Dispose of this task disposes it, so the caller must not use it afterwards.
     ''' </summary>
     Public Sub New(ByRef paramOpcionesBusqueda As OpcionesDeBusquedaVO,
-                   paramDirectorioInicialDeBusquedaDI As IO.DirectoryInfo,
+                   paramDirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo,
                    paramProgress As IProgress(Of PorcentajeRealizadoEventArgs),
                    paramTokenCancelacion As CancellationToken)
         ' Defaults are set first and then overwritten by the arguments.
@@ -213,7 +213,7 @@ Public Class BuscarFicherosCqsTask
                Not Me.DirectorioInicialDeBusquedaDI.Exists Then
                 Me.TaskStatus = TaskStatus.Faulted
                 Dim mensaje As String
-                Using objStringWriter As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+                Using objStringWriter As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                     objStringWriter.WriteLine("----")
                     objStringWriter.WriteLine("ERROR {0} > {1} > {2}",
                                                                        System.Reflection.MethodBase.GetCurrentMethod.Module.Name,
@@ -476,7 +476,7 @@ Public Class BuscarFicherosCqsTask
             log.WriteEntry(TaskStatus.Faulted.ToString)
 
             Dim mensaje As String
-            Using sw As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 sw.WriteLine("----")
                 sw.WriteLine("{0,-16} [{1}]", "Fecha local ", DateTime.Now.ToString("F", Globalization.CultureInfo.CurrentCulture))
                 sw.WriteLine("ERROR {0} > {1} > {2}",
@@ -530,7 +530,7 @@ Public Class BuscarFicherosCqsTask
 #End Region
 
 #Region "Implementación de ICommand"
-    Public Event CanExecuteChanged As EventHandler Implements Interfaces.ICommandSencilla.CanExecuteChanged
+    Public Event CanExecuteChanged As EventHandler
 
 
     ''' <summary>
@@ -567,7 +567,7 @@ Public Class BuscarFicherosCqsTask
     ''' </summary>
     Public Function ToInforme() As String
         Dim resultado As String
-        Using sw As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+        Using sw As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
             sw.WriteLine("----")
             sw.WriteLine("{0,-50}: [{1}]", " Clase", System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name)
             sw.WriteLine("{0,-50}: [{1}]", " - Fecha local ", Date.Now.ToString("F"))

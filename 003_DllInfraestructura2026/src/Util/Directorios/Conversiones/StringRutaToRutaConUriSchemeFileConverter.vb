@@ -7,7 +7,7 @@ Namespace Util.Directorios.Conversiones
     ''' <summary>
     ''' Declared as String to FileInfo, but both directions return a String.
     ''' </summary>
-    <ValueConversion(GetType(String), GetType(IO.FileInfo))>
+    <ValueConversion(GetType(String), GetType(System.IO.FileInfo))>
     Friend Class StringRutaToRutaConUriSchemeFileConverter
         Implements IValueConverter
         Implements IDisposable

@@ -64,14 +64,14 @@ Namespace Util.Directorios.ValidationRule
                 End If
             End If
 
-            Dim campoDirectoryAValidar As IO.DirectoryInfo = Nothing
+            Dim campoDirectoryAValidar As System.IO.DirectoryInfo = Nothing
 
             If continuamosConElAnalisis Then
                 Try
                     ' The constructor rejects malformed paths, and any exception becomes a problem
                     ' message. Refresh reloads state, so Exists below reflects the disk at this
                     ' moment.
-                    campoDirectoryAValidar = New IO.DirectoryInfo(campoEntrada)
+                    campoDirectoryAValidar = New System.IO.DirectoryInfo(campoEntrada)
                     campoDirectoryAValidar.Refresh()
                 Catch ex As Exception
                     listaDeProblemas.Add("La cadena que contiene un Nombre de directorio completo, no ha podido ser convertida en un objeto FileInfo.")

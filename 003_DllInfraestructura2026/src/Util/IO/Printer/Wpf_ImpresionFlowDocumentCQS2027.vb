@@ -699,7 +699,7 @@ Public Class Wpf_ImpresionFlowDocumentCQS2027
       End Select
       ' A padding of 50 pixels on every side leaves a text area of 693.7 × 1022.5 in Portrait and
       ' 1022.5 × 693.7 in Landscape.
-      documento.PagePadding = New Windows.Thickness(50)
+      documento.PagePadding = New System.Windows.Thickness(50)
 
       'Opcionales
       documento.ColumnGap = 0

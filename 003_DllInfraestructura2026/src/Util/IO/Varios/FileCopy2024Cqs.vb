@@ -81,7 +81,7 @@ Public Class FileCopy2024Cqs :
                 lc_salida.Flush()
                 campoResultadoDelProceso = lc_salida.ToString
             End Using
-            Return New ValidationResult2026(valid:=False, inputValue:=campoResultadoDelProceso)
+            Return New ValidationResult2026(False, campoResultadoDelProceso)
         End If
 
         ' When UtilFichero.Equals treats the pair as the same file, nothing is copied and the
@@ -97,7 +97,7 @@ Public Class FileCopy2024Cqs :
                 lc_salida.Flush()
                 campoResultadoDelProceso = lc_salida.ToString
             End Using
-            Return New ValidationResult2026(valid:=False, inputValue:=campoResultadoDelProceso)
+            Return New ValidationResult2026(False, campoResultadoDelProceso)
         End If
 
         ' Fresh FileInfo instances read Exists from disk on first use. Replacing name_FicheroCopia
@@ -232,7 +232,7 @@ Public Class FileCopy2024Cqs :
             lc_salida.Flush()
             campoResultadoDelProceso = lc_salida.ToString
         End Using
-        Return New ValidationResult2026(valid:=lc_validacion, inputValue:=campoResultadoDelProceso)
+        Return New ValidationResult2026(lc_validacion, campoResultadoDelProceso)
     End Function
 End Class
 End Namespace

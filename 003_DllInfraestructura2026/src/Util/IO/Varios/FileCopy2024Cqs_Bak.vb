@@ -75,8 +75,8 @@ Public Class FileCopy2024Cqs_Bak :
                 lc_salida.Flush()
                 campoResultadoDelProceso = lc_salida.ToString
             End Using
-            Return New ValidationResult2026(valid:=False,
-                                inputValue:=campoResultadoDelProceso)
+            Return New ValidationResult2026(False,
+                                campoResultadoDelProceso)
         End If
         Dim name_FicheroOriginal As New FileInfo(paramNombreFicheroViejoFI.FullName)
         Dim name_FicheroCopia As New FileInfo(paramNombreFicheroNuevoFI.FullName)
@@ -226,8 +226,8 @@ Public Class FileCopy2024Cqs_Bak :
             lc_salida.Flush()
             campoResultadoDelProceso = lc_salida.ToString
         End Using
-        Return New ValidationResult2026(valid:=lc_validacion,
-                                inputValue:=campoResultadoDelProceso)
+        Return New ValidationResult2026(lc_validacion,
+                                campoResultadoDelProceso)
     End Function
 End Class
 End Namespace

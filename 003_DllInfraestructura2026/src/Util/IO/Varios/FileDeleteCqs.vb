@@ -40,7 +40,7 @@ Namespace Util.IO.Varios
 
 
 
-        Public Property EntradaNombreFicheroOriginal As NomFic.NombreDeFichero2020
+        Public Property EntradaNombreFicheroOriginal As NomFic.UnFicheroFI
             Get
                 ' Returns a copy, so callers cannot change the stored name behind the command.
                 Return campoNombreFicheroOriginal.Clone()
@@ -49,9 +49,9 @@ Namespace Util.IO.Varios
                 ' Nothing is stored as an empty name, never as Nothing. The getter's Clone always
                 ' has an instance, and CanExecute sees IsEmpty.
                 If Value Is Nothing Then
-                    campoNombreFicheroOriginal = NomFic.NombreDeFichero2020.CreateNew
+                    campoNombreFicheroOriginal = NomFic.UnFicheroFI.CreateNew
                 Else
-                    If NomFic.NombreDeFichero2020.Equals(campoNombreFicheroOriginal, Value) Then
+                    If NomFic.UnFicheroFI.Equals(campoNombreFicheroOriginal, Value) Then
                         ' No hago nada pues el valor es igual al que ya tengo
                     Else
                         campoNombreFicheroOriginal = Value.Clone()
@@ -59,7 +59,7 @@ Namespace Util.IO.Varios
                 End If
             End Set
         End Property
-        Private campoNombreFicheroOriginal As NomFic.NombreDeFichero2020
+        Private campoNombreFicheroOriginal As NomFic.UnFicheroFI
 
 
 
@@ -117,7 +117,7 @@ Namespace Util.IO.Varios
         ''' <remarks></remarks>
         Private Sub ProcesoDelete()
             ' Works on a copy of the stored name, taken through the property getter.
-            ProcesoDelete(EntradaNombreFicheroOriginal.NombreFicheroFileInfo,
+            ProcesoDelete(EntradaNombreFicheroOriginal.NombreFicheroFI,
                           Me.Progress,
                           TokenCancelacion)
         End Sub
@@ -315,19 +315,19 @@ Namespace Util.IO.Varios
         ''' is assigned.
         ''' </summary>
         Protected Sub New()
-            Me.EntradaNombreFicheroOriginal = NomFic.NombreDeFichero2020.CreateNew
+            Me.EntradaNombreFicheroOriginal = NomFic.UnFicheroFI.CreateNew
         End Sub
 
         Public Shared Function CreateNew() As FileDeleteCqs
             Return New FileDeleteCqs
         End Function
-        Public Shared Function Create(paramNombreFicheroOriginal As NomFic.NombreDeFichero2020) _
+        Public Shared Function Create(paramNombreFicheroOriginal As NomFic.UnFicheroFI) _
                                      As FileDeleteCqs
 
             Return New FileDeleteCqs(paramNombreFicheroOriginal)
         End Function
 
-        Public Sub New(paramNombreFicheroOriginal As NomFic.NombreDeFichero2020)
+        Public Sub New(paramNombreFicheroOriginal As NomFic.UnFicheroFI)
             Me.New()
             ' paramNombreFicheroOriginal must not be Nothing. The setter then clones the copy
             ' again.
@@ -339,13 +339,13 @@ Namespace Util.IO.Varios
             Me.New()
             ' The string and FileInfo forms are wrapped in a new NombreDeFichero2020, which the
             ' setter then copies.
-            Me.EntradaNombreFicheroOriginal = New NomFic.NombreDeFichero2020(paramNombreFicheroOriginalString)
+            Me.EntradaNombreFicheroOriginal = New NomFic.UnFicheroFI(paramNombreFicheroOriginalString)
         End Sub
 
 
         Public Sub New(paramNombreFicheroOriginalFileInfo As System.IO.FileInfo)
             Me.New()
-            Me.EntradaNombreFicheroOriginal = New NomFic.NombreDeFichero2020(paramNombreFicheroOriginalFileInfo)
+            Me.EntradaNombreFicheroOriginal = New NomFic.UnFicheroFI(paramNombreFicheroOriginalFileInfo)
         End Sub
 
 

@@ -24,15 +24,15 @@ Namespace Util.IO.Varios
 
 
 
-        Public Property EntradaNombreFicheroOriginal As NomFic.NombreDeFichero2020
+        Public Property EntradaNombreFicheroOriginal As NomFic.UnFicheroFI
             Get
                 Return campoNombreFicheroOriginal.Clone()
             End Get
             Set
                 If Value Is Nothing Then
-                    campoNombreFicheroOriginal = NomFic.NombreDeFichero2020.CreateNew
+                    campoNombreFicheroOriginal = NomFic.UnFicheroFI.CreateNew
                 Else
-                    If NomFic.NombreDeFichero2020.Equals(campoNombreFicheroOriginal, Value) Then
+                    If NomFic.UnFicheroFI.Equals(campoNombreFicheroOriginal, Value) Then
                         ' No hago nada pues el valor es igual al que ya tengo
                     Else
                         campoNombreFicheroOriginal = Value.Clone()
@@ -40,7 +40,7 @@ Namespace Util.IO.Varios
                 End If
             End Set
         End Property
-        Private campoNombreFicheroOriginal As NomFic.NombreDeFichero2020
+        Private campoNombreFicheroOriginal As NomFic.UnFicheroFI
 
 
 
@@ -86,7 +86,7 @@ Namespace Util.IO.Varios
         Private Sub ProcesoDelete()
             ' No progress or cancellation here. The call blocks until the file is deleted, a
             ' non-IO error occurs, or the deadline passes.
-            ProcesoDeleteDos(EntradaNombreFicheroOriginal.NombreFicheroFileInfo)
+            ProcesoDeleteDos(EntradaNombreFicheroOriginal.NombreFicheroFI)
         End Sub
 
         Private Sub ProcesoDeleteDos(paramNombreFicheroFI As System.IO.FileInfo)
@@ -250,7 +250,7 @@ Namespace Util.IO.Varios
         ''' is assigned.
         ''' </summary>
         Protected Sub New()
-            Me.EntradaNombreFicheroOriginal = NomFic.NombreDeFichero2020.CreateNew
+            Me.EntradaNombreFicheroOriginal = NomFic.UnFicheroFI.CreateNew
         End Sub
 
         Public Shared Function CreateNew() As FileDeleteCqs_Bak
@@ -258,13 +258,13 @@ Namespace Util.IO.Varios
         End Function
 
 
-        Public Shared Function Create(paramNombreFicheroOriginal As NomFic.NombreDeFichero2020) _
+        Public Shared Function Create(paramNombreFicheroOriginal As NomFic.UnFicheroFI) _
                                      As FileDeleteCqs_Bak
 
             Return New FileDeleteCqs_Bak(paramNombreFicheroOriginal)
         End Function
 
-        Public Sub New(paramNombreFicheroOriginal As NomFic.NombreDeFichero2020)
+        Public Sub New(paramNombreFicheroOriginal As NomFic.UnFicheroFI)
             Me.New()
             Me.EntradaNombreFicheroOriginal = paramNombreFicheroOriginal.Clone
         End Sub
@@ -272,13 +272,13 @@ Namespace Util.IO.Varios
 
         Public Sub New(paramNombreFicheroOriginalString As String)
             Me.New()
-            Me.EntradaNombreFicheroOriginal = New NomFic.NombreDeFichero2020(paramNombreFicheroOriginalString)
+            Me.EntradaNombreFicheroOriginal = New NomFic.UnFicheroFI(paramNombreFicheroOriginalString)
         End Sub
 
 
         Public Sub New(paramNombreFicheroOriginalFileInfo As System.IO.FileInfo)
             Me.New()
-            Me.EntradaNombreFicheroOriginal = New NomFic.NombreDeFichero2020(paramNombreFicheroOriginalFileInfo)
+            Me.EntradaNombreFicheroOriginal = New NomFic.UnFicheroFI(paramNombreFicheroOriginalFileInfo)
         End Sub
 
 

@@ -15,7 +15,7 @@ Namespace Util.IO.Varios
         ''' <param name="paramExcepcion">InnerException tratada por el Developer</param>
         ''' <returns>Encabezamiento a añadir</returns>
         Private Shared Function ComponerMensajeERROR(
-            paramNombreFicheroOriginal As NomFic.NombreDeFichero2020,
+            paramNombreFicheroOriginal As NomFic.UnFicheroFI,
             paramMessageDeError As String,
             paramExcepcion As Exception) As String
 
@@ -93,7 +93,7 @@ Namespace Util.IO.Varios
 
 
         Public Sub New(
-            paramNombreFicheroOriginal As NomFic.NombreDeFichero2020,
+            paramNombreFicheroOriginal As NomFic.UnFicheroFI,
             paramMessageDeError As String,
             paramExcepcion As Exception)
 

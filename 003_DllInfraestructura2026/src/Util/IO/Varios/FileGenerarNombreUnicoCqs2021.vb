@@ -255,7 +255,7 @@ Namespace Util.IO.Varios
             '... la obtengo TAMBIEN
             Dim nombreDeFichero = Me.campoNombreFicheroGenerado.Name
             'Obtengo el nombre de fichero SIN EXTENSION
-            Dim nombreFicheroSinExtension As String = Me.campoNombreFicheroGenerado.GetFileNameWithoutExtension
+            Dim nombreFicheroSinExtension As String = Me.campoNombreFicheroGenerado.FileNameWithoutExtension
             '... y tambien me tengo que quedar con el CORRECTO.... con este evito el . de la extensión
             Dim extension = Me.campoNombreFicheroGenerado.ExtensionSinPunto
             'Como es lo mismo la que recibe directamente que la de nombre generado. Lo coojo del que procede
@@ -282,7 +282,7 @@ Namespace Util.IO.Varios
             'Si - copia no existe...se acabó...
             If Not (myFileInfo.Exists) Then
                 ' Only the generated name changes; the original keeps the requested name.
-                Me.campoNombreFicheroGenerado.NombreFicheroFileInfo = myFileInfo
+                Me.campoNombreFicheroGenerado.NombreFicheroFI = myFileInfo
                 CargarResultadoValidacion()
                 Exit Sub
             Else
@@ -321,7 +321,7 @@ Namespace Util.IO.Varios
                 '************************************************************************
 
                 If Not (myFileInfo.Exists) Then
-                    Me.campoNombreFicheroGenerado.NombreFicheroFileInfo = myFileInfo
+                    Me.campoNombreFicheroGenerado.NombreFicheroFI = myFileInfo
                     CargarResultadoValidacion()
                     Exit Sub
                 End If
@@ -391,7 +391,7 @@ Namespace Util.IO.Varios
             '************************************************************************
             'Si nombre no existe...se acabó...No hace falta mas comprobaciones
             '************************************************************************
-            Me.campoNombreFicheroGenerado.NombreFicheroFileInfo = myFileInfo
+            Me.campoNombreFicheroGenerado.NombreFicheroFI = myFileInfo
             ' Failures throw before this point, so ResultadoValidacion only changes on success.
             CargarResultadoValidacion()
 

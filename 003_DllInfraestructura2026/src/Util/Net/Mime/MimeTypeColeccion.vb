@@ -33,6 +33,16 @@ Partial Public Class MimeTypeColeccion
 
     End Sub
 
+    ''' <summary>
+    ''' Empties the catalogue once; later calls do nothing.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not campoDisposedValue Then
+            MyBase.Clear()
+            campoDisposedValue = True
+        End If
+    End Sub
+
 End Class
 
 End Namespace
