@@ -24,7 +24,7 @@ Public Class LecturaRecursivaFicherosTaskCQS
   ''' Execute clears and refills this same instance so bindings stay attached. A new instance is
   ''' created only when the field is Nothing, which Dispose causes.
   ''' </summary>
-  Protected campoObservableCollectionFicherosEncontradosFI As New ObservableCollection(Of System.IO.FileInfo)
+  Protected campoObservableCollectionFicherosEncontradosFI As New ObservableCollection(Of IO.FileInfo)
 
   Public ReadOnly Property ColeccionFicherosObservableFI As ObservableCollection(Of FileInfo)
     Get

@@ -103,7 +103,7 @@ Partial Public Class UC_Wpf_PasswordBoxConVistaClara
 
     Public Sub ZAccionMenuAyudaHelp() Implements IMisUC_MenuAyuda.ZAccionMenuAyudaHelp
         Dim sbIntro As String
-        Using swIntro As New System.IO.StringWriter
+        Using swIntro As New IO.StringWriter
             swIntro.WriteLine("El control 'PasswordBox' es un control específico para la entrada de contraseñas en aplicaciones WPF.")
             swIntro.WriteLine("A diferencia del control 'TextBox', el 'PasswordBox' oculta el texto ingresado por el usuario, mostrando una máscara de caracteres (generalmente asteriscos) para proteger la confidencialidad de la contraseña.")
             swIntro.Flush()

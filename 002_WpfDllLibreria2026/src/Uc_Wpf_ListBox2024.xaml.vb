@@ -617,7 +617,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                 ' ***   controlar el caso en que este en la primera posición  ***
                 If Me.ListBoxDatos.SelectedIndex <= 0 Then
                     System.Media.SystemSounds.Beep.Play()
-                    Using kMensaje As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+                    Using kMensaje As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                         kMensaje.WriteLine("Problema: ")
                         kMensaje.WriteLine("No se puede mover, ya esta en la primera posición")
                         kMensaje.Flush()
@@ -710,7 +710,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                     System.Media.SystemSounds.Beep.Play()
                     ' The message is built in a culture-aware StringWriter and disposed once the
                     ' box is closed.
-                    Using kMensaje As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+                    Using kMensaje As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                         kMensaje.WriteLine("Problema: ")
                         kMensaje.WriteLine("No se puede mover, ya esta en la primera posición")
                         kMensaje.Flush()
@@ -800,7 +800,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                     ' message.
                     System.Media.SystemSounds.Beep.Play()
                     ' Builds the refusal text in a disposable culture-aware writer.
-                    Using kMensaje As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+                    Using kMensaje As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                         kMensaje.WriteLine("Problema: ")
                         ' This text reports the last position, matching the guard above it.
                         kMensaje.WriteLine("No se puede mover, ya esta en la ultima posición")
@@ -884,7 +884,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                     ' The entry is already last, so the move is refused.
                     System.Media.SystemSounds.Beep.Play()
                     ' Builds the refusal message in a disposable culture-aware writer.
-                    Using kMensaje As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+                    Using kMensaje As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                         kMensaje.WriteLine("Problema: ")
                         kMensaje.WriteLine("No se puede mover, ya esta en la ultima posición")
                         kMensaje.Flush()
@@ -956,7 +956,7 @@ Partial Public Class Uc_Wpf_ListBox2024
         ' Preparamos un mensaje para que se pueda seleccionar si quiere borrar o no
         Dim resultado As System.Windows.MessageBoxResult = MessageBoxResult.Cancel
         ' Confirmar el borrado. 
-        Using kMensaje As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+        Using kMensaje As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
             ' Picks the plural question when more than one entry is selected, so the user knows a
             ' group is about to be removed.
             If Me.ListBoxDatos.SelectedItems.Count > 1 Then
@@ -1064,7 +1064,7 @@ Partial Public Class Uc_Wpf_ListBox2024
     ''' </summary>
     Private Sub Accion_MensajeErrorMuchosElementosSeleccionados()
         System.Media.SystemSounds.Beep.Play()
-        Using kMensaje As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+        Using kMensaje As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
             kMensaje.WriteLine("Error: ")
             kMensaje.WriteLine("Muchos elementos seleccionados")
             kMensaje.WriteLine("Por diseño, solo puede estar seleccionado un elemento")
@@ -1089,7 +1089,7 @@ Partial Public Class Uc_Wpf_ListBox2024
     Private Sub Accion_MensajeErrorNINGUNElementoSeleccionado()
 
         System.Media.SystemSounds.Beep.Play()
-        Using kMensaje As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+        Using kMensaje As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
             kMensaje.WriteLine("Problema: ")
             kMensaje.WriteLine("Ningún elemento seleccionado")
             kMensaje.WriteLine("Solución:")
@@ -1331,7 +1331,7 @@ Partial Public Class Uc_Wpf_ListBox2024
             ' The same wrapper pattern recurs throughout the class. It writes the module name, the
             ' declaring type and the method name, then the original message, and ends the text
             ' with "/Eof".
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1398,7 +1398,7 @@ Partial Public Class Uc_Wpf_ListBox2024
         Catch ex As Exception     ' Una excepción.
 
             ' Builds the location text for the wrapped exception.
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1458,7 +1458,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1498,7 +1498,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1550,7 +1550,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1587,7 +1587,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
             Catch ex As Exception     ' Una excepción.(*)
 
-                Using Mensaje As New System.IO.StringWriter
+                Using Mensaje As New IO.StringWriter
 
                     Mensaje.Write("ERROR EN:")
                     Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1618,7 +1618,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
             Catch ex As Exception     ' Una excepción.(*)
 
-                Using Mensaje As New System.IO.StringWriter
+                Using Mensaje As New IO.StringWriter
 
                     Mensaje.Write("ERROR EN:")
                     Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1654,7 +1654,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1707,7 +1707,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1805,7 +1805,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1857,7 +1857,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1932,7 +1932,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -1984,7 +1984,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -2036,7 +2036,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception     ' Una excepción.(*)
 
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
 
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
@@ -2125,7 +2125,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception
             Dim kTexto As String
-            Using kMensaje As New System.IO.StringWriter
+            Using kMensaje As New IO.StringWriter
                 kMensaje.Write("ERROR EN:")
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
@@ -2173,7 +2173,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception
             Dim kTexto As String
-            Using kMensaje As New System.IO.StringWriter
+            Using kMensaje As New IO.StringWriter
                 kMensaje.Write("ERROR EN:")
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
@@ -2212,7 +2212,7 @@ Partial Public Class Uc_Wpf_ListBox2024
             ' String passes even if later entries are not strings, and those later entries then go
             ' through CStr below.
             Dim kMensaje As String
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
@@ -2252,7 +2252,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception
             Dim kTexto As String
-            Using kMensaje As New System.IO.StringWriter
+            Using kMensaje As New IO.StringWriter
                 kMensaje.Write("ERROR EN:")
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
@@ -2303,7 +2303,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
         Catch ex As Exception
             Dim kTexto As String
-            Using kMensaje As New System.IO.StringWriter
+            Using kMensaje As New IO.StringWriter
                 kMensaje.Write("ERROR EN:")
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 kMensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
@@ -2369,7 +2369,7 @@ Partial Public Class Uc_Wpf_ListBox2024
             End Using
 
         Catch ex As Exception
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
@@ -2426,7 +2426,7 @@ Partial Public Class Uc_Wpf_ListBox2024
             End Using
 
         Catch ex As Exception
-            Using Mensaje As New System.IO.StringWriter
+            Using Mensaje As New IO.StringWriter
                 Mensaje.Write("ERROR EN:")
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 Mensaje.Write(">{0}", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)

@@ -352,7 +352,7 @@ Public Class WindowColorTextoDialog
         Dim paramCaption As String = "Ayuda"
         Dim paramMensaje As String
 
-        Using paramSW As System.IO.StringWriter = New System.IO.StringWriter()
+        Using paramSW As IO.StringWriter = New IO.StringWriter()
 
             paramSW.WriteLine("Esta pantalla de dialogo permite cambiar")
             paramSW.WriteLine("los colores de fondo y del texto de un control TextBox.")

@@ -447,7 +447,7 @@ Partial Public Class UC_OpenFolder2024MasCopiaSeguridad
             ' On success the report text is carried in ErrorContent of a valid result. For
             ' example, "{0,-30} [{1}]" pads "Check Hacer una copia " with spaces to 30 characters
             ' and then appends " [True]".
-            Using mensajes As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using mensajes As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 mensajes.WriteLine("----")
                 mensajes.WriteLine("Validación Ok.")
                 mensajes.WriteLine("{0,-30} [{1}]", "Check Búsqueda recursiva ", Me.ControlOpenFolderBusquedaRecursiva.ZCheckBoxBusquedasRecursivas)
@@ -488,7 +488,7 @@ Partial Public Class UC_OpenFolder2024MasCopiaSeguridad
         If ListOErrores.Count > 0 Then
             'Errores
             Dim MsgListaError As String
-            Using erroresDetectados As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using erroresDetectados As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 erroresDetectados.WriteLine("----")
                 erroresDetectados.WriteLine("PROBLEMAS - PROBLEMAS - En la Validación")
                 For Each item As String In ListOErrores
@@ -779,7 +779,7 @@ Partial Public Class UC_OpenFolder2024MasCopiaSeguridad
                     ' The store name is the running module's file name without its extension, for
                     ' example "MyLib.dll" gives "MyLib". The section is the nested caretaker class
                     ' name, so it is the same for every instance.
-                    Dim ICharset As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
+                    Dim ICharset As String = IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
                     Dim ISection As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
                     Using ObjIni As IIniFile = New IniFileXml(ICharset)
@@ -802,7 +802,7 @@ Partial Public Class UC_OpenFolder2024MasCopiaSeguridad
 
                 Catch ex As Exception
                     Dim MensajeError As String
-                    Using mensajes As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+                    Using mensajes As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                         mensajes.WriteLine("----")
                         mensajes.WriteLine("{0,-16} [{1}]", "Fecha local ", Date.Now.ToString("F", Globalization.CultureInfo.CurrentCulture))
                         mensajes.WriteLine("ERROR {0} > {1} > {2}", System.Reflection.MethodBase.GetCurrentMethod().Module.Name, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name, System.Reflection.MethodBase.GetCurrentMethod().Name)
@@ -843,7 +843,7 @@ Partial Public Class UC_OpenFolder2024MasCopiaSeguridad
         Private Shared Function AuxKaretakerRecuperarMemento() As EligeDirectorioMasCopiaSeguridadMemento
 
             Try
-                Dim ICharset As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
+                Dim ICharset As String = IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 Dim ISection As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
                 Dim UnMemento As New EligeDirectorioMasCopiaSeguridadMemento
 
@@ -868,7 +868,7 @@ Partial Public Class UC_OpenFolder2024MasCopiaSeguridad
 
             Catch ex As Exception
                 Dim MensajeError As String
-                Using mensajes As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+                Using mensajes As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                     mensajes.WriteLine("----")
                     mensajes.WriteLine("{0,-16} [{1}]", "Fecha local ", Date.Now.ToString("F", Globalization.CultureInfo.CurrentCulture))
                     mensajes.WriteLine("ERROR {0} > {1} > {2}", System.Reflection.MethodBase.GetCurrentMethod().Module.Name, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name, System.Reflection.MethodBase.GetCurrentMethod().Name)

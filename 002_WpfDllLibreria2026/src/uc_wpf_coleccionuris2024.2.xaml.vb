@@ -81,7 +81,7 @@ Public Class Uc_Wpf_ColeccionUris2024
 	''' </summary>
 	''' <value></value>
 	''' <returns></returns>
-	Public Property ZTituloVisible As System.Windows.Visibility
+	Public Property ZTituloVisible As Windows.Visibility
 		Get
 			If Object.ReferenceEquals(Me.UcListBoxDatos, Nothing) = True Then
 				' Visible is reported while the inner list does not exist.
@@ -90,7 +90,7 @@ Public Class Uc_Wpf_ColeccionUris2024
 				Return Me.UcListBoxDatos.ZTituloVisible
 			End If
 		End Get
-		Set(Value As System.Windows.Visibility)
+		Set(Value As Windows.Visibility)
 			If Object.ReferenceEquals(Me.UcListBoxDatos, Nothing) = False Then
 				Me.UcListBoxDatos.ZTituloVisible = Value
 			End If

@@ -22,7 +22,7 @@ Public Class ConvertEntidadesTests
     <Theory>
     <InlineData("HTML", 15, "a<b & ""c"" 'd'", "a&lt;b &amp; &quot;c&quot; &#39;d&#39;")>
     <InlineData("HTML", 1, "a<b & ""c"" 'd'", "a<b &amp; ""c"" 'd'")>
-    <InlineData("HTML", 64, "a<b & ""c"" 'd' á", "a&lt;b &amp; &quot;c&quot; &#39;d&#39; &aacute;")>
+    <InlineData("HTML", 64, "a<b & ""c"" 'd' á", "a&lt;b &amp; &quot;c&quot; &#39;d&#39; &#225;")>
     <InlineData("HTML", 3, "&lt;", "&amp;lt;")>
     <InlineData("XML", 15, "a<b & ""c"" 'd'", "a&lt;b &amp; &quot;c&quot; &apos;d&apos;")>
     <InlineData("TXT", 11, "a%20b &lt;x&gt; &amp;lt; &apos;&#39; &quot;", "a b <x> &lt; '' &quot;")>

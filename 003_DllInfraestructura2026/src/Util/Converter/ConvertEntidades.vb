@@ -15,14 +15,6 @@ Namespace Util.Converter
         Private Const VOCALES_ACENTUADAS As String = "áéíóúÁÉÍÓÚüÜ"
 
         ''' <summary>
-        ''' Entidades con nombre de HTML para los caracteres del español; el resto va como &amp;#NNN;.
-        ''' </summary>
-        Private Shared ReadOnly campoNombresHtml As New Dictionary(Of String, String) From {
-            {"á", "aacute"}, {"é", "eacute"}, {"í", "iacute"}, {"ó", "oacute"}, {"ú", "uacute"},
-            {"Á", "Aacute"}, {"É", "Eacute"}, {"Í", "Iacute"}, {"Ó", "Oacute"}, {"Ú", "Uacute"},
-            {"ü", "uuml"}, {"Ü", "Uuml"}, {"ñ", "ntilde"}, {"Ñ", "Ntilde"}, {"¿", "iquest"}, {"¡", "iexcl"}}
-
-        ''' <summary>
         ''' Entidad o referencia numérica (decimal o hexadecimal) terminada en punto y coma.
         ''' </summary>
         Private Shared ReadOnly campoRegexEntidad As New System.Text.RegularExpressions.Regex("&(?:#[0-9]+|#[xX][0-9a-fA-F]+|[A-Za-z][A-Za-z0-9]*);")
@@ -32,7 +24,7 @@ Namespace Util.Converter
         ''' </summary>
         ''' <param name="paramTexto">Texto con caracteres</param>
         ''' <param name="paramOpciones">Qué caracteres se convierten (flags; Todo los convierte todos)</param>
-        ''' <param name="paramEntidades">Html: el apóstrofo es &amp;#39; y las letras con nombre usan el nombre. Xml: &amp;apos; y referencias numéricas</param>
+        ''' <param name="paramEntidades">Html: el apóstrofo es &amp;#39;. Xml: &amp;apos;. El resto va como referencia numérica &amp;#NNN;</param>
         Public Shared Function CaracterToEntidad(paramTexto As String, paramOpciones As EConvertir, paramEntidades As EEntidades) As String
             If String.IsNullOrEmpty(paramTexto) Then Return String.Empty
             Dim resultado As New System.Text.StringBuilder(paramTexto.Length)
@@ -140,10 +132,6 @@ Namespace Util.Converter
                     ' HTML 4 no tiene &apos;.
                     Return If(paramEntidades = EEntidades.Xml, "&apos;", "&#39;")
             End Select
-            Dim nombre As String = Nothing
-            If paramEntidades <> EEntidades.Xml AndAlso campoNombresHtml.TryGetValue(paramCaracter, nombre) Then
-                Return $"&{nombre};"
-            End If
             Return $"&#{AuxCodigo(paramCaracter)};"
         End Function
 

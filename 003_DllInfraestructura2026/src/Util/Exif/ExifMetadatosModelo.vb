@@ -293,8 +293,6 @@ Public Class ExifMetadatosModelo
                 value = DATE_NULL.ToString("s")
             End If
 
-            Me.semaforoModificacionDateTaken = False
-
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
             If Not String.Equals(Me.campoDateTaken, value, StringComparison.CurrentCultureIgnoreCase) Then
 
@@ -1358,7 +1356,7 @@ Public Class ExifMetadatosModelo
                         paramWrite.WriteLine($"Exif [Author] - Modificado ")
                     End If
 
-                    If Me.semaforoModificacionDateTaken = True Then
+                    If Me.semaforoModificacionDateTaken = True AndAlso Me.DateTaken <> DATE_NULL.ToString("s") Then
                         Me.metadataLectura.DateTaken = Me.DateTaken
                         paramHayCambios = True
                         paramWrite.WriteLine($"Exif [DateTaken] - Modificado ")

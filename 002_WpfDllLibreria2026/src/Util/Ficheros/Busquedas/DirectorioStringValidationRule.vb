@@ -486,7 +486,7 @@ Namespace Util.Ficheros.Busquedas
                                                                         , "Ruta demasiado larga " & ex.Message)
                listaMensajesAMostrar.Add(mensajeRetornoValidacion)
 
-            Catch ex As System.IO.IOException
+            Catch ex As IO.IOException
                ' This catches every IOException not handled above, including
                ' DirectoryNotFoundException, which also derives from it.
                ResultadoIsValidValue = False

@@ -38,13 +38,13 @@ Public Class NombreFicheroStringValidationRule
 	Public Property OpcionesDeBusqueda As OpcionesDeBusquedaVO
 
 
-	Private _NombreFicheroQueSeAnalizaFI As System.IO.FileInfo
+	Private _NombreFicheroQueSeAnalizaFI As IO.FileInfo
 
 	''' <summary>
 	''' Set only when the last Validate accepted the file. It is Nothing before any call, after a
 	''' rejection and after an exception.
 	''' </summary>
-	Public ReadOnly Property NombreFicheroQueSeAnalizaFI As System.IO.FileInfo
+	Public ReadOnly Property NombreFicheroQueSeAnalizaFI As IO.FileInfo
 		Get
 			Return Me._NombreFicheroQueSeAnalizaFI
 		End Get
@@ -95,7 +95,7 @@ Public Class NombreFicheroStringValidationRule
 		'
 		Dim strCadena As String = String.Empty
 		'
-		Using textWriter = New System.IO.StringWriter()
+		Using textWriter = New IO.StringWriter()
 			'
 			'
 			textWriter.Write(" ** Fichero IsValid {0,-5} |", System.Convert.ToString(paramIsValid))
@@ -140,7 +140,7 @@ Public Class NombreFicheroStringValidationRule
 	''' <returns>Retorna un objeto de la clase ResultadoValidacionPersonalizada que nos indica
 	''' si se ha validado o no y la excepción o mensaje de error de la misma
 	''' </returns>
-	Public Function Validate(paramNombreFicheroFileInfo As System.IO.FileInfo) As ResultadoValidacionPersonalizada
+	Public Function Validate(paramNombreFicheroFileInfo As IO.FileInfo) As ResultadoValidacionPersonalizada
 		'
 		Return Me.Validate(paramNombreFicheroFileInfo.FullName)
 		'
@@ -200,13 +200,13 @@ Public Class NombreFicheroStringValidationRule
 			'
 		End If
 		'
-		Dim DirectorioAnalizado As String = System.IO.Path.GetDirectoryName(Me.NombreCompletoFicheroQueSeAnalizaString)
+		Dim DirectorioAnalizado As String = IO.Path.GetDirectoryName(Me.NombreCompletoFicheroQueSeAnalizaString)
 		'
 		If DirectorioAnalizado.Length > 3 Then
 			'
 			Try
 				'
-				Dim directoryInfo As New System.IO.DirectoryInfo(DirectorioAnalizado)
+				Dim directoryInfo As New IO.DirectoryInfo(DirectorioAnalizado)
 				'
 				If directoryInfo.Exists = False Then
 					' Reached only when the directory part is longer than three characters. For
@@ -266,17 +266,17 @@ Public Class NombreFicheroStringValidationRule
 		End If
 		'
 		Dim strm As IO.FileStream = Nothing
-		Dim filaux As System.IO.FileInfo
+		Dim filaux As IO.FileInfo
 		'
 		Try
 			'
-			filaux = New System.IO.FileInfo(Me.NombreCompletoFicheroQueSeAnalizaString)
+			filaux = New IO.FileInfo(Me.NombreCompletoFicheroQueSeAnalizaString)
 			'
 			'Verificamos el acceso al fichero
 			' Grab a file stream to make sure we can access the file
 			' This checks that if it is in use, we know it here
 			'
-			strm = System.IO.File.Open(filaux.FullName, IO.FileMode.Open)
+			strm = IO.File.Open(filaux.FullName, IO.FileMode.Open)
 			' File.Open with FileMode.Open asks for read/write access with no sharing, so a file
 			' held by another process throws IOException here. A missing file throws
 			' FileNotFoundException, which the IOException catch handles. The stream is closed at
@@ -450,7 +450,7 @@ Public Class NombreFicheroStringValidationRule
 							$"ERROR -  Ruta demasiado larga  -  {excepcion.Message} ")
 			lstProblemas.Add(mensaje)
 			'
-		Catch excepcion As System.IO.IOException
+		Catch excepcion As IO.IOException
 			'
 			resultadoCodigo = False
 			tipoProblema = TipoProblemaValidacionE.IOException
@@ -486,7 +486,7 @@ Public Class NombreFicheroStringValidationRule
 			'
 			Dim indice = 0
 			'
-			Using textWriter = New System.IO.StringWriter()
+			Using textWriter = New IO.StringWriter()
 				'
 				For Each linea In lstProblemas
 					'
