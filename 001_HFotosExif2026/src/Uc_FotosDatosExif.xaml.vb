@@ -431,7 +431,7 @@ Public Class Uc_FotosDatosExif
 
                 ' For example, 5 March 2024 at 14:07:09 becomes "2024-03-05T14:07:09", the same
                 ' form as the control's ZText that AccionBotonAceptar writes.
-                ObjExifMetadatosModeloVista.DateTaken = localFecha.ToString("yyyy-MM-ddTHH:mm:ss")
+                ObjExifMetadatosModeloVista.DateTaken = localFecha.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
 
                 If ObjExifMetadatosModeloVista.IsHayModificacionesDeLosMetaDatos Then
                     ControlBotonesAceptarCancelar.ZBotones_TrueTrueTrue()

@@ -42,10 +42,7 @@ Partial Public Class UC_Wpf_PasswordBoxConVistaClara
         End Get
     End Property
 
-    ''' <summary>
-    ''' The setter writes both boxes so whichever view is visible shows the new value.
-    ''' </summary>
-    ''' <summary>Texto de la etiqueta que va delante de la contraseña.</summary>
+    ''' <summary>Text of the label shown before the password.</summary>
     Public Property Label As String
         Get
             Return Me.controlTextBlockLabel.Text
@@ -55,7 +52,7 @@ Partial Public Class UC_Wpf_PasswordBoxConVistaClara
         End Set
     End Property
 
-    ''' <summary>Color del texto de la etiqueta.</summary>
+    ''' <summary>Foreground of that label.</summary>
     Public Property ForegroundLabel As Brush
         Get
             Return Me.controlTextBlockLabel.Foreground
@@ -65,6 +62,9 @@ Partial Public Class UC_Wpf_PasswordBoxConVistaClara
         End Set
     End Property
 
+    ''' <summary>
+    ''' The setter writes both boxes so whichever view is visible shows the new value.
+    ''' </summary>
     Public Property ZPassword As String
         Get
             Return Me.controlPassword.Password

@@ -172,7 +172,8 @@ Partial Public Class UC_EntrarFecha2026
         Get
 
             ' All six field getters share one rule. When the text box does not exist yet, or its
-            ' text is blank or not an integer, the value reads as 1. Otherwise the typed number is
+            ' text is blank or not an integer, the value reads as 1 (a blank hour, minute or second
+            ' reads as 0, so a blank control gives the null date). Otherwise the typed number is
             ' returned as it stands, with no range check, so "99" in the hour box reads as 99.
             If TextBoxAño Is Nothing Then
                 Return 1
@@ -523,7 +524,7 @@ Partial Public Class UC_EntrarFecha2026
             If TextBoxHora Is Nothing Then
                 Return 1
             ElseIf String.IsNullOrWhiteSpace(TextBoxHora.Text) Then
-                Return 1
+                Return 0
             Else
                 Dim HoraInt As Integer
                 If Integer.TryParse(TextBoxHora.Text, HoraInt) Then
@@ -616,7 +617,7 @@ Partial Public Class UC_EntrarFecha2026
             If TextBoxMinutos Is Nothing Then
                 Return 1
             ElseIf String.IsNullOrWhiteSpace(TextBoxMinutos.Text) Then
-                Return 1
+                Return 0
             Else
                 Dim MINUTOSInt As Integer
                 If Integer.TryParse(TextBoxMinutos.Text, MINUTOSInt) Then
@@ -705,7 +706,7 @@ Partial Public Class UC_EntrarFecha2026
             If TextBoxSegundos Is Nothing Then
                 Return 1
             ElseIf String.IsNullOrWhiteSpace(TextBoxSegundos.Text) Then
-                Return 1
+                Return 0
             Else
                 Dim SEGUNDOSInt As Integer
                 If Integer.TryParse(TextBoxSegundos.Text, SEGUNDOSInt) Then

@@ -37,6 +37,7 @@ Public Class Uc_ControlPrincipal
 "salga un punto de la verdad."
 
         ControlCifradoTexto.ControlClaveCifrado.ZPassword = "Medina"
+        ControlDescifraTexto.ControlClaveCifrado.ZPassword = "Medina"
 
     End Sub
 

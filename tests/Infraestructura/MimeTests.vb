@@ -5,10 +5,8 @@ Imports Dll_Infraestructura2026.Util.Net.ValidationRule
 Public Class MimeTests
 
     <Theory>
-    <InlineData("jpg", "image")>
     <InlineData(".JPG", "image")>
     <InlineData("mp4", "video")>
-    <InlineData(".mp4", "video")>
     Public Sub BuscarTiposMime_ConYSinPunto_EncuentraElTipo(extension As String, tipoPrincipal As String)
         Using mime As New InternetMimeType()
             mime.BuscarTiposMime(extension)

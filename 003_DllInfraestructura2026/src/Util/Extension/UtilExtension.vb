@@ -30,12 +30,11 @@ Namespace Util.Extension
     End Function
 
     ''' <summary>
-    ''' Dos Nothing son iguales; si no, compara FullName sin distinguir mayúsculas, así dos objetos
-    ''' distintos con la misma ruta son iguales.
+    ''' La misma regla que <see cref="NomFic.UtilFichero.Equals(System.IO.FileInfo, System.IO.FileInfo)"/>: dos
+    ''' objetos distintos con la misma ruta (sin distinguir mayúsculas) son iguales.
     ''' </summary>
     Public Overloads Shared Function Equals(item1 As System.IO.FileInfo, item2 As System.IO.FileInfo) As Boolean
-      If item1 Is Nothing OrElse item2 Is Nothing Then Return item1 Is item2
-      Return String.Equals(item1.FullName, item2.FullName, StringComparison.CurrentCultureIgnoreCase)
+      Return NomFic.UtilFichero.Equals(item1, item2)
     End Function
 
   End Class

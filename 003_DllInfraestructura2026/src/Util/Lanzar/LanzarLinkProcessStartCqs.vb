@@ -38,12 +38,6 @@ Namespace Util.Lanzar
 #Region "IDisposable Support"
         Private campoDisposedValue As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
-            Get
-                Return campoDisposedValue
-            End Get
-        End Property
-
         Protected Overridable Sub Dispose(paramQuienMeLLama As Boolean)
             If Not campoDisposedValue Then
                 campoDisposedValue = True

@@ -14,11 +14,10 @@ Namespace Util.NomFic
     Public Property NombreFicheroFileInfo As System.IO.FileInfo
 
     Public Function ShowDialog() As Boolean?
-      Dim dialogo As New Microsoft.Win32.OpenFileDialog() With {
-        .Title = DefaultTituloVentanaFileDialog,
-        .DefaultExt = DefaultExtension,
-        .AddExtension = True
-      }
+      Dim dialogo As Microsoft.Win32.FileDialog = CrearDialogo()
+      dialogo.Title = DefaultTituloVentanaFileDialog
+      dialogo.DefaultExt = DefaultExtension
+      dialogo.AddExtension = True
       If Not String.IsNullOrWhiteSpace(DefaultExtension) Then
         Dim extension As String = DefaultExtension.TrimStart("."c)
         dialogo.Filter = String.Format("{0} (*.{0})|*.{0}|Todos los ficheros (*.*)|*.*", extension)
@@ -28,6 +27,13 @@ Namespace Util.NomFic
         NombreFicheroFileInfo = New System.IO.FileInfo(dialogo.FileName)
       End If
       Return resultado
+    End Function
+
+    ''' <summary>
+    ''' El diálogo de Windows que se muestra: el de abrir; <see cref="NombreDeFicheroSaveFileDialog2021"/> da el de grabar.
+    ''' </summary>
+    Protected Overridable Function CrearDialogo() As Microsoft.Win32.FileDialog
+      Return New Microsoft.Win32.OpenFileDialog()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

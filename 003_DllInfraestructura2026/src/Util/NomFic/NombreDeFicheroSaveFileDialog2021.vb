@@ -1,39 +1,15 @@
 Namespace Util.NomFic
 
   ''' <summary>
-  ''' Pide al usuario, con el diálogo de Windows para grabar ficheros, el nombre de un fichero.
-  ''' DefaultExtension (por ejemplo ".json") filtra la lista y se añade al nombre que no la lleva;
-  ''' DefaultTituloVentanaFileDialog es el título del diálogo. Tras un ShowDialog que devuelve True,
-  ''' NombreFicheroFileInfo es el fichero elegido.
+  ''' Pide al usuario, con el diálogo de Windows para grabar ficheros, el nombre de un fichero. Los
+  ''' miembros son los de <see cref="NombreDeFicheroOpenFileDialog2021"/>; sólo cambia el diálogo.
   ''' </summary>
   Public Class NombreDeFicheroSaveFileDialog2021
-    Implements IDisposable
+    Inherits NombreDeFicheroOpenFileDialog2021
 
-    Public Property DefaultExtension As String = String.Empty
-    Public Property DefaultTituloVentanaFileDialog As String = String.Empty
-    Public Property NombreFicheroFileInfo As System.IO.FileInfo
-
-    Public Function ShowDialog() As Boolean?
-      Dim dialogo As New Microsoft.Win32.SaveFileDialog() With {
-        .Title = DefaultTituloVentanaFileDialog,
-        .DefaultExt = DefaultExtension,
-        .AddExtension = True
-      }
-      If Not String.IsNullOrWhiteSpace(DefaultExtension) Then
-        Dim extension As String = DefaultExtension.TrimStart("."c)
-        dialogo.Filter = String.Format("{0} (*.{0})|*.{0}|Todos los ficheros (*.*)|*.*", extension)
-      End If
-      Dim resultado As Boolean? = dialogo.ShowDialog()
-      If resultado = True Then
-        NombreFicheroFileInfo = New System.IO.FileInfo(dialogo.FileName)
-      End If
-      Return resultado
+    Protected Overrides Function CrearDialogo() As Microsoft.Win32.FileDialog
+      Return New Microsoft.Win32.SaveFileDialog()
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-      NombreFicheroFileInfo = Nothing
-      GC.SuppressFinalize(Me)
-    End Sub
 
   End Class
 

@@ -12,10 +12,6 @@ Namespace Util.Numeros
         Implements IDiccionarioContadores
 
         Private ReadOnly campoDiccionario As New Dictionary(Of String, Integer)
-        ''' <summary>
-        ''' The log classes may count from several threads (their Async writers), so every access locks.
-        ''' </summary>
-        Private ReadOnly campoBloqueador As New Object()
 
         Public Shared Function CreateNew() As DiccionarioContadores
             Return New DiccionarioContadores()
@@ -47,22 +43,18 @@ Namespace Util.Numeros
         ''' </summary>
         Public Sub FromClone(paramObjetoDiccionarioContadores As DiccionarioContadores) Implements IDiccionarioContadores.FromClone
             Dim copia As DiccionarioContadores = paramObjetoDiccionarioContadores.ToClone()
-            SyncLock campoBloqueador
-                campoDiccionario.Clear()
-                For Each par As KeyValuePair(Of String, Integer) In copia.campoDiccionario
-                    campoDiccionario.Add(par.Key, par.Value)
-                Next
-                ValorEntradaNombreDeEsteContador = copia.ValorEntradaNombreDeEsteContador
-            End SyncLock
+            campoDiccionario.Clear()
+            For Each par As KeyValuePair(Of String, Integer) In copia.campoDiccionario
+                campoDiccionario.Add(par.Key, par.Value)
+            Next
+            ValorEntradaNombreDeEsteContador = copia.ValorEntradaNombreDeEsteContador
         End Sub
 
         Public Function ToClone() As DiccionarioContadores Implements IDiccionarioContadores.ToClone
             Dim copia As New DiccionarioContadores With {.ValorEntradaNombreDeEsteContador = Me.ValorEntradaNombreDeEsteContador}
-            SyncLock campoBloqueador
-                For Each par As KeyValuePair(Of String, Integer) In campoDiccionario
-                    copia.campoDiccionario.Add(par.Key, par.Value)
-                Next
-            End SyncLock
+            For Each par As KeyValuePair(Of String, Integer) In campoDiccionario
+                copia.campoDiccionario.Add(par.Key, par.Value)
+            Next
             Return copia
         End Function
 
@@ -75,13 +67,11 @@ Namespace Util.Numeros
         ''' </summary>
         ''' <returns>La suma que ya tenía + 1</returns>
         Public Function SumarUno(paramClave As String) As Integer Implements IDiccionarioContadores.SumarUno
-            SyncLock campoBloqueador
-                Dim valor As Integer = 0
-                campoDiccionario.TryGetValue(paramClave, valor)
-                valor += 1
-                campoDiccionario(paramClave) = valor
-                Return valor
-            End SyncLock
+            Dim valor As Integer = 0
+            campoDiccionario.TryGetValue(paramClave, valor)
+            valor += 1
+            campoDiccionario(paramClave) = valor
+            Return valor
         End Function
 
         Public Function SumarUnoTotalAceptados() As Integer Implements IDiccionarioContadores.SumarUnoTotalAceptados
@@ -128,10 +118,8 @@ Namespace Util.Numeros
         ''' Pone el valor del contador, creándolo si no existe; devuelve el valor puesto
         ''' </summary>
         Public Function AddOrUpdate(paramClave As String, paramNuevoValor As Integer) As Integer Implements IDiccionarioContadores.AddOrUpdate
-            SyncLock campoBloqueador
-                campoDiccionario(paramClave) = paramNuevoValor
-                Return paramNuevoValor
-            End SyncLock
+            campoDiccionario(paramClave) = paramNuevoValor
+            Return paramNuevoValor
         End Function
 
         <Obsolete("Usar en su lugar [AddOrUpdate]")>
@@ -140,11 +128,9 @@ Namespace Util.Numeros
         End Function
 
         Public Function GetValor(paramClave As String) As Integer Implements IDiccionarioContadores.GetValor
-            SyncLock campoBloqueador
-                Dim valor As Integer = 0
-                campoDiccionario.TryGetValue(paramClave, valor)
-                Return valor
-            End SyncLock
+            Dim valor As Integer = 0
+            campoDiccionario.TryGetValue(paramClave, valor)
+            Return valor
         End Function
 
         Public Function GetValorTotalAceptados() As Integer Implements IDiccionarioContadores.GetValorTotalAceptados
@@ -163,9 +149,7 @@ Namespace Util.Numeros
         ''' Elimina todos los contadores; el nombre se conserva
         ''' </summary>
         Public Sub Clear() Implements IDiccionarioContadores.Clear
-            SyncLock campoBloqueador
-                campoDiccionario.Clear()
-            End SyncLock
+            campoDiccionario.Clear()
         End Sub
 
         ''' <summary>
@@ -182,16 +166,14 @@ Namespace Util.Numeros
                     sw.WriteLine("Contadores [{0}]", ValorEntradaNombreDeEsteContador)
                 End If
                 sw.WriteLine("----")
-                SyncLock campoBloqueador
-                    For Each clave As String In totales
-                        sw.WriteLine("{0,-30}: [{1,6}]", $" - {clave} ", GetValor(clave))
-                    Next
-                    For Each par As KeyValuePair(Of String, Integer) In campoDiccionario
-                        If Array.IndexOf(totales, par.Key) < 0 Then
-                            sw.WriteLine("{0,-30}: [{1,6}]", $" - {par.Key} ", par.Value)
-                        End If
-                    Next
-                End SyncLock
+                For Each clave As String In totales
+                    sw.WriteLine("{0,-30}: [{1,6}]", $" - {clave} ", GetValor(clave))
+                Next
+                For Each par As KeyValuePair(Of String, Integer) In campoDiccionario
+                    If Array.IndexOf(totales, par.Key) < 0 Then
+                        sw.WriteLine("{0,-30}: [{1,6}]", $" - {par.Key} ", par.Value)
+                    End If
+                Next
                 sw.WriteLine("------------------------------------")
                 sw.Flush()
                 Return sw.ToString()

@@ -23,18 +23,8 @@ Namespace Util.Ficheros.Busquedas
         Public Property PermitirFicherosReadOnly As Boolean
         Public Property PermitirFicherosVacios As Boolean
 
-        Private campoDisposedValue As Boolean
-
-        Public ReadOnly Property IsDisposed As Boolean
-            Get
-                Return campoDisposedValue
-            End Get
-        End Property
-
         ''' <summary>Solo guarda valores: no hay recursos que liberar.</summary>
         Public Sub Dispose() Implements IDisposable.Dispose
-            campoDisposedValue = True
-            GC.SuppressFinalize(Me)
         End Sub
 
     End Class
