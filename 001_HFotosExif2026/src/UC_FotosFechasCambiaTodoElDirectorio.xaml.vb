@@ -134,7 +134,13 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
 
     Private Async Sub ControlBotonesAceptarCancelar_ZBotonEjecutarPulsado(sender As Object, e As RoutedEventArgs)
         System.Media.SystemSounds.Asterisk.Play()
-        Await AccionBotonAceptarAsync()
+        ' A refused backup throws; its message is shown and the buttons return to idle.
+        Try
+            Await AccionBotonAceptarAsync()
+        Catch ex As Exception
+            ControlMensajesInformativosTask.ZTextoInformes = ex.Message
+            ControlBotonesAceptarCancelar.ZBotones_FalseFalseTrue()
+        End Try
     End Sub
     Private Sub ControlBotonesAceptarCancelar_ZBotonCancelarPulsado(sender As Object, e As RoutedEventArgs)
         System.Media.SystemSounds.Asterisk.Play()
@@ -208,6 +214,9 @@ Public Class UC_FotosFechasCambiaTodoElDirectorio
             ' not inspected here.
             If ControlOpenFolderMasCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True Then
                 Await AccionCopiarDirectorios()
+                ' The copy unticks the box, and its value change sets the idle buttons: Cancel is
+                ' made available again for the date task.
+                ControlBotonesAceptarCancelar.ZBotones_FalseTrueTrue()
             End If
 
             ' The model copies the four values as entered, including any MinValue left in unset

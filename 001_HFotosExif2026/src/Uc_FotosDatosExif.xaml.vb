@@ -405,7 +405,7 @@ Public Class Uc_FotosDatosExif
         End Try
     End Sub
     Private Sub AccionCancelar()
-
+        ZClear()
     End Sub
     Private Sub AccionTerminar()
 

@@ -112,6 +112,26 @@ End Sub 'ControlPrincipal_ZBotonTerminarPulsado
 		e.Handled = True
 	End Sub 'MenuArchivoCloseCmd_Executed
 
+	''' <summary>
+	''' Cambia las fechas del directorio, como el botón [Ejecutar] del control.
+	''' </summary>
+	''' <param name="sender">Control que provoca el Evento</param>
+	''' <param name="e">Argumentos del Evento</param>
+	Private Sub MenuArchivoAceptar_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
+		ControlPrincipal.ZAccionBotonAceptar()
+		e.Handled = True
+	End Sub 'MenuArchivoAceptar_Click
+
+	''' <summary>
+	''' Ejecuta la acción [Cancelar] del control.
+	''' </summary>
+	''' <param name="sender">Control que provoca el Evento</param>
+	''' <param name="e">Argumentos del Evento</param>
+	Private Sub MenuArchivoCancelar_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
+		ControlPrincipal.ZAccionBotonCancelar()
+		e.Handled = True
+	End Sub 'MenuArchivoCancelar_Click
+
 #End Region 'Eventos del menu
 
 #Region "Auto Eventos"

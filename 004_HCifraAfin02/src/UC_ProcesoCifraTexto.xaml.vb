@@ -122,7 +122,7 @@ Public Class UC_ProcesoCifraTexto
     ''' This never throws. Blank input and any exception from the mail service both come back as an
     ''' invalid result with a message.
     ''' </summary>
-    Private Shared Function MensajeCorreoElectronico(paramTextoCifrado As String) As ValidationResult2026
+    Friend Shared Function MensajeCorreoElectronico(paramTextoCifrado As String) As ValidationResult2026
         Dim ResultadoDocValid As New ValidationResult2026(True, String.Empty)
 
         If String.IsNullOrWhiteSpace(paramTextoCifrado) Then

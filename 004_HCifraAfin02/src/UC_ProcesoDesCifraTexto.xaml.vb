@@ -68,6 +68,13 @@ Public Class UC_ProcesoDesCifraTexto
 
         ' Sonido al finalizar
         SystemSounds.Beep.Play()
+
+        ' The cipher text is the user's input here, so it stays in its box; a refused mail shows
+        ' its message where this tab shows its result.
+        Dim ResultadoDocValidUltima As Dll_Infraestructura2026.ValidationResult2026 = UC_ProcesoCifraTexto.MensajeCorreoElectronico(TextBoxCifrado.Text)
+        If Not ResultadoDocValidUltima.IsValid Then
+            TextBoxClaro.ZText = ResultadoDocValidUltima.ErrorContent.ToString()
+        End If
     End Sub
 
     Private Sub RCBotonEnviarEmilioCmd_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs)

@@ -6,4 +6,12 @@ Class MainWindow
         e.Handled = True
         Close()
     End Sub
+
+    ''' <summary>
+    ''' Ejecuta la acción Nuevo del control principal.
+    ''' </summary>
+    Private Sub MenuArchivoNewCmd_Executed(sender As Object, e As ExecutedRoutedEventArgs)
+        ControlPrincipal.ZAccionMenuFicheroNew()
+        e.Handled = True
+    End Sub
 End Class
