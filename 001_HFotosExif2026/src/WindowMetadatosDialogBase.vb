@@ -90,6 +90,51 @@ Public Class WindowMetadatosDialogBase
 
 #End Region 'Eventos del Windows
 
+#Region "Eventos del menu"
+
+	''' <summary>
+	''' Indica que la acción Nuevo siempre se puede ejecutar.
+	''' </summary>
+	''' <param name="sender">Control que provoca el Evento</param>
+	''' <param name="e">Argumentos del Evento</param>
+	''' <remarks></remarks>
+	Protected Sub MenuArchivoNewCmd_CanExecute(ByVal sender As Object, ByVal e As System.Windows.Input.CanExecuteRoutedEventArgs)
+		' New is always reported as executable, so its menu item stays enabled whatever the
+		' control's state.
+		e.CanExecute = True
+		e.Handled = True
+	End Sub 'MenuArchivoNewCmd_CanExecute
+
+
+	''' <summary>
+	''' MenuArchivoCloseCmd_Executed
+	''' </summary>
+	''' <param name="sender"></param>
+	''' <param name="e">Evento</param>
+	''' <remarks></remarks>
+	Protected Sub MenuArchivoCloseCmd_Executed(ByVal sender As Object, ByVal e As System.Windows.Input.ExecutedRoutedEventArgs)
+		' The Close command shares ZAccionMenuArchivoClose with the Terminar button, so both end
+		' the dialog the same way.
+		ZAccionMenuArchivoClose()
+		e.Handled = True
+	End Sub 'MenuArchivoCloseCmd_Executed
+
+#End Region 'Eventos del menu
+
+#Region "Auto Eventos"
+
+	''' <summary>
+	''' ZAccionMenuArchivoClose
+	''' </summary>
+	''' <remarks></remarks>
+	Public Sub ZAccionMenuArchivoClose()
+		' Close raises Closing, which is where the window geometry is written to the settings
+		' file.
+		Close()
+	End Sub
+
+#End Region 'Auto Eventos
+
 #Region "Funciones y Subs"
 
 #Region "Funciones de tratamiento de ficheros de propiedades del programa"

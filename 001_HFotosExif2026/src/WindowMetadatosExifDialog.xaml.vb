@@ -59,20 +59,6 @@ End Sub 'ControlPrincipal_ZBotonTerminarPulsado
 		e.Handled = True
 	End Sub 'MenuArchivoNewCmd_Executed
 
-
-	''' <summary>
-	''' Indica que la acción Nuevo siempre se puede ejecutar.
-	''' </summary>
-	''' <param name="sender">Control que provoca el Evento</param>
-	''' <param name="e">Argumentos del Evento</param>
-	''' <remarks></remarks>
-	Private Sub MenuArchivoNewCmd_CanExecute(ByVal sender As Object, ByVal e As System.Windows.Input.CanExecuteRoutedEventArgs)
-		' New is always reported as executable, so its menu item stays enabled whatever the
-		' control's state.
-		e.CanExecute = True
-		e.Handled = True
-	End Sub 'MenuArchivoNewCmd_CanExecute
-
 	''' <summary>
 	''' Ejecuta la acción Imprimir del control principal.
 	''' </summary>
@@ -84,21 +70,6 @@ End Sub 'ControlPrincipal_ZBotonTerminarPulsado
 		ControlPrincipal.ZAccionMenuFicheroPrint()
 		e.Handled = True
 	End Sub 'MenuArchivoPrintCmd_Executed
-
-
-	''' <summary>
-	''' MenuArchivoCloseCmd_Executed
-	''' </summary>
-	''' <param name="sender"></param>
-	''' <param name="e">Evento</param>
-	''' <remarks></remarks>
-	Private Sub MenuArchivoCloseCmd_Executed(ByVal sender As Object, ByVal e As System.Windows.Input.ExecutedRoutedEventArgs)
-		' The Close command shares ZAccionMenuArchivoClose with the Terminar button, so both end
-		' the dialog the same way.
-		ZAccionMenuArchivoClose()
-		e.Handled = True
-	End Sub 'MenuArchivoCloseCmd_Executed
-
 
 	''' <summary>
 	''' Graba los metadatos Exif, como el botón [Ejecutar] del control.
@@ -121,20 +92,6 @@ End Sub 'ControlPrincipal_ZBotonTerminarPulsado
 	End Sub 'MenuArchivoCancelar_Click
 
 #End Region 'Eventos del menu
-
-#Region "Auto Eventos"
-
-	''' <summary>
-	''' ZAccionMenuArchivoClose
-	''' </summary>
-	''' <remarks></remarks>
-	Public Sub ZAccionMenuArchivoClose()
-		' Close raises Closing, which is where the window geometry is written to the settings
-		' file.
-		Close()
-	End Sub
-
-#End Region 'Auto Eventos
 
 
 #End Region 'Code

@@ -75,28 +75,7 @@ Public Class MimeTypeEsImagenValidationRule
     ''' paramDescripcionDelProblema: Te dice lo ocurrido.
     ''' </summary>        
     Private Function ComponerMensajeParaErrorContent(ByVal paramIsValid As Boolean, ByVal paramNombreImagen As String, ByVal paramNombreDelError As String, ByVal paramDescripcionDelProblema As String) As String
-        ' The error name comes before the image name, which is the reverse of the parameter order.
-        ' Blank parts are left out together with their separator. Example for a valid file: " **
-        ' Imagen True  | C:\a.png | ". The width of -5 pads "True" to the length of "False", so
-        ' the bars line up.
-        Using sr As New StringWriter()
-            sr.Write(" ** Imagen {0,-5} |", Convert.ToString(paramIsValid))
-            If Not String.IsNullOrWhiteSpace(paramNombreDelError) Then
-                sr.Write(" {0} |", paramNombreDelError)
-            End If
-
-            If Not String.IsNullOrWhiteSpace(paramNombreImagen) Then
-                sr.Write(" {0} |", paramNombreImagen)
-            End If
-
-            If Not String.IsNullOrWhiteSpace(paramDescripcionDelProblema) Then
-                sr.Write(" {0} ", paramDescripcionDelProblema)
-            End If
-            sr.Write(" ")
-
-            sr.Flush()
-            Return sr.ToString()
-        End Using
+        Return Util.Log.TextoInformativoLog.ComponerMensajeParaErrorContent(paramIsValid, "Imagen", paramNombreImagen, paramNombreDelError, paramDescripcionDelProblema)
     End Function
 #End Region
 

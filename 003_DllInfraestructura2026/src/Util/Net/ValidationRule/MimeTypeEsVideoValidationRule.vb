@@ -63,23 +63,7 @@ Namespace Util.Net.ValidationRule
         ''' ") gives " ** Video False | C:\a.mp4 | No es un video   ".
         ''' </summary>
         Private Function ComponerMensajeParaErrorContent(paramIsValid As Boolean, paramNombreVideo As String, paramNombreDelError As String, paramDescripcionDelProblema As String) As String
-            Dim respuesta As String
-            Using sw As New StringWriter
-                sw.Write(" ** Video {0,-5} |", Convert.ToString(paramIsValid))
-                If Not String.IsNullOrWhiteSpace(paramNombreDelError) Then
-                    sw.Write(" {0} |", paramNombreDelError)
-                End If
-                If Not String.IsNullOrWhiteSpace(paramNombreVideo) Then
-                    sw.Write(" {0} |", paramNombreVideo)
-                End If
-                If Not String.IsNullOrWhiteSpace(paramDescripcionDelProblema) Then
-                    sw.Write(" {0} ", paramDescripcionDelProblema)
-                End If
-                sw.Write(" ")
-                sw.Flush()
-                respuesta = sw.ToString()
-            End Using
-            Return respuesta
+            Return Util.Log.TextoInformativoLog.ComponerMensajeParaErrorContent(paramIsValid, "Video", paramNombreVideo, paramNombreDelError, paramDescripcionDelProblema)
         End Function
 
         ''' <summary>
