@@ -356,7 +356,9 @@ Public Class WindowAyudaEsperaUnMomento
     ''' be down.
     ''' </summary>
     Private Sub Window_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        DragMove()
+        If e.ChangedButton = Input.MouseButton.Left AndAlso e.ButtonState = Input.MouseButtonState.Pressed Then
+            DragMove()
+        End If
     End Sub
 
     ''' <summary>
