@@ -134,12 +134,11 @@ Public Class FechasModelo : Inherits ModeloBase
                 Return
             End If
             ' The changing notification goes out before the field is written and the changed one
-            ' after it. Inside a setter, GetCurrentMethod().Name gives the accessor's name, the
-            ' property name with a set_ prefix, so that is the string listeners receive.
-            OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            ' after it. Both carry the property name, which is the string listeners receive.
+            OnPropertyChanging(NameOf(RutaEntradaFI))
 
             campoRutaEntradaFI = value
-            OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            OnPropertyChanged(NameOf(RutaEntradaFI))
         End Set
     End Property
 
@@ -163,10 +162,10 @@ Public Class FechasModelo : Inherits ModeloBase
             If value Is Nothing OrElse UtilFicheroFI.Equals(campoRutaSalidaFI, value) Then
                 Return
             End If
-            OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            OnPropertyChanging(NameOf(RutaSalidaFI))
 
             campoRutaSalidaFI = value
-            OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            OnPropertyChanged(NameOf(RutaSalidaFI))
         End Set
     End Property
 
@@ -210,13 +209,13 @@ Public Class FechasModelo : Inherits ModeloBase
             ' minute 5, second 0 gives "0007-03-09T08:05:00". That layout can be read back by
             ' TryParse in the getter. Fractions of a second are not written, so a later read
             ' returns the value truncated to whole seconds.
-            OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            OnPropertyChanging(NameOf(FechaExifDeTomaDT))
 
             campoFechaExifDeTomaDT = value
             ' The field and the EXIF text are updated together, because the getter re-parses
             ' DateTaken and would otherwise return the old date.
             objExifCargaDatosDeMetadatos.DateTaken = fechaStr
-            OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            OnPropertyChanged(NameOf(FechaExifDeTomaDT))
         End Set
 
     End Property
@@ -236,10 +235,10 @@ Public Class FechasModelo : Inherits ModeloBase
             ' No range check is made here. DATE_NULL is the marker for "no date", and
             ' SaveDatosToDisco skips dates holding it.
             If Not DateTime.Equals(campoFechaCreacionDT, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(FechaCreacionDT))
 
                 campoFechaCreacionDT = value
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(FechaCreacionDT))
             End If
         End Set
     End Property
@@ -257,10 +256,10 @@ Public Class FechasModelo : Inherits ModeloBase
         End Get
         Set(value As DateTime)
             If Not DateTime.Equals(campoFechaModificacionDT, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(FechaModificacionDT))
 
                 campoFechaModificacionDT = value
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(FechaModificacionDT))
             End If
         End Set
     End Property
@@ -278,10 +277,10 @@ Public Class FechasModelo : Inherits ModeloBase
         End Get
         Set(value As DateTime)
             If Not DateTime.Equals(campoFechaUltimoAccesoDT, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(FechaUltimoAccesoDT))
 
                 campoFechaUltimoAccesoDT = value
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(FechaUltimoAccesoDT))
             End If
         End Set
     End Property
@@ -303,13 +302,13 @@ Public Class FechasModelo : Inherits ModeloBase
         ''' </summary>
         ''' <param name="value"></param>
         Set(value As String)
-            ' The comparison ignores letter case in the current culture. Setting "FOTO" while
-            ' "Foto" is stored keeps "Foto" and raises no notification.
-            If Not String.Equals(campoTextoInformes, value, StringComparison.CurrentCultureIgnoreCase) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            ' The comparison is ordinal, so a text that differs only in letter case is stored
+            ' and notified.
+            If Not String.Equals(campoTextoInformes, value, StringComparison.Ordinal) Then
+                OnPropertyChanging(NameOf(TextoInformesString))
 
                 campoTextoInformes = value
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(TextoInformesString))
             End If
         End Set
     End Property
@@ -336,8 +335,8 @@ Public Class FechasModelo : Inherits ModeloBase
                 End Using
 
                 ' The result is assigned through TextoInformesString so that change notifications
-                ' reach data binding. An appended text is always longer, so the case-insensitive
-                ' equality check never drops it.
+                ' reach data binding. An appended text is always longer, so the equality check
+                ' never drops it.
                 TextoInformesString = msgTxtInfo
             End If
         End Set
@@ -942,12 +941,12 @@ Public Class FechasModelo : Inherits ModeloBase
             ' El propio objeto tiene que darnos la información
             Me.SetTextoInformesString = objExifCargaDatosDeMetadatos.ResultadoValidacion.ErrorContent.ToString
 
-            ' On this path the stored result is always flagged False, even when every date loaded.
-            ' Its content, the accumulated report text, carries the outcome.
-            Me.SetResultadoValidacion = New ValidationResult2026(False, Me.TextoInformesString)
+            ' On this path the load completed, so the stored result is flagged True.
+            ' Its content, the accumulated report text, carries the details.
+            Me.SetResultadoValidacion = New ValidationResult2026(True, Me.TextoInformesString)
 
 
-            ' Returns the stored result, so the IsValid property reports the same False from here
+            ' Returns the stored result, so the IsValid property reports the same True from here
             ' on.
             Return Me.ResultadoValidacion
 
