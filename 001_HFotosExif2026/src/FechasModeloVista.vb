@@ -10,7 +10,7 @@ Public Class FechasModeloVista
 #Region "Propiedades del objeto Modelo de datos de las Fechas de la imagen"
 
     ''' <summary>
-    ''' WithEvents routes the model's PropertyChanging events to ObjFechasModelo_PropertyChanged.
+    ''' WithEvents routes the model's PropertyChanging and PropertyChanged events to the handlers below.
     ''' Every property below reads and writes through this instance, so it must exist before any of
     ''' them is used. The constructor creates it.
     ''' </summary>
@@ -39,7 +39,7 @@ Public Class FechasModeloVista
             ' A Nothing value is ignored, and so is a file that UtilFicheroFI.Equals finds equal
             ' to the current one. Neither case raises a notification or writes a report line.
             If value IsNot Nothing AndAlso Not Dll_Infraestructura2026.Util.NomFic.UtilFicheroFI.Equals(ObjFechasModelo.RutaEntradaFI, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(NombreFicheroOriginalFI))
 
                 ObjFechasModelo.RutaEntradaFI = value
 
@@ -47,7 +47,7 @@ Public Class FechasModeloVista
                 ' SetTextoInformesString, which forwards it to the model.
                 SetTextoInformesString = $"Nombre de [Fichero Original] : {value}"
 
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(NombreFicheroOriginalFI))
             End If
         End Set
     End Property
@@ -64,7 +64,7 @@ Public Class FechasModeloVista
             ' DateTime.Equals compares ticks only. A value that differs just in Kind counts as
             ' equal, so it is neither stored nor reported.
             If Not DateTime.Equals(ObjFechasModelo.FechaExifDeTomaDT, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(FechaExifDeTomaDT))
 
                 ObjFechasModelo.FechaExifDeTomaDT = value
 
@@ -72,7 +72,7 @@ Public Class FechasModeloVista
                 ' 10:15:30.900 both appear as 10:15:30, even though each one is stored.
                 SetTextoInformesString = $"Fecha EXIF de toma : {value.ToString("yyyy-MM-dd HH:mm:ss")}"
 
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(FechaExifDeTomaDT))
             End If
         End Set
     End Property
@@ -89,13 +89,13 @@ Public Class FechasModeloVista
             ' Same guard as the other dates: an unchanged value raises no notifications and adds
             ' no line to the report.
             If Not DateTime.Equals(ObjFechasModelo.FechaCreacionDT, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(FechaCreacionDT))
 
                 ObjFechasModelo.FechaCreacionDT = value
 
                 SetTextoInformesString = $"Fecha de creación : {value.ToString("yyyy-MM-dd HH:mm:ss")}"
 
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(FechaCreacionDT))
             End If
         End Set
     End Property
@@ -112,13 +112,13 @@ Public Class FechasModeloVista
             ' Setting this property only changes the model's value. Writing the date to the file
             ' happens only when SaveDatosToDisco runs.
             If Not DateTime.Equals(ObjFechasModelo.FechaModificacionDT, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(FechaModificacionDT))
 
                 ObjFechasModelo.FechaModificacionDT = value
 
                 SetTextoInformesString = $"Fecha de modificación : {value.ToString("yyyy-MM-dd HH:mm:ss")}"
 
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(FechaModificacionDT))
             End If
         End Set
     End Property
@@ -135,13 +135,13 @@ Public Class FechasModeloVista
             ' The guard, the notifications and the report line follow the same pattern as the
             ' other three dates.
             If Not DateTime.Equals(ObjFechasModelo.FechaUltimoAccesoDT, value) Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanging(NameOf(FechaUltimoAccesoDT))
 
                 ObjFechasModelo.FechaUltimoAccesoDT = value
 
                 SetTextoInformesString = $"Fecha de último acceso : {value.ToString("yyyy-MM-dd HH:mm:ss")}"
 
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(FechaUltimoAccesoDT))
             End If
         End Set
     End Property
@@ -259,10 +259,18 @@ Public Class FechasModeloVista
 #Region "Propiedades propias de la clase [ModeloVistaBase]"
 
     ''' <summary>
-    ''' Each PropertyChanging raised by the model is relayed as this object's PropertyChanged, under
+    ''' Each PropertyChanging raised by the model is relayed as this object's PropertyChanging, under
     ''' the same property name.
     ''' </summary>
     Private Sub ObjFechasModelo_PropertyChanging(sender As Object, e As System.ComponentModel.PropertyChangingEventArgs) Handles ObjFechasModelo.PropertyChanging
+        OnPropertyChanging(e.PropertyName)
+    End Sub
+
+    ''' <summary>
+    ''' Each PropertyChanged raised by the model is relayed as this object's PropertyChanged, under
+    ''' the same property name.
+    ''' </summary>
+    Private Sub ObjFechasModelo_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles ObjFechasModelo.PropertyChanged
         OnPropertyChanged(e.PropertyName)
     End Sub
 
