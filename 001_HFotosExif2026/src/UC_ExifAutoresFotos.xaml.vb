@@ -252,7 +252,7 @@ Partial Public Class UC_ExifAutoresFotos
     ''' Propiedad de dependencia. Su valor, saldrá o entrará al control ControlMultilinea2026 según se trate de entrada o salida de datos 
     ''' a y desde el control de usuario.
     ''' </summary>
-    Public Shared ReadOnly ZTextProperty As DependencyProperty = DependencyProperty.Register("ZText", GetType(String), GetType(UC_ExifAutoresFotos), New PropertyMetadata("Valor por defecto", New PropertyChangedCallback(AddressOf OnZTextPropertyChanged)))
+    Public Shared ReadOnly ZTextProperty As DependencyProperty = DependencyProperty.Register("ZText", GetType(String), GetType(UC_ExifAutoresFotos), New PropertyMetadata(String.Empty, New PropertyChangedCallback(AddressOf OnZTextPropertyChanged)))
 
     ''' <summary>
     ''' Rutina que se llama cuando la propiedad de dependencia ZText es modificada agregando al control su valor.
@@ -263,7 +263,7 @@ Partial Public Class UC_ExifAutoresFotos
         ' The callback is shared, so the instance is recovered from target before the inner
         ' control is reached.
         Dim MiControl_UC_CustomControlMultiline = TryCast(target, UC_ExifAutoresFotos)
-        ' Setting ZText to Nothing leaves the inner text as it was. The "Valor por defecto"
+        ' Setting ZText to Nothing leaves the inner text as it was. The empty
         ' default never reaches the inner control, because WPF calls the callback only on a real
         ' change of value.
         If Not e.NewValue Is Nothing AndAlso Not MiControl_UC_CustomControlMultiline Is Nothing AndAlso Not MiControl_UC_CustomControlMultiline.ControlPrincipalTextBox Is Nothing Then
