@@ -321,7 +321,7 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                 ' the next read turns them back into the same enum values, so Maximized travels as
                 ' 2.
                 ini.WriteValue(varia, CADENA_WIN_TOP_MOST, Me.Topmost)
-                Dim val1 As Integer = Me.WindowState
+                Dim val1 As Integer = If(Me.WindowState = WindowState.Minimized, WindowState.Normal, Me.WindowState)
                 ini.WriteValue(varia, CADENA_WIN_WINDOW_STATE, val1)
                 Dim val2 As Integer = Me.Visibility
                 ini.WriteValue(varia, CADENA_WIN_WINDOW_VISIBILITY, val2)
