@@ -195,8 +195,8 @@ Public Class Uc_FotosDatosExif
                 Caption,
                 MessageBoxButton.OK, 'MessageBoxButton button = OK,
                 MessageBoxImage.Information, 'MessageBoxImage icon = None,
-                MessageBoxResult.No, 'MessageBoxResult defaultResult = OK,
-                MessageBoxOptions.DefaultDesktopOnly) 'MessageBoxOptions options = None)
+                MessageBoxResult.OK, 'MessageBoxResult defaultResult = OK,
+                MessageBoxOptions.None) 'MessageBoxOptions options = None)
             Return
         End If
 
@@ -336,10 +336,35 @@ Public Class Uc_FotosDatosExif
                                                                                             ControlAutores.ZValueChanged,
                                                                                             ControlApplicationName.ZValueChanged, ControlCopyright.ZValueChanged, ControlCameraModel.ZValueChanged, ControlCameraManufacturer.ZValueChanged
 
-        ' The edited text is not copied to the view-model here, so the button state follows
-        ' whatever the view-model already holds; this handler also leaves e.Handled unset, so
+        ' The edited text is copied to the view-model here, so the button state follows the
+        ' view-model; this handler also leaves e.Handled unset, so
         ' these events keep bubbling.
         If ControlBotonesAceptarCancelar IsNot Nothing Then
+            If sender Is ControlTitulo Then
+                ObjExifMetadatosModeloVista.Title = ControlTitulo.ZText
+            ElseIf sender Is ControlSubject Then
+                ObjExifMetadatosModeloVista.Subject = ControlSubject.ZText
+            ElseIf sender Is ControlRating Then
+                ObjExifMetadatosModeloVista.Rating = ControlRating.ZText
+            ElseIf sender Is ControlComment Then
+                ObjExifMetadatosModeloVista.Comment = ControlComment.ZText
+            ElseIf sender Is ControlApplicationName Then
+                ObjExifMetadatosModeloVista.ApplicationName = ControlApplicationName.ZText
+            ElseIf sender Is ControlCopyright Then
+                ObjExifMetadatosModeloVista.Copyright = ControlCopyright.ZText
+            ElseIf sender Is ControlCameraManufacturer Then
+                ObjExifMetadatosModeloVista.CameraManufacturer = ControlCameraManufacturer.ZText
+            ElseIf sender Is ControlCameraModel Then
+                ObjExifMetadatosModeloVista.CameraModel = ControlCameraModel.ZText
+            ElseIf sender Is ControlKeyWords Then
+                Using ObjCnv As New ReadOnlyCollection_To_StringConverter
+                    ObjExifMetadatosModeloVista.Keywords = ObjCnv.ConvertBack(ControlKeyWords.ControlPrincipalTextBox.ZText)
+                End Using
+            ElseIf sender Is ControlAutores Then
+                Using ObjCnv As New ReadOnlyCollection_To_StringConverter
+                    ObjExifMetadatosModeloVista.Author = ObjCnv.ConvertBack(ControlAutores.ControlPrincipalTextBox.ZText)
+                End Using
+            End If
             If ObjExifMetadatosModeloVista.IsHayModificacionesDeLosMetaDatos Then
                 ControlBotonesAceptarCancelar.ZBotones_TrueTrueTrue()
             Else
@@ -398,10 +423,11 @@ Public Class Uc_FotosDatosExif
             ControlBotonesAceptarCancelar.ZBotones_FalseTrueTrue()
 
         Catch ex As Exception
-            ' On failure the messages go only to the view-model's report setter; nothing in this
-            ' catch writes to ControlTextoInformes or changes the buttons.
+            ' On failure the messages go to the view-model's report setter and to
+            ' ControlTextoInformes; nothing in this catch changes the buttons.
             ObjExifMetadatosModeloVista.SetTextoInformesString = ex.Message
             ObjExifMetadatosModeloVista.SetTextoInformesString = "Problemas: Grabar los datos"
+            ControlTextoInformes.ZText = ex.Message & Environment.NewLine & "Problemas: Grabar los datos"
         End Try
     End Sub
     Private Sub AccionCancelar()
