@@ -92,12 +92,13 @@ Partial Public Class WindowTextBoxUnaLineaDialog
                 End If
                 ' These saved sizes replace the 500 by 110 set in the XAML, because Initialized
                 ' fires after the XAML properties are applied.
-                Me.Width = iniFileParamApp.GetDouble(miNombreClaseInitXML, CADENA_WIN_WIDTH, 450)
-                Me.Height = iniFileParamApp.GetDouble(miNombreClaseInitXML, CADENA_WIN_HEIGHT, 450)
+                Me.Width = iniFileParamApp.GetDouble(miNombreClaseInitXML, CADENA_WIN_WIDTH, Me.Width)
+                Me.Height = iniFileParamApp.GetDouble(miNombreClaseInitXML, CADENA_WIN_HEIGHT, Me.Height)
                 Me.Topmost = iniFileParamApp.GetBoolean(miNombreClaseInitXML, CADENA_WIN_TOP_MOST, False)
                 ' The stored integer maps onto WindowState as 0 Normal, 1 Minimized, 2 Maximized,
                 ' so the fallback 0 opens the window normal.
                 Me.WindowState = CType(iniFileParamApp.GetInt32(miNombreClaseInitXML, CADENA_WIN_WINDOW_STATE, 0), System.Windows.WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' Visibility has a Byte underlying type, so the Int32 is narrowed first; a stored
                 ' value above 255 raises an overflow that the Catch turns into the
                 ' InvalidOperationException, while 0 gives Visible, 1 Hidden and 2 Collapsed.
