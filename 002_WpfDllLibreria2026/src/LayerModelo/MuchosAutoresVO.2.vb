@@ -387,7 +387,7 @@ Namespace LayerModelo
                 Dim unaPersona As UnAutorVO = UnAutorVO.CreateNew
                 ' Author elements are matched by name at any depth. The root element's name is not
                 ' checked, so any well-formed document containing such elements loads.
-                Do While unXmlTextReader.Read()
+                Do While Not unXmlTextReader.EOF
                     ' Si es un nodo de tipo elemento
                     If ((unXmlTextReader.NodeType = Xml.XmlNodeType.Element) AndAlso (unXmlTextReader.Name.Equals(unaPersona.XMLGetNombreNodoRaiz))) Then
                         '' Deserializamos una Persona
@@ -402,6 +402,8 @@ Namespace LayerModelo
                         ''
                         '' Para cada Persona (Autor) 
                         Me.Add(unaPersona)
+                    Else
+                        unXmlTextReader.Read()
                     End If
                 Loop
                 ''
