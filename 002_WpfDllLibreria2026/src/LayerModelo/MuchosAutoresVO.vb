@@ -390,14 +390,14 @@ Namespace LayerModelo
 
                     ' Every element named like an author's root node is accepted at any depth.
                     ' Other elements, including this collection's own root, are just stepped over.
-                    If reader.NodeType = System.Xml.XmlNodeType.Element AndAlso reader.Name.Equals(unAutorVO.XMLGetNombreNodoRaiz) Then
+                    While reader.NodeType = System.Xml.XmlNodeType.Element AndAlso reader.Name.Equals(unAutorVO.XMLGetNombreNodoRaiz)
                         ' ReadOuterXml returns the whole author element, with its children, and
                         ' moves the reader past its end tag.
                         Dim texto As String = reader.ReadOuterXml
                         unAutorVO = UnAutorVO.CreateNew
                         unAutorVO.XMLFromCadena(texto)
                         Me.Add(unAutorVO)
-                    End If
+                    End While
                 End While
 
             Catch ex As System.Xml.XmlException
