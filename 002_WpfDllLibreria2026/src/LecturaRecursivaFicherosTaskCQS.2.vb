@@ -203,8 +203,8 @@ Public Class LecturaRecursivaFicherosTaskCQS
         sw.WriteLine("*Valor del directorio: [El directorio tiene un valor NULL (no esta declarado)]")
         resultadoBoolean = False
       Else
-        ' DirectoryInfo caches Exists after its first read. A folder created or deleted later
-        ' may not be seen without a refresh.
+        ' DirectoryInfo caches Exists after its first read, so it is refreshed before each check.
+        Me.DirectorioInicialDeBusquedaDI.Refresh()
         If Me.DirectorioInicialDeBusquedaDI.Exists = False Then
           sw.WriteLine("Ha ocurrido un error")
           sw.WriteLine("*Valor [Permitir Búsquedas Recursivas En Subdirectorios] [{0}]", Me.PermitirBusquedasRecursivasEnSubdirectorios)
