@@ -308,6 +308,9 @@ Public Class UC_OpenFolder2024MasCopiaSeguridad
             If Not Me.ControlCopiaDeSeguridad.ZCheckBoxHacerCopiasDeSeguridad Then
                 res = New ValidationResult2026(False, "Proceso [CopiaDirectorio] No se ejecuta porque el check esta desactivado")
                 todoOk = False
+            ElseIf String.IsNullOrWhiteSpace(Me.ControlCopiaDeSeguridad.ZDirectorioDondeSeHaceLaCopia) Then
+                res = New ValidationResult2026(False, "Proceso [CopiaDirectorio] No se ejecuta porque el [Directorio Copia de seguridad] esta vacío")
+                todoOk = False
             End If
         End If
 
@@ -434,6 +437,7 @@ Public Class UC_OpenFolder2024MasCopiaSeguridad
                                                          CultureInfo.CurrentCulture)
                         If res1.IsValid Then
                             Dim test As DirectoryInfo = New DirectoryInfo(Me.ControlCopiaDeSeguridad.ZDirectorioDondeSeHaceLaCopia)
+                            dirDPathCopiaSeguridad = test
                             'Los siguientes contiene un valor
                             If test.Exists Then
                                 ' The backup folder must not exist yet, while the source folder
@@ -457,7 +461,7 @@ Public Class UC_OpenFolder2024MasCopiaSeguridad
 
         End If
 
-        If IsNothing(dirDPathSeleccionOpenFolder) = False OrElse
+        If IsNothing(dirDPathSeleccionOpenFolder) = False AndAlso
             IsNothing(dirDPathCopiaSeguridad) = False Then
             If UtilDirectorios.Equals(dirDPathSeleccionOpenFolder, dirDPathCopiaSeguridad) Then
                 listaProblemas.Add("ERROR - Regla de negocio, Los directorios [Inicial de búsqueda] y [Directorio Copia de seguridad] deben ser DIFERENTES")
@@ -563,6 +567,8 @@ Public Class UC_OpenFolder2024MasCopiaSeguridad
             Else
                 res = New ValidationResult2026(True, Me.ControlCopiaDeSeguridad.ZDirectorioDondeSeHaceLaCopia)
             End If
+        Else
+            Return
         End If
 
         If res.IsValid = todoOk Then
