@@ -160,7 +160,7 @@ Partial Public Class Uc_Wpf_TextBoxMultilineaMensajesInformativosTask
             If (Me.ControlTextBoxMultilinea Is Nothing) Then
                 Return False
             End If
-            Return Not Me.ControlTextBoxMultilinea.IsReadOnly
+            Return Me.ControlTextBoxMultilinea.IsReadOnly
         End Get
         Set(value As Boolean)
             If (Me.ControlTextBoxMultilinea Is Nothing) Then
