@@ -122,6 +122,8 @@ Public Class UC_Wpf_BotonesAceptarCancelar
     Private Sub ButtonAceptar_IsEnabledChanged(sender As Object, e As DependencyPropertyChangedEventArgs) _
         Handles ButtonAceptar.IsEnabledChanged
         ' Este codigo se ejecuta cuando cambia la propiedad IsEnabledChanged enabled. Es un evento de la propiedad
+        ' Si el control contenedor esta deshabilitado, el cambio es heredado y no se guarda en la propiedad
+        If Not IsEnabled Then Return
         ZBotonAceptarIsEnabled = CBool(e.NewValue)
     End Sub
 
