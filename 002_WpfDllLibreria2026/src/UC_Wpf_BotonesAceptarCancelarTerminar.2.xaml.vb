@@ -142,7 +142,7 @@ Public Class UC_Wpf_BotonesAceptarCancelarTerminar
         Dim vfila As UC_Wpf_BotonesAceptarCancelarTerminar = TryCast(target, UC_Wpf_BotonesAceptarCancelarTerminar)
 
         'We just call out to update the logic here and take the value directly out of DependencyPropertyChangedEventArgs
-        vfila.ButtonEjecutar.IsEnabled = CBool(e.NewValue)
+        If vfila.ButtonEjecutar.IsEnabled <> CBool(e.NewValue) Then vfila.ButtonEjecutar.IsEnabled = CBool(e.NewValue)
     End Sub
 
     ' Evento para cuando cambio la Dependency Property (en codigo dentro de la propiedad)
@@ -189,7 +189,7 @@ Public Class UC_Wpf_BotonesAceptarCancelarTerminar
         Dim vfila As UC_Wpf_BotonesAceptarCancelarTerminar = TryCast(target, UC_Wpf_BotonesAceptarCancelarTerminar)
 
         'We just call out to update the logic here and take the value directly out of DependencyPropertyChangedEventArgs
-        vfila.ButtonCancelar.IsEnabled = CBool(e.NewValue)
+        If vfila.ButtonCancelar.IsEnabled <> CBool(e.NewValue) Then vfila.ButtonCancelar.IsEnabled = CBool(e.NewValue)
     End Sub
 
     ' Evento para cuando cambio la Dependency Property (en codigo dentro de la propiedad)
@@ -230,7 +230,7 @@ Public Class UC_Wpf_BotonesAceptarCancelarTerminar
         Dim vfila As UC_Wpf_BotonesAceptarCancelarTerminar = TryCast(target, UC_Wpf_BotonesAceptarCancelarTerminar)
 
         'We just call out to update the logic here and take the value directly out of DependencyPropertyChangedEventArgs
-        vfila.ButtonTerminar.IsEnabled = CBool(e.NewValue)
+        If vfila.ButtonTerminar.IsEnabled <> CBool(e.NewValue) Then vfila.ButtonTerminar.IsEnabled = CBool(e.NewValue)
     End Sub
 
     ' Evento para cuando cambio la Dependency Property (en codigo dentro de la propiedad)
