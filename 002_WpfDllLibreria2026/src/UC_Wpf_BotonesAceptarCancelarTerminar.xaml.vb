@@ -12,6 +12,9 @@ Imports UC_Wpf_BotonesAceptarCancelarTerminar = Wpf_Dll_Libreria_2026.UC_Wpf_Bot
 ''' </summary>
 Public Class UC_Wpf_BotonesAceptarCancelarTerminar
 
+    ' True while a button's IsEnabledChanged handler copies its state into the property.
+    Private _copiandoEstadoBoton As Boolean
+
     ''' <summary>
     ''' Worked start state: the three IsEnabled assignments set each button's local IsEnabled to
     ''' True, and the Cancelar one also sets ZBotonCancelarCanExecute True.
@@ -120,7 +123,7 @@ Public Class UC_Wpf_BotonesAceptarCancelarTerminar
     End Property
     Private Shared Sub OnZBotonEjecutarIsEnabledChanged(ByVal target As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
         Dim ctr As UC_Wpf_BotonesAceptarCancelarTerminar = TryCast(target, UC_Wpf_BotonesAceptarCancelarTerminar)
-        ctr.ButtonEjecutar.IsEnabled = e.NewValue
+        If Not ctr._copiandoEstadoBoton Then ctr.ButtonEjecutar.IsEnabled = e.NewValue
     End Sub
 
     ''' <summary>
@@ -128,7 +131,9 @@ Public Class UC_Wpf_BotonesAceptarCancelarTerminar
     ''' DependencyProperty callbacks run only on a real change, the two do not loop.
     ''' </summary>
     Private Sub ButtonEjecutar_IsEnabledChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles ButtonEjecutar.IsEnabledChanged
+        _copiandoEstadoBoton = True
         ZBotonEjecutarIsEnabled = e.NewValue
+        _copiandoEstadoBoton = False
     End Sub
 
 
@@ -154,15 +159,17 @@ Public Class UC_Wpf_BotonesAceptarCancelarTerminar
     End Property
     Private Shared Sub OnZBotonCancelarIsEnabledChanged(ByVal target As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
         Dim ctr As UC_Wpf_BotonesAceptarCancelarTerminar = TryCast(target, UC_Wpf_BotonesAceptarCancelarTerminar)
-        ctr.ButtonCancelar.IsEnabled = e.NewValue
+        If Not ctr._copiandoEstadoBoton Then ctr.ButtonCancelar.IsEnabled = e.NewValue
         ctr.InvalidateVisual()
         ctr.InvalidateVisual()
     End Sub
 
     Private Sub ButtonCancelar_IsEnabledChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles ButtonCancelar.IsEnabledChanged
-        ' Goes through the property setter, so any change in the button's effective enabled state
-        ' also rewrites ZBotonCancelarCanExecute.
-        ZBotonCancelarIsEnabled = e.NewValue
+        ' Bypasses the property setter, so the button's effective enabled state does not
+        ' rewrite ZBotonCancelarCanExecute.
+        _copiandoEstadoBoton = True
+        SetValue(ZBotonCancelarIsEnabledProperty, e.NewValue)
+        _copiandoEstadoBoton = False
     End Sub
 
 
@@ -182,11 +189,13 @@ Public Class UC_Wpf_BotonesAceptarCancelarTerminar
     End Property
     Private Shared Sub OnZBotonTerminarIsEnabledChanged(ByVal target As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
         Dim ctr As UC_Wpf_BotonesAceptarCancelarTerminar = TryCast(target, UC_Wpf_BotonesAceptarCancelarTerminar)
-        ctr.ButtonTerminar.IsEnabled = e.NewValue
+        If Not ctr._copiandoEstadoBoton Then ctr.ButtonTerminar.IsEnabled = e.NewValue
     End Sub
 
     Private Sub ButtonTerminar_IsEnabledChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles ButtonTerminar.IsEnabledChanged
+        _copiandoEstadoBoton = True
         ZBotonTerminarIsEnabled = e.NewValue
+        _copiandoEstadoBoton = False
     End Sub
 
 #Region "version Final Que se NOS habia OLVIDADO NO lo habiamos  TERMINADO"
