@@ -110,10 +110,12 @@ Public Class UC_Wpf_BotonesEjecutarCancelar
 
     ''' <summary>
     ''' Writes the button's effective enabled state back into the property, so a change from any
-    ''' source, including a disabled parent, ends up in ZBotonEjecutarIsEnabled.
+    ''' source other than a disabled parent or ancestor ends up in ZBotonEjecutarIsEnabled.
     ''' </summary>
     Private Sub ButtonEjecutar_IsEnabledChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles ButtonEjecutar.IsEnabledChanged
-        ZBotonEjecutarIsEnabled = e.NewValue
+        If IsEnabled Then
+            ZBotonEjecutarIsEnabled = e.NewValue
+        End If
     End Sub
 
 
