@@ -32,6 +32,11 @@ Public Class UC_Wpf_StatusBar2024
 
     Private Sub UC_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         HacerTrabajo()
+        temporizador.Start()
+    End Sub
+
+    Private Sub UC_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        temporizador.Stop()
     End Sub
 
     'UN TEMPORIZADOR PARA MEJORAR LOS ICONOS DE ESTATUS DE RED (ONLINE/OFFLINE) E (INTERNET DISPONIBLE / NO DISPONIBLE)
@@ -56,7 +61,7 @@ Public Class UC_Wpf_StatusBar2024
         'DEFINIMOS EL TEMPORIZADOR
         temporizador = New DispatcherTimer() : temporizador.Interval = TimeSpan.FromSeconds(2)
         ' DispatcherTimer ticks on the UI thread, so ManejoIconos can set Visibility directly.
-        ' Only an exception in ManejoIconos stops it.
+        ' An exception in ManejoIconos or unloading the control stops it.
         AddHandler temporizador.Tick, AddressOf Temporizador_Tick ' Hora de iniciar
         temporizador.Start()
 
@@ -145,7 +150,7 @@ Public Class UC_Wpf_StatusBar2024
                 End If
             End Using
         Catch ex As Exception
-            ' After any exception the timer stops for good and the icons keep their last state.
+            ' After any exception the timer stops until the control is loaded again and the icons keep their last state.
             Console.WriteLine("Error en el evento: " & ex.Message)
             ' Detener el temporizador si hay un error grave
             temporizador.Stop()
