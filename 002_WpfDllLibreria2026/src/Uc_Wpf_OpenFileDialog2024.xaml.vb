@@ -453,7 +453,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
 
     Public ReadOnly Property ZHayErrores As Boolean
         Get
-            Return String.IsNullOrWhiteSpace(Me.DescripcionDelError)
+            Return Not String.IsNullOrWhiteSpace(Me.DescripcionDelError)
         End Get
     End Property
 
