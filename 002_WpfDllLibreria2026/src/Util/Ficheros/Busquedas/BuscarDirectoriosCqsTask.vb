@@ -337,9 +337,13 @@ Namespace Util.Ficheros.Busquedas
                 'Grabar los contadores en el log
                 Me.log.WriteEntry(Me.Contadores.ToInforme())
 
-                ' Set after the walk whether or not a recursive call stopped early on
-                ' cancellation.
-                Me.TaskStatus = Threading.Tasks.TaskStatus.RanToCompletion
+                ' Set after the walk unless a recursive call stopped early on
+                ' cancellation, which fails the result.
+                If Me.TaskStatus = Threading.Tasks.TaskStatus.Canceled Then
+                    Me.SetResultadoValidacion = New ValidationResult2026(False, "Tarea cancelada por el usuario")
+                Else
+                    Me.TaskStatus = Threading.Tasks.TaskStatus.RanToCompletion
+                End If
 
             Catch ex As Exception
 
@@ -453,9 +457,9 @@ Namespace Util.Ficheros.Busquedas
             ' Comprobar si hay más subdirectorios
             For Each strDirectorio In Directory.GetDirectories(paramDirectorioString)
 
-                ' Children are passed to the recursive call as returned by
-                ' Directory.GetDirectories.
-                paramDirectorioString = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(paramDirectorioString)
+                ' Children are normalised to end with a separator before the recursive
+                ' call.
+                strDirectorio = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(strDirectorio)
                 CargarDirectoriosRecursiva(strDirectorio)
 
             Next
