@@ -158,9 +158,9 @@ Public Class BuscarFicherosCqsTask
     ''' </summary>
     Protected Sub CargarFicheros()
 
-        ' The file counts of this run live in this local dictionary and feed the log and the
-        ' closing progress messages. It is new on each call, so each run's totals start at zero.
-        Dim objDiccionarioContadores As IDiccionarioContadores = DiccionarioContadores.CreateNew()
+        ' The file counts of this run go to the Contadores property and feed the log, the closing
+        ' progress messages and ToInforme. Like the collection, they are not reset between runs.
+        Dim objDiccionarioContadores As IDiccionarioContadores = Me.Contadores
 
         ' Inicializando, creando objetos que voy a utilizar en el proceso
         MyBase.SetResultadoValidacion = ValidationResult2026.ValidResult
