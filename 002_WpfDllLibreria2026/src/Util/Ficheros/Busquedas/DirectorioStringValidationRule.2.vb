@@ -293,7 +293,6 @@ Namespace Util.Ficheros.Busquedas
                             ' matches.
                             If (OpcionesDeBusqueda.PermitirDirectoriosRaizDeUnidades AndAlso
                                 String.Equals(DriveInfo.Name.ToUpper(), DirectorioQueSeAnalizaString.ToUpper())) Then
-                                lComponenteBooleanoDeValidacion = True
                                 lComponenteCadenaMensaje = ComponerMensajeParaErrorContent(True, DirectorioQueSeAnalizaString, lTipoProblemaValidacion, "Se permite la exploración de directorio raíz de unidades (Hidden + System)")
                                 lListaMensajesError.Add(lComponenteCadenaMensaje)
                             Else 'If (OpcionesDeBusqueda.PermitirDirectoriosRaizDeUnidades AndAlso
@@ -312,8 +311,7 @@ Namespace Util.Ficheros.Busquedas
 
                             Else 'If (Not OpcionesDeBusqueda.PermitirDirectoriosOcultos) Then
 
-                                lComponenteBooleanoDeValidacion = True
-                                lComponenteCadenaMensaje = ComponerMensajeParaErrorContent(lComponenteBooleanoDeValidacion, DirectorioQueSeAnalizaString, lTipoProblemaValidacion, "OBSERVACION - Se permiten directorios ocultos, y El directorio es oculto (Hidden)")
+                                lComponenteCadenaMensaje = ComponerMensajeParaErrorContent(True, DirectorioQueSeAnalizaString, lTipoProblemaValidacion, "OBSERVACION - Se permiten directorios ocultos, y El directorio es oculto (Hidden)")
                                 lListaMensajesError.Add(lComponenteCadenaMensaje)
 
                             End If 'If (Not OpcionesDeBusqueda.PermitirDirectoriosOcultos) Then
@@ -333,7 +331,6 @@ Namespace Util.Ficheros.Busquedas
                             Dim DriveInfo As New DriveInfo(DirectorioQueSeAnalizaString)
 
                             If (String.Equals(DriveInfo.Name.ToUpper(), DirectorioQueSeAnalizaString.ToUpper())) Then
-                                lComponenteBooleanoDeValidacion = True
                                 lComponenteCadenaMensaje = ComponerMensajeParaErrorContent(True, DirectorioQueSeAnalizaString, lTipoProblemaValidacion, "Se permite la exploración de directorio raíz de unidades")
                                 lListaMensajesError.Add(lComponenteCadenaMensaje)
                             Else 'If (String.Equals(DriveInfo.Name.ToUpper, DirectorioQueSeAnalizaString.ToUpper))
