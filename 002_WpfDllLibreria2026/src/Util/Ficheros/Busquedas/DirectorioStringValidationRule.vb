@@ -235,14 +235,14 @@ Namespace Util.Ficheros.Busquedas
                                                                               , tipoAnomaliaEncontrada _
                                                                               , "OBSERVACION - Se permiten nombres de directorio que no existen en disco, pero este directorio no existe en el disco")
                      ' Missing folders are allowed here, so only a note is added and the remaining
-                     ' checks still run on the same DirectoryInfo.
+                     ' checks, which need the folder on disk, are skipped.
                      listaMensajesAMostrar.Add(mensajeRetornoValidacion)
                   End If
                End If
 
                ' Verificar si es un directorio vacío, luego en función de que esté o no permitido 
                ' para analizar vamos establecer si continuamos o no con la exploración
-               If directorioQueSeAnaliza.GetDirectories().Count = 0 AndAlso directorioQueSeAnaliza.GetFiles().Count = 0 Then
+               If directorioQueSeAnaliza.Exists AndAlso directorioQueSeAnaliza.GetDirectories().Count = 0 AndAlso directorioQueSeAnaliza.GetFiles().Count = 0 Then
                   ' A folder counts as empty only when both listings return zero entries. Each
                   ' call reads the whole listing of the folder just to count it. A folder that
                   ' cannot be listed raises UnauthorizedAccessException, which is caught below.
@@ -269,7 +269,7 @@ Namespace Util.Ficheros.Busquedas
                End If
 
                ' El directorio se puede explorar en función de que tenga o no el atributo ReadOnly
-               If (directorioQueSeAnaliza.Attributes And System.IO.FileAttributes.ReadOnly) = System.IO.FileAttributes.ReadOnly Then
+               If directorioQueSeAnaliza.Exists AndAlso (directorioQueSeAnaliza.Attributes And System.IO.FileAttributes.ReadOnly) = System.IO.FileAttributes.ReadOnly Then
                   ' The test masks Attributes with ReadOnly, so the flag is detected whatever
                   ' other attribute bits are set alongside it.
                   tipoAnomaliaEncontrada = TipoProblemaValidacionE.DirectoryReadOnly
@@ -299,7 +299,7 @@ Namespace Util.Ficheros.Busquedas
                Dim esHidden_y_System As Boolean = False
                ' Hidden folders split two ways. Hidden plus System is handled as a possible drive
                ' root, while Hidden alone is governed by PermitirDirectoriosOcultos.
-               If (directorioQueSeAnaliza.Attributes And System.IO.FileAttributes.Hidden) = System.IO.FileAttributes.Hidden Then
+               If directorioQueSeAnaliza.Exists AndAlso (directorioQueSeAnaliza.Attributes And System.IO.FileAttributes.Hidden) = System.IO.FileAttributes.Hidden Then
 
                   ' DirectorySystem is set first and is kept only when the System bit is also
                   ' present. Otherwise it is replaced by DirectoryHidden in the Else branch.
@@ -321,7 +321,6 @@ Namespace Util.Ficheros.Busquedas
                      ' raises ArgumentException, caught below.
                      If OpcionesDeBusqueda.PermitirDirectoriosRaizDeUnidades AndAlso
                             String.Equals(unidad.Name.ToUpper, DirectorioQueSeAnalizaString.ToUpper) Then
-                        ResultadoIsValidValue = True
                         mensajeRetornoValidacion = ComponerMensajeParaErrorContent(True _
                                                                                  , DirectorioQueSeAnalizaString _
                                                                                  , tipoAnomaliaEncontrada _
@@ -352,9 +351,8 @@ Namespace Util.Ficheros.Busquedas
                         listaMensajesAMostrar.Add(mensajeRetornoValidacion)
                      Else
                         ' Hidden folders are allowed in this branch. It records an OBSERVACION
-                        ' line and sets the flag to True.
-                        ResultadoIsValidValue = True
-                        mensajeRetornoValidacion = ComponerMensajeParaErrorContent(ResultadoIsValidValue _
+                        ' line marked True and leaves the flag as it was.
+                        mensajeRetornoValidacion = ComponerMensajeParaErrorContent(True _
                                                                                 , DirectorioQueSeAnalizaString _
                                                                                 , tipoAnomaliaEncontrada _
                                                                                 , "OBSERVACION - Se permiten directorios ocultos, y El directorio es oculto (Hidden)")
@@ -367,7 +365,7 @@ Namespace Util.Ficheros.Busquedas
                ' El directorio se puede explorar en función de que tenga o no el atributo System
                ' Los directorio que son raíz de una unidad o un directorio del sistema puede tener o el atributo ReadOnly,
                ' o Hidden + System
-               If esHidden_y_System = False AndAlso (directorioQueSeAnaliza.Attributes And System.IO.FileAttributes.System) = System.IO.FileAttributes.System Then
+               If esHidden_y_System = False AndAlso directorioQueSeAnaliza.Exists AndAlso (directorioQueSeAnaliza.Attributes And System.IO.FileAttributes.System) = System.IO.FileAttributes.System Then
                   ' This is reached only for folders with the System bit and without the Hidden
                   ' bit, because the Hidden plus System case already set esHidden_y_System.
                   tipoAnomaliaEncontrada = TipoProblemaValidacionE.DirectorySystem
@@ -379,7 +377,6 @@ Namespace Util.Ficheros.Busquedas
                      ' The comparison is the same case-insensitive drive-name test used in the
                      ' Hidden plus System branch.
                      If String.Equals(unidad.Name.ToUpper, DirectorioQueSeAnalizaString.ToUpper) Then
-                        ResultadoIsValidValue = True
                         mensajeRetornoValidacion = ComponerMensajeParaErrorContent(True _
                                                                                  , DirectorioQueSeAnalizaString _
                                                                                  , tipoAnomaliaEncontrada _
