@@ -173,6 +173,7 @@ Public Class NombreFicheroStringValidationRule
                     Return Me.ResultadoValidacion
                 End If
             Catch ex As Exception
+                vResultadoLocalBool = False
                 vTipoProblemaLocalValidacionE = TipoProblemaValidacionE.Exception
                 vResultadoLocalString = ComponerMensajeParaErrorContent(False, MethodBase.GetCurrentMethod().Name, vTipoProblemaLocalValidacionE, [String].Format("ERROR - La ruta de acceso especificada no es válida [{0}] - [{1}]", vDirectorioDelFichero, ex.Message))
                 _ResultadoValidacion = New ResultadoValidacionPersonalizada(vResultadoLocalBool, vTipoProblemaLocalValidacionE, vResultadoLocalString)
@@ -202,9 +203,11 @@ Public Class NombreFicheroStringValidationRule
 
                 ' Opens the file and closes it at once as an access probe. Any exception thrown
                 ' while opening is sorted by type in the Catch blocks below.
-                vFileStream = File.Open(vNombreFicheroFileInfo.FullName, System.IO.FileMode.Open)
-                vFileStream.Close()
-                vFileStream = Nothing
+                If vNombreFicheroFileInfo.Exists Then
+                    vFileStream = File.Open(vNombreFicheroFileInfo.FullName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                    vFileStream.Close()
+                    vFileStream = Nothing
+                End If
 
                 ' For a missing file, the checks stop here whether or not such files are allowed.
                 ' The allowed case keeps the flag True with problem type FileNotFoundException,
@@ -321,6 +324,7 @@ Public Class NombreFicheroStringValidationRule
                 vResultadoLocalBool = False
                 vTipoProblemaLocalValidacionE = TipoProblemaValidacionE.ArgumentException
                 vResultadoLocalString = ComponerMensajeParaErrorContent(vResultadoLocalBool, MethodBase.GetCurrentMethod().Name, vTipoProblemaLocalValidacionE, [String].Format("ERROR -  La cadena de entrada tiene un valor [Empty] o [WhiteSpace] -  {0} ", ex.Message))
+                vListMensajesLocalList.Add(vResultadoLocalString)
 
             Catch ex As UnauthorizedAccessException
 
