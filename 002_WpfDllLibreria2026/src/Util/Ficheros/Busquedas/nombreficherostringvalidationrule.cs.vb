@@ -202,7 +202,7 @@ Public Class NombreFicheroStringValidationRule
 		'
 		Dim DirectorioAnalizado As String = IO.Path.GetDirectoryName(Me.NombreCompletoFicheroQueSeAnalizaString)
 		'
-		If DirectorioAnalizado.Length > 3 Then
+		If DirectorioAnalizado IsNot Nothing AndAlso DirectorioAnalizado.Length > 3 Then
 			'
 			Try
 				'
@@ -229,6 +229,7 @@ Public Class NombreFicheroStringValidationRule
 				'
 			Catch ex As Exception
 				'
+				resultadoCodigo = False
 				tipoProblema = TipoProblemaValidacionE.Exception
 				mensaje = NombreFicheroStringValidationRule.ComponerMensajeParaErrorContent(False,
 							MethodBase.GetCurrentMethod().Name,
@@ -276,13 +277,15 @@ Public Class NombreFicheroStringValidationRule
 			' Grab a file stream to make sure we can access the file
 			' This checks that if it is in use, we know it here
 			'
-			strm = IO.File.Open(filaux.FullName, IO.FileMode.Open)
-			' File.Open with FileMode.Open asks for read/write access with no sharing, so a file
-			' held by another process throws IOException here. A missing file throws
-			' FileNotFoundException, which the IOException catch handles. The stream is closed at
-			' once because it only probes access.
-			strm.Close()
-			strm = Nothing
+			If filaux.Exists = True Then
+				strm = IO.File.Open(filaux.FullName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+				' File.Open with FileMode.Open asks for read access with no sharing, so a file
+				' held by another process throws IOException here. It is only tried when the file
+				' exists, so missing files are handled by the check below. The stream is closed at
+				' once because it only probes access.
+				strm.Close()
+				strm = Nothing
+			End If
 			'
 			'Comprobamos si existe
 			If filaux.Exists = False Then
@@ -419,6 +422,7 @@ Public Class NombreFicheroStringValidationRule
 							MethodBase.GetCurrentMethod().Name,
 							tipoProblema,
 							$"ERROR -  La cadena de entrada tiene un valor [Empty] o [WhiteSpace] -  {excepcion.Message} ")
+			lstProblemas.Add(mensaje)
 			'
 		Catch excepcion As UnauthorizedAccessException
 			'
