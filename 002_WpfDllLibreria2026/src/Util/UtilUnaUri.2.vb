@@ -360,7 +360,7 @@ Friend Class UtilUnaUri
         '****************************************
         If Not esValida Then
             Dim temp As Integer = pUnaDireccionURI.IndexOf("@", 0)
-            If temp <> -1 Then
+            If temp <> -1 AndAlso Left(pUnaDireccionURI, Uri.UriSchemeHttp.Length + 1).ToLower <> Uri.UriSchemeHttp & ":" Then
                 esValida = True
                 respuesta = Uri.UriSchemeMailto & ":" & pUnaDireccionURI : esUnTipoSinCorreoElectronico = True
             End If
