@@ -480,7 +480,8 @@ Namespace Util
 
         'Prueba con una direccion del tipo usuario@dominio
         If continuar = False Then
-            If pUnaDireccionURI.IndexOf("@", 0) <> -1 Then
+            If pUnaDireccionURI.IndexOf("@", 0) <> -1 _
+               AndAlso Left(pUnaDireccionURI, Uri.UriSchemeHttp.Length + 1).ToLower() <> Uri.UriSchemeHttp & ":" Then
                 continuar = True
                 preResult = Uri.UriSchemeMailto & ":" & pUnaDireccionURI
                 continuarMailto = True
