@@ -122,8 +122,8 @@ Public Class VisorTextoFlowDocumentCQS2027
     Public ReadOnly Property ValorSalidaString() As String
         Get
             ' Stays empty after construction. Execute fills it with the input text only when
-            ' CanExecute returns True. Dispose sets the field to Nothing, and Execute disposes
-            ' right after the window closes, so a caller reading it after Execute gets Nothing.
+            ' CanExecute returns True. Dispose sets the field to Nothing, but Execute keeps the
+            ' value across the Dispose it runs after the window closes, so a caller can read it.
             Return campoValorSalidaString
         End Get
     End Property
@@ -403,7 +403,10 @@ Public Class VisorTextoFlowDocumentCQS2027
             ' instance is used by Execute only once.
             ShowDialog()
             'Terminado el proyecto - Limpiar
+            ' The output value is kept across the cleanup so the caller can read it after Execute.
+            Dim valorSalida As String = campoValorSalidaString
             Dispose()
+            campoValorSalidaString = valorSalida
         Else
             ' CanExecute already built this message once; calling the helper again rebuilds the
             ' same text, rewrites ResultadoValidacion and hands the text to the box.
@@ -1150,8 +1153,8 @@ Public Class VisorTextoFlowDocumentCQS2027
             Throw
         Finally
             ' Runs after the modal preview has returned or after an exception. Of these steps,
-            ' only Close on the XpsDocument releases a resource; the others just clear local
-            ' variables.
+            ' only closing the XpsDocument and releasing its package free resources; the others
+            ' just clear local variables.
             If ticketImpresion IsNot Nothing Then
                 ticketImpresion = Nothing
             End If
@@ -1162,6 +1165,7 @@ Public Class VisorTextoFlowDocumentCQS2027
                 ' Closed only now, after the preview window has already stopped showing the
                 ' document.
                 xdocClonacionXPS.Close()
+                AuxLiberarPaqueteXps(xdocClonacionXPS)
                 xdocClonacionXPS = Nothing
             End If
             If docClonacionFD IsNot Nothing Then
@@ -1245,6 +1249,17 @@ Public Class VisorTextoFlowDocumentCQS2027
         Return documentoXps
 
     End Function
+
+    ''' <summary>
+    ''' Removes the in-memory package of a converted document from PackageStore and closes it.
+    ''' </summary>
+    Private Shared Sub AuxLiberarPaqueteXps(ByVal paramDocumentoXps As XpsDocument)
+        Dim paqueteXps As Package = PackageStore.GetPackage(paramDocumentoXps.Uri)
+        PackageStore.RemovePackage(paramDocumentoXps.Uri)
+        If paqueteXps IsNot Nothing Then
+            paqueteXps.Close()
+        End If
+    End Sub
 
 #End Region
 
@@ -1332,6 +1347,7 @@ Public Class VisorTextoFlowDocumentCQS2027
                             ' The in-memory document is closed whether the file write succeeded or
                             ' failed.
                             documentoXps.Close()
+                            AuxLiberarPaqueteXps(documentoXps)
                             documentoXps = Nothing
                         End If
                         If flowDocumentClone IsNot Nothing Then
