@@ -154,7 +154,9 @@ Friend Class Window_Wpf_EntraFechaDialog
 
                 ' The stored integer is converted to the enum: 0 is Normal (the default), 1 is
                 ' Minimized and 2 is Maximized.
-                Me.WindowState = LocalFicheroIniXml.GetInt32(LocalNombreSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                Dim LocalWindowStateLeido As System.Windows.WindowState = CType(LocalFicheroIniXml.GetInt32(LocalNombreSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), System.Windows.WindowState)
+                If LocalWindowStateLeido = System.Windows.WindowState.Minimized Then LocalWindowStateLeido = System.Windows.WindowState.Normal
+                Me.WindowState = LocalWindowStateLeido
                 ' The stored integer is converted the same way: 0 is Visible, 1 is Hidden and 2 is
                 ' Collapsed.
                 Me.Visibility = LocalFicheroIniXml.GetInt32(LocalNombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
@@ -358,8 +360,9 @@ Friend Class Window_Wpf_EntraFechaDialog
 
     Public Property ZDateTime As Date
         Get
-            ' Empty text, which is what the setter produces for DateTime.MinValue, makes
-            ' Date.Parse throw FormatException.
+            ' Empty text, which is what the setter produces for DateTime.MinValue, is returned
+            ' as DateTime.MinValue.
+            If String.IsNullOrEmpty(LocalTextBox.Text) Then Return DateTime.MinValue
             Return Date.Parse(LocalTextBox.Text)
         End Get
         Set(ByVal value As Date)
