@@ -114,6 +114,7 @@ Class WindowAydaUriDialog
                     ' The stored integer is cast straight to the enum: 0 Normal, 1 Minimized, 2
                     ' Maximized. No range check is made here, and a missing key gives Normal.
                     WindowState = CType(.GetInt32(strNombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                    If WindowState = System.Windows.WindowState.Minimized Then WindowState = System.Windows.WindowState.Normal
                     ' A missing key gives 0, which is Visible.
                     Visibility = CType(.GetInt32(strNombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
                 End With
