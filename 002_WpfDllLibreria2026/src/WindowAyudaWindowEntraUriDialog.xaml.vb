@@ -110,6 +110,7 @@ Public Class WindowAyudaWindowEntraUriDialog
                     ' The integer is cast directly to WindowState: 0 Normal, 1 Minimized, 2
                     ' Maximized. No range check happens here, and a missing key gives Normal.
                     Me.WindowState = CType(.GetInt32(strNombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                    If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
                     ' A missing key gives 0, which is Visible.
                     Me.Visibility = CType(.GetInt32(strNombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
                 End With
