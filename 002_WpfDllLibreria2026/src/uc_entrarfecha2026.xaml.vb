@@ -890,20 +890,22 @@ Partial Public Class UC_EntrarFecha2026
 
     ''' <summary>
     ''' When ZText changes, for example through a binding, the string is pushed into the fields via
-    ''' ZValorFechaHoraToString. An empty or unparsable value therefore clears the control to the
+    ''' ZValorFechaHoraToString, unless it already matches the string the fields form. An empty or
+    ''' unparsable value that differs from the fields therefore clears the control to the
     ''' null date. Null values and targets of another type are ignored.
     ''' </summary>
     Private Shared Sub OnZTextPropertyChanged(ByVal target As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
         Dim Control As UC_EntrarFecha2026 = TryCast(target, UC_EntrarFecha2026)
 
-        If e.NewValue IsNot Nothing AndAlso Control IsNot Nothing Then
+        If e.NewValue IsNot Nothing AndAlso Control IsNot Nothing AndAlso
+           e.NewValue.ToString <> Control.ZValorFechaHoraToString Then
             Control.ZValorFechaHoraToString = e.NewValue.ToString
         End If
     End Sub
     ''' <summary>
     ''' Runs for each ZValueChanged this control raises and keeps ZText in step with the fields.
-    ''' Setting ZText reaches OnZTextPropertyChanged, which writes the parsed values back; setters
-    ''' only touch boxes whose value differs, so a matching string changes nothing. Called from a
+    ''' Setting ZText reaches OnZTextPropertyChanged, which skips a string that already matches
+    ''' the fields, so nothing is written back, even while a box holds an invalid value. Called from a
     ''' TextChanged handler or ZClear, the flag is already True, so no second event is raised here.
     ''' </summary>
     Private Sub TextBoxNombreDirectorioCopia_ZValueChanged(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Me.ZValueChanged
