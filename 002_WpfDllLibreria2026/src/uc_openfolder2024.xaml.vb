@@ -281,12 +281,12 @@ Partial Public Class UC_OpenFolder2024
 
     Private Sub MenuEdicionDeleteCmd_Executed(sender As Object, e As ExecutedRoutedEventArgs)
         ' Borra el texto que había en el texbox.
+        Dim habiaTexto As Boolean = Me.TextBoxDirectorio.Text.Length > 0
         Me.ZText = String.Empty
         Call Me.OnZBotonBorrarPulsado()
         ' When the text was not already empty, clearing ZText has already raised ZValueChanged
-        ' through TextChanged. Listeners can see it twice per clear, once if the text was already
-        ' empty.
-        Call Me.OnValueChanged()
+        ' through TextChanged, so it is raised here only if the text was already empty.
+        If Not habiaTexto Then Call Me.OnValueChanged()
         e.Handled = True
     End Sub
 
@@ -462,10 +462,8 @@ Partial Public Class UC_OpenFolder2024
                 End If
             End If
 
-            ' This runs on every call with non-blank data, including each PreviewDragEnter and
-            ' PreviewDragOver, and even when the path does not exist. ZValueChanged can therefore
-            ' fire many times during one drag while the text stays the same.
-            Call Me.OnValueChanged()
+            ' ZValueChanged is not raised here. A drop sets ZText, which raises it through
+            ' TextChanged.
         End If
         ' FIN
 
