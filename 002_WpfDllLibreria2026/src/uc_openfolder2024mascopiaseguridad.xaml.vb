@@ -634,6 +634,11 @@ Partial Public Class UC_OpenFolder2024MasCopiaSeguridad
             End If
         End If
 
+        If ResultadoOk = True AndAlso String.IsNullOrWhiteSpace(Me.ControlCopiaDeSeguridad.ZDirectorioDondeSeHaceLaCopia) = True Then
+            ResultadoDevolver = New ValidationResult2026(False, "Proceso [CopiaDirectorio] No se ejecuta porque el [Directorio Copia de seguridad] esta vacío")
+            ResultadoOk = False
+        End If
+
         If ResultadoOk = True Then
             Me.ObjCopiador = CopiarDirectorioCQS.CreateNew()
             Me.ObjCopiador.ValorEntradaDirectorioOriginalDI = New DirectoryInfo(Me.ControlOpenFolderBusquedaRecursiva.ZDirectorioSeleccionado)
