@@ -140,7 +140,7 @@ Public Class UC_Wpf_BotonesSaveCancelar
         ' This keeps the property in step with the button, for example when WPF disables the
         ' button because CanExecute answered False. Writing an unchanged value raises no change
         ' callback, which ends the round trip.
-        ZBotonAceptarIsEnabled = CBool(e.NewValue)
+        If Me.IsEnabled Then SetCurrentValue(ZBotonAceptarIsEnabledProperty, CBool(e.NewValue))
     End Sub
 
     Private Sub BotonAceptarCmd_Executed(sender As Object, e As ExecutedRoutedEventArgs)
