@@ -138,9 +138,9 @@ Public Class Uc_Wpf_ColeccionUris2024
 	Public Sub ZFromVO(paramUnaUriVO_Coleccion As LayerModelo.UnaUriVO_Coleccion)
 		Try
 			'
+			Me.UcListBoxDatos.ZClear()
+			'
 			If Object.ReferenceEquals(paramUnaUriVO_Coleccion, Nothing) = False AndAlso paramUnaUriVO_Coleccion.Count > 0 Then
-				'
-				Me.UcListBoxDatos.ZClear()
 				'
 				For Each objeto As LayerModelo.UnaUriVO In paramUnaUriVO_Coleccion
 					If objeto.IsEmpty = False Then
