@@ -74,7 +74,7 @@ Public Class DateToStringIso8601Converter
         ''unaCadenaConfechaIso8601 formato está en formato iso8601
         ''Siempre pasarlo a "string" ya de por si complejo para representarlo, pasarle el formato ISO8601
         ''Asegurar que WPF no va a confundir formatos de Norte-América a Europa o viceversa. 
-        Return Date.Parse(unaCadenaConfechaIso8601)
+        Return Date.Parse(unaCadenaConfechaIso8601, CultureInfo.CurrentCulture, DateTimeStyles.RoundtripKind)
     End Function
 
     ''' <summary>
