@@ -147,9 +147,9 @@ Namespace LayerAccesoDatos
             End If
 
             Me.CampoMediaPlayer.Play()
-            ' The playing flag becomes True here even when Open found invalid input. Only
-            ' MediaEnded, Pause, Stop or Close set it back.
-            Me.campoSemaforoEstaReproduciendoSonido = True
+            ' The playing flag becomes True here only when the stored validation is valid. Only
+            ' MediaEnded, MediaFailed, Pause, Stop or Close set it back.
+            Me.campoSemaforoEstaReproduciendoSonido = Me.IsValid
             Me.campoSemaforoPausa = False
         End Sub
 
@@ -183,8 +183,8 @@ Namespace LayerAccesoDatos
         ''' <param name="e"></param>
         ''' <remarks></remarks>
         Private Sub CampoMediaPlayer_MediaEnded(ByVal sender As Object, ByVal e As EventArgs) Handles CampoMediaPlayer.MediaEnded
-            ' This is the only place the playing flag clears without a caller action. HaTerminado
-            ' depends on it.
+            ' Together with MediaFailed, this clears the playing flag without a caller action.
+            ' HaTerminado depends on it.
             Me.campoSemaforoEstaReproduciendoSonido = False
         End Sub
 
@@ -206,8 +206,8 @@ Namespace LayerAccesoDatos
         ''' <param name="e"></param>
         ''' <remarks></remarks>
         Private Sub CampoMediaPlayer_MediaFailed(ByVal sender As Object, ByVal e As ExceptionEventArgs) Handles CampoMediaPlayer.MediaFailed
-            ' Only the pause flag is cleared on failure. The playing flag keeps the value Play
-            ' set.
+            ' Both flags are cleared on failure, so playback is reported as ended.
+            Me.campoSemaforoEstaReproduciendoSonido = False
             Me.campoSemaforoPausa = False
         End Sub
 
