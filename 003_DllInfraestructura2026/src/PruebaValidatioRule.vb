@@ -146,7 +146,7 @@ Public NotInheritable Class PruebaValidatioRule
                         swMensajesError.WriteLine("Problemas de conversión")
                         swMensajesError.WriteLine("ERROR - Regla de negocio, El objeto a validar Debe ser sel tipo [ExifCargaDatosDeMetadatos]")
                         swMensajesError.WriteLine("Regla de negocio: El objeto [paramValue] debe contener un objeto [ExifCargaDatosDeMetadatos]")
-                        swMensajesError.WriteLine("Problema: En realidad contiene un objeto del tipo : {0}", localObjAvalidar.GetType())
+                        swMensajesError.WriteLine("Problema: En realidad contiene un objeto del tipo : {0}", paramValue.GetType())
                         swMensajesError.WriteLine("Problema: {0}", ex.Message)
                         swMensajesError.Flush()
                         localMsg = swMensajesError.ToString
