@@ -19,7 +19,7 @@ Public Class StringIso8601ToDateConverter
     Public Shared Function Convert(unaCadenaConfechaIso8601 As String) As Date
         ' Date.Parse reads with the current culture and accepts any format it understands, not
         ' only ISO 8601; null or unparseable text throws.
-        Return Date.Parse(unaCadenaConfechaIso8601)
+        Return Date.Parse(unaCadenaConfechaIso8601, CultureInfo.CurrentCulture, DateTimeStyles.RoundtripKind)
     End Function
 
     Public Shared Function ConvertBack(paramDate As Date) As String
