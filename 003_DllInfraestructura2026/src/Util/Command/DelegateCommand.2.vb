@@ -222,7 +222,11 @@ Namespace Util.Command
             ' Plain path: no events, and an exception from the action propagates to whoever called
             ' Execute.
             If DispararEventosExecuterStartCompleted = False Then
-                executeMethod.Invoke(parameter)
+                Try
+                    executeMethod.Invoke(parameter)
+                Finally
+                    EstaEjecutandose = False
+                End Try
             Else
                 ' Captured failure, reported through ExecuterCompleted instead of being thrown.
                 ' With events enabled, callers of Execute never see exceptions.
@@ -271,8 +275,9 @@ Namespace Util.Command
                 End If
             End AddHandler
             RemoveHandler(ByVal value As System.EventHandler)
-                ' Mirrors the add accessor: removal is attempted only when a predicate is present.
-                If IsNothing(canExecuteMethod) = False Then
+                ' Mirrors the add accessor: removal is attempted when a predicate is present, or
+                ' after disposal has cleared it.
+                If IsNothing(canExecuteMethod) = False OrElse campoDisposedValue Then
                     RemoveHandler System.Windows.Input.CommandManager.RequerySuggested, value
                 End If
             End RemoveHandler
