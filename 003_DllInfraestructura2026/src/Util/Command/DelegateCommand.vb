@@ -145,8 +145,9 @@ Namespace Util.Command
                 End If
             End AddHandler
             RemoveHandler(ByVal value As System.EventHandler)
-                ' Mirrors the add accessor: removal is attempted only when a predicate is present.
-                If IsNothing(campoCanExecuteAction) = False Then
+                ' Mirrors the add accessor: removal is attempted when a predicate is present, or
+                ' after disposal has cleared it.
+                If IsNothing(campoCanExecuteAction) = False OrElse campoDisposedValue Then
                     RemoveHandler System.Windows.Input.CommandManager.RequerySuggested, value
                 End If
             End RemoveHandler
@@ -205,7 +206,11 @@ Namespace Util.Command
             ' Plain path: no events are raised, and any exception from the action reaches the
             ' caller of Execute.
             If DispararEventosExecuterStartCompleted = False Then
-                campoExecuteAction.Invoke(parameter)
+                Try
+                    campoExecuteAction.Invoke(parameter)
+                Finally
+                    EstaEjecutandose = False
+                End Try
             Else
                 ' Event path: the start event, the action and the completion are wrapped so that
                 ' failures are captured instead of thrown. The caller of Execute never sees the
