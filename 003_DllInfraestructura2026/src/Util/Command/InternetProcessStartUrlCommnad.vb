@@ -284,7 +284,7 @@ Namespace Util.Command
         ''' Drops the stored result and URL before handing over to the base cleanup, which clears
         ''' the delegates and texts.
         ''' </summary>
-        Protected Sub Dispose(paramQuienMeLLama As Boolean)
+        Protected Overrides Sub Dispose(paramQuienMeLLama As Boolean)
             If Not Me.IsDisposed Then
                 If paramQuienMeLLama Then
                     If ResultadoOperacion IsNot Nothing Then
