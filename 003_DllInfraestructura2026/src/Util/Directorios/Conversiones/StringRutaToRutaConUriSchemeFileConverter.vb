@@ -28,7 +28,7 @@ Namespace Util.Directorios.Conversiones
             ' (A) Pertenece a UN FICHERO DEL SISTEMA DE FICHEROS en una URI --? ("File://<<resto>>")
             ' (B) El nombre es una RUTA PARA USAR como sistema de ficheros
 
-            If rVal.StartsWith(prefijoUri, StringComparison.CurrentCulture) = False Then
+            If rVal.StartsWith(prefijoUri, StringComparison.OrdinalIgnoreCase) = False Then
                 ' (B) Es una ruta para el SISTEMA DE FICHEROS (NO ES UN URI de ficheros)
                 ' se le añade el URI-SchemeFile delante del nombre
                 rVal = prefijoUri + rVal
