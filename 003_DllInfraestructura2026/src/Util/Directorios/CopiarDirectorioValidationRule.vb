@@ -111,7 +111,7 @@ Namespace Util.Directorios
 
             ' [] El directorio original tiene que existir en el disco
             ' Si no existe, no tiene sentido hacer una copia (de seguridad)
-            If campoEntrada.ValorEntradaDirectorioOriginalDI.Exists = False Then
+            If campoEntrada.ValorEntradaDirectorioOriginalDI IsNot Nothing AndAlso campoEntrada.ValorEntradaDirectorioOriginalDI.Exists = False Then
 
                 ' The codes [21], [22] and [23] in these messages tell which rule failed. Each
                 ' entry starts with a blank line and ends with "/Eof".
@@ -134,7 +134,7 @@ Namespace Util.Directorios
             ' [] El directorio de la Copia (de seguridad) de un directorio determinador
             ' no puede existir ya en el disco.
             ' Por lo tanto, si ya existe, entonces tengo que parar el proceso
-            If campoEntrada.ValorEntradaDirectorioDestinoDI.Exists = True Then
+            If campoEntrada.ValorEntradaDirectorioDestinoDI IsNot Nothing AndAlso campoEntrada.ValorEntradaDirectorioDestinoDI.Exists = True Then
 
                 ' The copy target must not exist, because nothing is overwritten. An existing
                 ' target is a failure, not a merge.
@@ -152,7 +152,7 @@ Namespace Util.Directorios
             End If
 
             '--------
-            If (UtilDirectorios.Equals(campoEntrada.ValorEntradaDirectorioOriginalDI, campoEntrada.ValorEntradaDirectorioDestinoDI)) Then
+            If campoEntrada.ValorEntradaDirectorioOriginalDI IsNot Nothing AndAlso campoEntrada.ValorEntradaDirectorioDestinoDI IsNot Nothing AndAlso (UtilDirectorios.Equals(campoEntrada.ValorEntradaDirectorioOriginalDI, campoEntrada.ValorEntradaDirectorioDestinoDI)) Then
                 ' When source and target are the same existing directory, [22] also fires. This
                 ' adds the clearer message [23].
                 Using objetoRetorno As New StringWriter()
