@@ -148,7 +148,9 @@ Namespace Util.Directorios
                 End Using ' NombreNuevoDirectoryBienRuleValidator 
             End Using ' NombreNuevoDirectoryBien 
 
-            Me.ResultadoValidacion = New ValidationResult2026(True, "Los datos son correctos")
+            If Me.ResultadoValidacion.IsValid Then
+                Me.ResultadoValidacion = New ValidationResult2026(True, "Los datos son correctos")
+            End If
 
             If (listaDeProblemas.Count > 0) Then
                 Using objetoRetorno As New StringWriter(Globalization.CultureInfo.CurrentCulture)
