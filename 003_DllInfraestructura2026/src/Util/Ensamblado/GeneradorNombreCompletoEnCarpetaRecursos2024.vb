@@ -121,7 +121,8 @@ Namespace Util.Ensamblado
         ''' 
         Private Shared Function ControlDelParametro(paramNombreMasExtension As String) As AuxRespuestaControlParametro
             ' Starts valid. Each failing check below overwrites NumeroError, so the last failing
-            ' check decides its value, while the lines of every failed check pile up in the text.
+            ' check decides its value (a null name always keeps 1), while the lines of every
+            ' failed check pile up in the text.
             ' For example, ".png" ends with 3 (empty name, extension found), and "logo." ends with
             ' 4 (GetExtension returns empty for a trailing dot).
             Dim rdo As New AuxRespuestaControlParametro
@@ -189,6 +190,7 @@ Namespace Util.Ensamblado
                     sw.WriteLine("Valor recibido: [{0}].", paramNombreMasExtension)
                     sw.WriteLine("PROBLEMA: No se encuentra la Extension.")
                 End If
+                If paramNombreMasExtension Is Nothing Then rdo.NumeroError = 1
 
                 sw.WriteLine()
                 sw.WriteLine("/ Eof")
