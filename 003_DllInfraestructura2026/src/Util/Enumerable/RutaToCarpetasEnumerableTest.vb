@@ -31,9 +31,10 @@ Namespace Util.Enumerable
 
                         Do While enumerador.MoveNext.Equals(True)
                             dirTrabajo = enumerador.Current
-                            ' Every folder is followed by a separator, so the rebuilt string
-                            ' always ends in one.
-                            elNuevoDirectorio += (dirTrabajo & Path.DirectorySeparatorChar)
+                            ' Folders are joined with a separator between them, so the rebuilt
+                            ' string does not end in one.
+                            If elNuevoDirectorio.Length > 0 Then elNuevoDirectorio += Path.DirectorySeparatorChar
+                            elNuevoDirectorio += dirTrabajo
 
                         Loop
 
