@@ -38,7 +38,7 @@ Namespace Util.Excepciones
             MyBase.New(message, innerException)
             Me._TextoDelError = message
             If String.IsNullOrWhiteSpace(message) Then
-                Throw New ArgumentException("Falta un [Mensaje] describiendo el error", message)
+                Throw New ArgumentException("Falta un [Mensaje] describiendo el error", NameOf(message))
             End If
             If innerException Is Nothing Then
                 Throw New ArgumentException("Falta el objeto [System.Exception] que contiene el error", innerException)
