@@ -154,6 +154,7 @@ Namespace Util.Exif
                 End Using
                 resultado = New ValidationResult2026(False, resultadoError)
             End If
+            Me.ResultadoValidacion = resultado
             Return resultado
         End Function
 
