@@ -405,11 +405,11 @@ Public Class Wpf_ImpresionFlowDocumentCQS2027
    End Sub
 
    ''' <summary>
-   ''' Holds whichever preview window is current. It starts as an unshown Window, PrintVistaPrevia
-   ''' replaces it with the real one, and CerrarVentana, the preview's Finally block and Dispose set
+   ''' Holds whichever preview window is current. It starts as Nothing, PrintVistaPrevia sets it
+   ''' to the real one, and CerrarVentana, the preview's Finally block and Dispose set
    ''' it back to Nothing.
    ''' </summary>
-   Private localVentanaVistaPrevia As Window = New Window
+   Private localVentanaVistaPrevia As Window = Nothing
    ''' <summary>
    ''' Closing the window ends the ShowDialog call in PrintVistaPrevia. That method then runs its
    ''' Finally block and closes the XPS package the viewer was reading.
@@ -979,7 +979,7 @@ Public Class Wpf_ImpresionFlowDocumentCQS2027
             ' Nothing for an enum is 0, so the orientation field ends at PageOrientation.Unknown.
             campoOrientacionDeLaPagina = Nothing
 
-            campoDisposedValue = Nothing
+            campoDisposedValue = True
             campoFuenteParaImpresion = Nothing
 
             campoCanExecuteAnterior = Nothing
@@ -1021,7 +1021,7 @@ Public Class Wpf_ImpresionFlowDocumentCQS2027
       ' passes.
       If String.IsNullOrWhiteSpace(ValorEntradaString) Then
          resultadoCommand = False
-         AuxGenerarMensajeDeError()
+         SetResultadoValidacion = New System.Windows.Controls.ValidationResult(False, AuxGenerarMensajeDeError())
       Else
          resultadoCommand = True
          ' A passing check replaces the constructor's initial "not executed" failure with a valid
@@ -1056,8 +1056,8 @@ Public Class Wpf_ImpresionFlowDocumentCQS2027
 
          MessageBox.Show(mensajeError, "PROBLEMA", MessageBoxButton.OK, MessageBoxImage.Error)
 
-         ' Only this path records a failing ValidationResult with the error text; CanExecute's
-         ' blank branch leaves the previous result in place.
+         ' This path records a failing ValidationResult with the error text, as CanExecute's
+         ' blank branch also does.
          SetResultadoValidacion = New System.Windows.Controls.ValidationResult(False, mensajeError)
       End If
    End Sub
