@@ -47,9 +47,9 @@ Public Class FileCopy2024Cqs :
     End Sub
 
     ''' <summary>
-    ''' Returns valid=False for null input, for the same file on both sides, and when the two-minute
-    ''' wait runs out. Only the timeout branch clears lc_validacion, so both a completed copy and a
-    ''' cancelled run return valid=True.
+    ''' Returns valid=False for null input, for the same file on both sides, when the source or its
+    ''' folder is missing or access is denied, for a cancelled run, and when the two-minute wait runs
+    ''' out. Only a completed copy returns valid=True.
     ''' </summary>
     Private Shared Function ProcesoCopyTres(paramNombreFicheroViejoFI As FileInfo,
                                   paramNombreFicheroNuevoFI As FileInfo,
@@ -162,6 +162,7 @@ Public Class FileCopy2024Cqs :
                         End If
                         StatusCopiado = True 'Se forza para que el bucle termine
                         lc_hayQueLiberarElFichero = False
+                        lc_validacion = False
                         Exit Do
                     End If
 
@@ -190,11 +191,23 @@ Public Class FileCopy2024Cqs :
                         paramProgress.Report(lc_InfoProgreso)
                     End If
 
+                Catch ex As Exception When TypeOf ex Is FileNotFoundException OrElse TypeOf ex Is DirectoryNotFoundException OrElse TypeOf ex Is UnauthorizedAccessException
+                    StatusCopiado = True
+                    lc_validacion = False
+                    lc_salida.WriteLine("ERROR COPIADO ERROR")
+                    lc_salida.WriteLine("Fichero NO ha sido copiado")
+                    lc_salida.WriteLine(" {0}", ex.Message)
+                    If paramProgress IsNot Nothing Then
+                        Dim lc_InfoProgreso As PorcentajeRealizadoEventArgs = PorcentajeRealizadoEventArgs.CreateNew
+                        lc_InfoProgreso.Identificador = String.Format("Copiado..: [{0}] - [False] - ERROR - {1}", name_FicheroCopia.Name, ex.Message)
+                        paramProgress.Report(lc_InfoProgreso)
+                    End If
                 Catch ex As Exception
                     '   El fichero está bloqueado en el momento de guardar el valor del fichero
                     '   Otro proceso tiene el fichero bloqueado
                     StatusCopiado = False
                     lc_salida.WriteLine("Copiado..: [{0}] - [False] - Intento [{1:00}] - Fichero bloqueado - Espera :-)", name_FicheroCopia.Name, intCount)
+                    lc_salida.WriteLine(" {0}", ex.Message)
                     If paramProgress IsNot Nothing Then
                         Dim lc_InfoProgreso As PorcentajeRealizadoEventArgs = PorcentajeRealizadoEventArgs.CreateNew
                         lc_InfoProgreso.Identificador = String.Format("Copiado.: [{0}] - Intento [{1:00}] - Posible bloqueo - Espera :-)", name_FicheroCopia.Name, intCount)
@@ -224,9 +237,9 @@ Public Class FileCopy2024Cqs :
 
             Call lc_System_Stopwatch.Stop()
             Dim lc_Recorrido As TimeSpan = lc_System_Stopwatch.Elapsed
-            ' Hours are dropped, and Milliseconds / 10 is a Double rounded by "00". For example, 1
-            ' min 5 s 347 ms prints "01:05.35".
-            Dim lc_Tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", lc_Recorrido.Minutes, lc_Recorrido.Seconds, lc_Recorrido.Milliseconds / 10)
+            ' Hours are dropped, and Milliseconds \ 10 keeps whole hundredths. For example, 1
+            ' min 5 s 347 ms prints "01:05.34".
+            Dim lc_Tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", lc_Recorrido.Minutes, lc_Recorrido.Seconds, lc_Recorrido.Milliseconds \ 10)
             lc_salida.WriteLine("Tiempo empleado en la copia [{0}]", lc_Tiempo)
             lc_salida.WriteLine("/ Eof Proceso Copy")
             lc_salida.Flush()
