@@ -126,7 +126,7 @@ Public Class FileCopy2024Cqs_Bak :
                         lc_hayQueLiberarElFichero = True
                         lc_FicheroYaCopiado = False
                         ExcepcionTypeOnly = False
-                    Catch ex As IOException
+                    Catch ex As IOException When Not (TypeOf ex Is FileNotFoundException OrElse TypeOf ex Is DirectoryNotFoundException)
                         Threading.Thread.Sleep(200)
                         StatusCopiado = False
                         lc_hayQueLiberarElFichero = False
@@ -146,10 +146,10 @@ Public Class FileCopy2024Cqs_Bak :
                         ExcepcionTypeOnly = True
                     End Try
 
-                    ' Checked after every attempt, successful ones included. Past the deadline it
+                    ' Checked after every failed attempt. Past the deadline it
                     ' clears lc_hayQueLiberarElFichero, and the final branch below reads that as a
                     ' failure.
-                    If lc_At < DateTime.Now Then
+                    If StatusCopiado = False AndAlso lc_At < DateTime.Now Then
                         StatusCopiado = True
                         lc_hayQueLiberarElFichero = False
                     End If
@@ -162,7 +162,7 @@ Public Class FileCopy2024Cqs_Bak :
 
                 Call lc_System_Stopwatch.Stop()
                 Dim lc_Recorrido As TimeSpan = lc_System_Stopwatch.Elapsed
-                Dim lc_Tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", lc_Recorrido.Minutes, lc_Recorrido.Seconds, lc_Recorrido.Milliseconds / 10)
+                Dim lc_Tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", lc_Recorrido.Minutes, lc_Recorrido.Seconds, lc_Recorrido.Milliseconds \ 10)
                 If lc_FicheroYaCopiado Then
                     lc_salida.WriteLine("PROBLEMA - El fichero ha estado bloqueado por otro proceso")
                     lc_salida.WriteLine(" Tiempo máximo que se permite el bloqueo [{0}] minutos", lc_minutosMaximoBloqueoDelFichero)
