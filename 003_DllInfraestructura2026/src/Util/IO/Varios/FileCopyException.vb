@@ -123,10 +123,12 @@ Public Class FileCopyException :
     End Sub
     ''' <summary>
     ''' paramInnerException must not be Nothing, because its Message is read while the text is
-    ''' composed. This overload does not set either name.
+    ''' composed. Both names become empty instances.
     ''' </summary>
     Public Sub New(ByVal paramInnerException As Exception)
         MyBase.New(ComponerMensajeERROR(Nothing, Nothing, paramInnerException.Message, paramInnerException), paramInnerException)
+        NombreFicheroOriginal = NombreDeFichero2020.CreateNew
+        NombreFicheroDestino = NombreDeFichero2020.CreateNew
     End Sub
 
 End Class
