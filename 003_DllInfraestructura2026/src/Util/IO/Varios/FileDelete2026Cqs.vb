@@ -397,6 +397,10 @@ Namespace Util.IO.Varios
                                 paramProgress.Report(progreso3)
                             End If
 
+                        Catch ex As UnauthorizedAccessException
+                            ' Fichero de solo lectura o sin permiso: no es un bloqueo temporal
+                            salirDelBucle = True
+                            writer.WriteLine("Borrado..: [{0}] - [False] - Intento [{1:00}] - {2}", paramNombreFicheroFI.Name, numIntento, ex.Message)
                         Catch ex As Exception
                             ' No logro borrarlo, puede estar bloqueado
                             salirDelBucle = False
@@ -405,7 +409,7 @@ Namespace Util.IO.Varios
                                              "[False] - " +
                                              "Intento [{1:00}] - " +
                                              "Fichero bloqueado - Espera :-)", paramNombreFicheroFI.Name, numIntento)
-                            ' Every exception, not only a sharing violation, is treated as a lock
+                            ' Any other exception, not only a sharing violation, is treated as a lock
                             ' and retried until the deadline. Each failure then blocks the thread
                             ' for 500 ms, so a call from the UI thread freezes it for up to three
                             ' minutes.
@@ -426,9 +430,9 @@ Namespace Util.IO.Varios
                         End Try
 
                         ' Superado el tiempo límite dejo de intentarlo
-                        If horaLimite < DateTime.Now Then
-                            ' Runs after every attempt. If the deadline has passed and
-                            ' borradoCorrecto is still False, the loop ends with a failed result.
+                        If Not salirDelBucle AndAlso horaLimite < DateTime.Now Then
+                            ' Runs after every failed attempt. If the deadline has passed, the
+                            ' loop ends with a failed result.
                             salirDelBucle = True
                             writer.WriteLine("ERROR BORRADO ERROR")
                             writer.WriteLine("Fichero NO ha sido borrado")
@@ -464,7 +468,7 @@ Namespace Util.IO.Varios
                     Dim tiempoString As String = String.Format("{0:00}:{1:00}.{2:00}",
                                                                hora.Minutes,
                                                                hora.Seconds,
-                                                               hora.Milliseconds / 10)
+                                                               hora.Milliseconds \ 10)
                     ' Mostrar el resultado del temporizador
                     writer.WriteLine("Tiempo empleado en el borrado [{0}]", tiempoString)
 
