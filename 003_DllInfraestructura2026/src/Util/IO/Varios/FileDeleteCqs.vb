@@ -224,9 +224,24 @@ Namespace Util.IO.Varios
                                 paramProgress.Report(entradaPor)
                             End If
 
+                        Catch ex As UnauthorizedAccessException
+                            ' Access denied (for example a read-only file) is not a lock, so the
+                            ' loop ends at once with the error detail.
+                            bucleDeBorrado = True
+                            borradoOk = False
+                            strWrite.WriteLine("Borrado..: [{0}] - [False] - Intento [{1:00}] - ERROR - {2}",
+                             paramNombreFicheroFI.Name,
+                             numIntentoBorrado,
+                             ex.Message)
+                            If paramProgress Is Nothing = False Then
+                                Dim entradaPor As Numeros.PorcentajeRealizadoEventArgs = Numeros.PorcentajeRealizadoEventArgs.CreateNew()
+                                entradaPor.Identificador = $"Borrado..: [{paramNombreFicheroFI.Name}] - [False] - Intento [{numIntentoBorrado:00}] - ERROR - {ex.Message}"
+                                paramProgress.Report(entradaPor)
+                            End If
+                            Exit Do
                         Catch ex As Exception
-                            ' Every exception type is treated as a possible lock and retried. None
-                            ' ends the loop before the deadline.
+                            ' Every other exception type is treated as a possible lock and retried.
+                            ' None ends the loop before the deadline.
                             bucleDeBorrado = False
                             strWrite.WriteLine("Borrado..: [{0}] - [False] - Intento [{1:00}] - Fichero bloqueado - Espera :-)",
                              paramNombreFicheroFI.Name,
@@ -242,9 +257,9 @@ Namespace Util.IO.Varios
                             Threading.Thread.Sleep(500)
                         End Try
 
-                        ' Evaluated after every attempt. Once the deadline passes, the loop ends
-                        ' after the current attempt.
-                        If fechaIntentoBorrarHasta < Date.Now Then
+                        ' Evaluated after every failed attempt. Once the deadline passes, the loop
+                        ' ends after the current attempt.
+                        If Not borradoOk AndAlso fechaIntentoBorrarHasta < Date.Now Then
                             bucleDeBorrado = True
                             strWrite.WriteLine("ERROR BORRADO ERROR")
                             strWrite.WriteLine("Fichero NO ha sido borrado")
@@ -261,9 +276,9 @@ Namespace Util.IO.Varios
                     stopWatch.Stop()
                     Dim tsFin As TimeSpan = stopWatch.Elapsed
                     ' Formats mm:ss.cc from the Minutes, Seconds and Milliseconds parts. For
-                    ' example, 1 min 5 s 347 ms gives 01:05.35, because the 00 format rounds 34.7
-                    ' up.
-                    Dim tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", tsFin.Minutes, tsFin.Seconds, tsFin.Milliseconds / 10)
+                    ' example, 1 min 5 s 347 ms gives 01:05.34, because the hundredths are
+                    ' truncated.
+                    Dim tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", tsFin.Minutes, tsFin.Seconds, tsFin.Milliseconds \ 10)
 
 
                     strWrite.WriteLine("Tiempo empleado en el borrado [{0}]", tiempo)
