@@ -187,7 +187,7 @@ Namespace Util.IO.Varios
                     Dim tsFin As TimeSpan = stopWatch.Elapsed
                     ' Same mm:ss.cc format as FileDeleteCqs. For example, 0 min 42 s 80 ms gives
                     ' 00:42.08.
-                    Dim tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", tsFin.Minutes, tsFin.Seconds, tsFin.Milliseconds / 10)
+                    Dim tiempo As String = String.Format("{0:00}:{1:00}.{2:00}", tsFin.Minutes, tsFin.Seconds, tsFin.Milliseconds \ 10)
 
                     ' The time shown is the whole run from before the first attempt, not only the
                     ' part spent locked.
