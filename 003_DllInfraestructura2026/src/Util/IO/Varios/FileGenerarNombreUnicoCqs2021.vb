@@ -37,7 +37,7 @@ Namespace Util.IO.Varios
         ''' <returns></returns>
         Public Shared Function CreateNew() As FileGenerarNombreUnicoCqs2021
             ' The generated name stays empty here, so CanExecute returns False until a name is
-            ' supplied through a constructor or Create.
+            ' supplied through a constructor, Create or EntradaNombreOriginal.
             Return New FileGenerarNombreUnicoCqs2021()
         End Function
 
@@ -91,6 +91,7 @@ Namespace Util.IO.Varios
                 'Ya que en caso de modificar cualquier de los valores en el origen no puede
                 'modificarse ya que es una PROPIEDAD DE SOLO ESCRITURA
                 Me.campoNombreFicheroOriginal = paramNombreFicheroOriginal.Clone
+                Me.SetSalidaNombreFicheroGenerado = paramNombreFicheroOriginal
             End Set
             Get
                 Return Me.campoNombreFicheroOriginal.Clone
