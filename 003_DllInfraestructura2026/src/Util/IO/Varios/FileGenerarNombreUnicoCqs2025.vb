@@ -536,6 +536,15 @@ Namespace Util.IO.Varios
             'Nombre potencial de fichero y creo un objeto fileinfo
             '************************************************************************
             Dim posicionApertura = nombreFicheroSinExtension.IndexOf(TEXTO_COPIA_MAS_ABRE_PARENTESIS, StringComparison.CurrentCulture)
+            ' Parentheses already in the original count only when they close on a number; otherwise
+            ' the search starts after the original base name.
+            Dim inicioBusqueda As Integer = 0
+            Dim cierreOriginal As Integer = If(posicionApertura = -1, -1, nombreFicheroSinExtension.IndexOf(CIERRA_PARENTESIS, posicionApertura))
+            Dim numeroOriginal As Integer
+            If posicionApertura <> -1 AndAlso (cierreOriginal = -1 OrElse Not Integer.TryParse(nombreFicheroSinExtension.Substring(posicionApertura + TEXTO_COPIA_MAS_ABRE_PARENTESIS.Length, cierreOriginal - posicionApertura - TEXTO_COPIA_MAS_ABRE_PARENTESIS.Length), numeroOriginal)) Then
+                inicioBusqueda = Path.GetFileNameWithoutExtension(campoNombreFicheroOriginalFI.Name).Length
+                posicionApertura = nombreFicheroSinExtension.IndexOf(TEXTO_COPIA_MAS_ABRE_PARENTESIS, inicioBusqueda, StringComparison.CurrentCulture)
+            End If
 
             ' Found only if the original base name already held " copia (". For example, "plan
             ' copia (4).txt" gives "plan copia (4) - copia". The (2) step is then skipped and the
@@ -567,7 +576,7 @@ Namespace Util.IO.Varios
 
             'Si llegamos a este punto, es por que existe copia (2)
             'Antes de nada miremo la posición de inicio
-            Dim PI As Integer = nombreFicheroSinExtension.IndexOf(TEXTO_COPIA_MAS_ABRE_PARENTESIS, StringComparison.CurrentCulture)
+            Dim PI As Integer = nombreFicheroSinExtension.IndexOf(TEXTO_COPIA_MAS_ABRE_PARENTESIS, inicioBusqueda, StringComparison.CurrentCulture)
             'Avanzo las del texto final para que me quede el verdadero texto
             PI = PI + TEXTO_COPIA_MAS_ABRE_PARENTESIS.Length 'Ademas de los dos espacios en blanco
 
@@ -661,7 +670,7 @@ Namespace Util.IO.Varios
                     sw.WriteLine("---")
                     sw.WriteLine("C)")
                     sw.WriteLine("Nombre de fichero ORIGINAL [{0}]", campoNombreFicheroOriginalFI.Name)
-                    sw.WriteLine("Nombre de fichero GENERADO [{0}]", campoNombreFicheroGeneradoFI.Name)
+                    sw.WriteLine("Nombre de fichero GENERADO [{0}]", campoNombreFicheroGeneradoFI?.Name)
                     sw.WriteLine("Formato numérico extraño ")
                     sw.WriteLine("No se ha podido convertir en un numero ")
                     sw.WriteLine("Por ejemplo hay una letra dentro del paréntesis")
