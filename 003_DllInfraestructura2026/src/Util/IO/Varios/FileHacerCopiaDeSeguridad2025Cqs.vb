@@ -190,7 +190,7 @@ Namespace Util.IO.Varios
                         'Nombre completo con ruta
                         objCommandBorrarFicheroDestino.EntradaNombreFicheroOriginal = CType(campoNombreCompletoFicheroBackString, NombreDeFichero2020)
                         objCommandBorrarFicheroDestino.Execute()
-                        esErrorGrabandoDatos = objCommandBorrarFicheroDestino.IsValid
+                        esErrorGrabandoDatos = Not objCommandBorrarFicheroDestino.IsValid
                         stringWriter.WriteLine("Hay errores [{0}]", esErrorGrabandoDatos)
                         stringWriter.WriteLine(objCommandBorrarFicheroDestino.ResultadoValidacion.ErrorContent.ToString)
                     End Using
@@ -210,22 +210,25 @@ Namespace Util.IO.Varios
                         stringWriter.WriteLine("Hay errores [{0}]", esErrorGrabandoDatos)
                         If Not esErrorGrabandoDatos Then
                             objCommandCopiarFichero.ExecuteTrabajo()
+                            esErrorGrabandoDatos = Not objCommandCopiarFichero.IsValid
                         End If
                         stringWriter.WriteLine(objCommandCopiarFichero.ResultadoValidacion.ErrorContent.ToString)
                     End Using
                     stringWriter.WriteLine("C) Ahora borrar el original que existía, para poder crear uno nuevo y limpio")
 
-                    ' This delete runs whenever the original existed. It does not look at the copy
-                    ' result.
-                    Using objCommandBorrarOriginal As FileDeleteCqs = FileDeleteCqs.CreateNew
-                        objCommandBorrarOriginal.EntradaNombreFicheroOriginal = CType(campoNombreDeFicheroLogUsadoFI.FullName, NombreDeFichero2020)
-                        objCommandBorrarOriginal.Execute()
-                        ' Each step overwrites esErrorGrabandoDatos, so from here on only the
-                        ' delete of the original decides the final value.
-                        esErrorGrabandoDatos = objCommandBorrarOriginal.IsValid
-                        stringWriter.WriteLine("Hay errores [{0}]", esErrorGrabandoDatos)
-                        stringWriter.WriteLine(objCommandBorrarOriginal.ResultadoValidacion.ErrorContent.ToString)
-                    End Using
+                    ' This delete runs only when the original existed and the copy ended without
+                    ' errors.
+                    If Not esErrorGrabandoDatos Then
+                        Using objCommandBorrarOriginal As FileDeleteCqs = FileDeleteCqs.CreateNew
+                            objCommandBorrarOriginal.EntradaNombreFicheroOriginal = CType(campoNombreDeFicheroLogUsadoFI.FullName, NombreDeFichero2020)
+                            objCommandBorrarOriginal.Execute()
+                            ' Each step overwrites esErrorGrabandoDatos, so from here on only the
+                            ' delete of the original decides the final value.
+                            esErrorGrabandoDatos = Not objCommandBorrarOriginal.IsValid
+                            stringWriter.WriteLine("Hay errores [{0}]", esErrorGrabandoDatos)
+                            stringWriter.WriteLine(objCommandBorrarOriginal.ResultadoValidacion.ErrorContent.ToString)
+                        End Using
+                    End If
                 End If
                 stringWriter.WriteLine("/Eof Hacer una copia de seguridad")
                 ' Todos los processo ejecutados correcamente. Anotamos el proceso como EJECUTADO
@@ -237,9 +240,9 @@ Namespace Util.IO.Varios
                 stringWriter.Flush()
                 textoFinal = stringWriter.ToString()
             End Using
-            ' The first argument is whatever the last executed step left in esErrorGrabandoDatos.
+            ' IsValid is the opposite of the error flag left by the last executed step.
             ' The text holds the whole step-by-step report.
-            ResultadoValidacion = New ValidationResult2026(esErrorGrabandoDatos, textoFinal)
+            ResultadoValidacion = New ValidationResult2026(Not esErrorGrabandoDatos, textoFinal)
         End Sub
 
         Private campoDisposedValue As Boolean
