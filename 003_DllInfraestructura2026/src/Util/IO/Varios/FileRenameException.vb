@@ -142,9 +142,11 @@ Namespace Util.IO.Varios
         End Sub
 
         Public Sub New(ByVal paramInnerException As Exception)
-            ' paramInnerException must not be Nothing, because its Message is read here. The name
-            ' fields are not assigned by this constructor.
+            ' paramInnerException must not be Nothing, because its Message is read here. Both
+            ' names start as empty instances rather than Nothing.
             MyBase.New(ComponerMensajeERROR(Nothing, Nothing, paramInnerException.Message, paramInnerException), paramInnerException)
+            Me.NombreFicheroOriginal = NombreDeFichero2020.CreateNew
+            Me.NuevoNombreDeFichero = NombreDeFichero2020.CreateNew
         End Sub
 
     End Class
