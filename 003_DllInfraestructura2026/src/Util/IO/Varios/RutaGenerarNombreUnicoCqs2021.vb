@@ -25,6 +25,7 @@ Namespace Util.IO.Varios
         ''' unique path, so RutaGenerada changes meaning.
         ''' </summary>
         Private campoRutaGenerada As String
+        Private campoUltimaCarpeta As String
 
         Public ReadOnly Property RutaGenerada() As String
             Get
@@ -54,6 +55,7 @@ Namespace Util.IO.Varios
             MyBase.New()
             campoRutaInicial = String.Empty
             campoRutaGenerada = String.Empty
+            campoUltimaCarpeta = String.Empty
         End Sub
 
         ''' <summary>
@@ -119,7 +121,7 @@ Namespace Util.IO.Varios
         Public Sub Execute() Implements ICommandSencilla.Execute
             ' Does not call CanExecute first. The result replaces the last-folder value held in
             ' campoRutaGenerada.
-            campoRutaGenerada = Combine(campoRutaInicial, campoRutaGenerada)
+            campoRutaGenerada = Combine(campoRutaInicial, campoUltimaCarpeta)
         End Sub
 
 #Region "PARTE PRIVADA"
@@ -154,6 +156,7 @@ Namespace Util.IO.Varios
 
                 campoRutaInicial = textoPathRoot
                 campoRutaGenerada = textoUltimo
+                campoUltimaCarpeta = textoUltimo
             Catch ioEx As ArgumentException
                 ' ------------ Gestión del error  ---------------
                 Dim ErrorGestionadoString As String = GenerarTextoError(ioEx)
@@ -202,7 +205,7 @@ Namespace Util.IO.Varios
                         stringWriter.Flush()
                         stringFinal = stringWriter.ToString()
                     End Using
-                    Throw New ArgumentNullException(stringFinal)
+                    Throw New ArgumentNullException(Nothing, stringFinal)
                 Else
                     textoCombinado = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(textoCombinado)
                     'Ya estoy seguro que textoCombinado y de ser una ruta correcta
