@@ -30,7 +30,7 @@ Namespace Util.Ini
         Private mNodoFechaModificacionTexto As Xml.XmlText
         ''' <summary>
         ''' The templates belong to the mXmlDoc that existed when CreateIni ran. New sections and
-        ''' keys are deep clones of them.
+        ''' keys are deep copies of them, imported into the current mXmlDoc.
         ''' </summary>
         Private mNodoSeccionPlantilla As Xml.XmlNode
         Private mNodoClavePlantilla As Xml.XmlNode
@@ -506,17 +506,17 @@ Namespace Util.Ini
             Try
                 mNodoSeccion = LocalizarUnNodoPorElPrimerAtributo(mNodoSecciones, sSeccion)
                 If mNodoSeccion Is Nothing Then
-                    ' Clone is a deep copy, so each section gets its own IdSeccion attribute. The
-                    ' template was created by mXmlDoc, so the clone can be appended to it; a node
-                    ' created by another document would be rejected by AppendChild.
-                    mNodoSeccion = mNodoSeccionPlantilla.Clone
+                    ' ImportNode makes a deep copy, so each section gets its own IdSeccion
+                    ' attribute. The copy is owned by the current mXmlDoc, so it can be appended
+                    ' to it even if the template came from an earlier document.
+                    mNodoSeccion = mXmlDoc.ImportNode(mNodoSeccionPlantilla, True)
                     ' Hay que crear una clave NUEVA entera, dado que no hay nada guardado
                     mNodoSeccion.Attributes(TEXTO_ID_SECCION).Value = sSeccion
-                    mNodoClave = mNodoClavePlantilla.Clone
+                    mNodoClave = mXmlDoc.ImportNode(mNodoClavePlantilla, True)
                     mNodoClave.Attributes(TEXTO_ID_CLAVE).Value = sClave
                     ' El valor siempre hay que escribir un valor nuevo
                     ' creo un clon del mNodoValorPlantilla
-                    mNodoValor = CType(mNodoValorPlantilla.Clone, Xml.XmlText)
+                    mNodoValor = CType(mXmlDoc.ImportNode(mNodoValorPlantilla, True), Xml.XmlText)
                     mNodoValor.Value = sValor
                     ' Valor
                     ' - Parte del elemento clave
@@ -529,9 +529,9 @@ Namespace Util.Ini
                     mNodoClave = LocalizarUnNodoPorElPrimerAtributo(mNodoSeccion, sClave)
                     If mNodoClave Is Nothing Then
                         ' Hay que crear un nuevo valor llamado sClave
-                        mNodoClave = mNodoClavePlantilla.Clone
+                        mNodoClave = mXmlDoc.ImportNode(mNodoClavePlantilla, True)
                         mNodoClave.Attributes(TEXTO_ID_CLAVE).Value = sClave
-                        mNodoValor = CType(mNodoValorPlantilla.Clone, Xml.XmlText)
+                        mNodoValor = CType(mXmlDoc.ImportNode(mNodoValorPlantilla, True), Xml.XmlText)
                         mNodoValor.Value = sValor
                         mNodoClave.AppendChild(mNodoValor)
                         mNodoSeccion.AppendChild(mNodoClave)
@@ -1399,7 +1399,7 @@ Namespace Util.Ini
             Dim localValor As Short
             Try
 
-                Dim localCadena As String = LeerINI(sectionName, keyClave, System.Convert.ToString(defaultValue))
+                Dim localCadena As String = LeerINI(sectionName, keyClave, System.Convert.ToString(defaultValue, Globalization.CultureInfo.InvariantCulture))
                 If localCadena = CADENA_VACIA OrElse localCadena = "0" Then
 
                     localValor = 0
@@ -1425,7 +1425,7 @@ Namespace Util.Ini
             Dim localValor As Integer
             Try
 
-                Dim localCadena As String = LeerINI(sectionName, keyClave, System.Convert.ToString(defaultValue))
+                Dim localCadena As String = LeerINI(sectionName, keyClave, System.Convert.ToString(defaultValue, Globalization.CultureInfo.InvariantCulture))
                 If localCadena = CADENA_VACIA OrElse localCadena = "0" Then
 
                     localValor = 0
