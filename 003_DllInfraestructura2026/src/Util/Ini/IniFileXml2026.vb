@@ -38,7 +38,7 @@ Public Class IniFileXml2026
     Private mNodoFechaModificacionTexto As System.Xml.XmlText
     ''' <summary>
     ''' CreateIni builds these templates from the current document, and every new section, key and
-    ''' value is a clone of one of them.
+    ''' value is a copy of one of them, imported into the current document.
     ''' </summary>
     Private mNodoSeccionPlantilla As System.Xml.XmlNode
     Private mNodoClavePlantilla As System.Xml.XmlNode
@@ -384,7 +384,7 @@ Public Class IniFileXml2026
                 If String.IsNullOrWhiteSpace(localNombreCompleto) Then
                     localStringWriter.WriteLine("localNombreCompleto [Tiene un valor NULL o Empty]")
                 Else
-                    localStringWriter.WriteLine("localNombreCompleto [{0}]", localRuta)
+                    localStringWriter.WriteLine("localNombreCompleto [{0}]", localNombreCompleto)
                 End If
 
                 localStringWriter.WriteLine("Error no previsto.")
@@ -640,13 +640,13 @@ Public Class IniFileXml2026
                 '* ========
                 '* Es que no se ha encontrado la sección en la que se guarda el valor.
                 '* hay que crear la seccion y la clave, para escribir el valor.
-                mNodoSeccion = mNodoSeccionPlantilla.Clone()
+                mNodoSeccion = mXmlDoc.ImportNode(mNodoSeccionPlantilla, True)
                 mNodoSeccion.Attributes(TEXTO_ID_SECCION).Value = sSeccion
 
-                mNodoClave = mNodoClavePlantilla.Clone()
+                mNodoClave = mXmlDoc.ImportNode(mNodoClavePlantilla, True)
                 mNodoClave.Attributes(TEXTO_ID_CLAVE).Value = sClave
 
-                mNodoValor = CType(mNodoValorPlantilla.Clone, System.Xml.XmlText)
+                mNodoValor = CType(mXmlDoc.ImportNode(mNodoValorPlantilla, True), System.Xml.XmlText)
                 mNodoValor.Value = sValor
                 mNodoClave.AppendChild(newChild:=mNodoValor)
                 mNodoSeccion.AppendChild(newChild:=mNodoClave)
@@ -660,9 +660,9 @@ Public Class IniFileXml2026
                     '* Caso 02.
                     '* ========
                     '* Si no se ha encontrado la clave hay que crear la clave y el valor
-                    mNodoClave = mNodoClavePlantilla.Clone()
+                    mNodoClave = mXmlDoc.ImportNode(mNodoClavePlantilla, True)
                     mNodoClave.Attributes(TEXTO_ID_CLAVE).Value = sClave
-                    mNodoValor = CType(mNodoValorPlantilla.Clone, System.Xml.XmlText)
+                    mNodoValor = CType(mXmlDoc.ImportNode(mNodoValorPlantilla, True), System.Xml.XmlText)
                     mNodoValor.Value = sValor
                     mNodoClave.AppendChild(newChild:=mNodoValor)
                     mNodoSeccion.AppendChild(newChild:=mNodoClave)
@@ -1692,7 +1692,7 @@ Public Class IniFileXml2026
         Dim rdoDouble As Double
         Try
 
-            Dim lpDefault As String = System.Convert.ToString(defaultValue)
+            Dim lpDefault As String = System.Convert.ToString(defaultValue, provider:=CultureInfo.InvariantCulture)
             Dim rdoAux As String = LeerINI(sectionName, keyClave, lpDefault)
             ' An empty stored value arrives here as an empty string, because Decode maps the
             ' placeholder back. Parsing it fails and the catch returns 0.
@@ -1715,7 +1715,7 @@ Public Class IniFileXml2026
     Public Function GetInt16(sectionName As String, keyClave As String, defaultValue As Short) As Short Implements IIniFile.GetInt16
         Dim rdoShort As Short
         Try
-            Dim lpDefault As String = System.Convert.ToString(defaultValue)
+            Dim lpDefault As String = System.Convert.ToString(defaultValue, provider:=CultureInfo.InvariantCulture)
             Dim rdoAux As String = LeerINI(sectionName, keyClave, lpDefault)
             If rdoAux = IniFileXml2026.CADENA_VACIA OrElse rdoAux = "0" Then
                 rdoShort = 0
@@ -1732,7 +1732,7 @@ Public Class IniFileXml2026
     Public Function GetInt32(sectionName As String, keyClave As String, defaultValue As Integer) As Integer Implements IIniFile.GetInt32
         Dim rdoInteger As Integer
         Try
-            Dim lpDefault As String = System.Convert.ToString(defaultValue)
+            Dim lpDefault As String = System.Convert.ToString(defaultValue, provider:=CultureInfo.InvariantCulture)
             Dim rdoAux As String = LeerINI(sectionName, keyClave, lpDefault)
             If rdoAux = IniFileXml2026.CADENA_VACIA OrElse rdoAux = "0" Then
                 rdoInteger = 0
