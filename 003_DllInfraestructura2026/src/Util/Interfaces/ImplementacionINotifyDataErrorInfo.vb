@@ -187,9 +187,10 @@ Namespace Util.Interfaces
                 'lista de errores de esa propiedad
                 For Each e As String In ps.Value
                     v = e
-                    ' A property with two messages makes this Add throw ArgumentException. For
-                    ' example, "Nombre" with two errors fails on the second.
-                    salida.Add(k, v)
+                    ' A property with two messages keeps only the first one in this view.
+                    If salida.ContainsKey(k) = False Then
+                        salida.Add(k, v)
+                    End If
                 Next
             Next
 
@@ -204,9 +205,15 @@ Namespace Util.Interfaces
         ''' <remarks></remarks>
         Private Sub NotifyDataErrorInfoSetListaErrores(ByVal listaErrores As Dictionary(Of String, String))
 
-            ' Clearing raises no ErrorsChanged for properties that lose their errors. Each entry
+            ' Clearing raises ErrorsChanged for every property that had errors. Each entry
             ' added afterwards raises one event.
-            Me._diccionarioErrores.Clear()
+            SyncLock Me._lockDiccionarioErrores
+                Dim propiedadesAnteriores As New List(Of String)(Me._diccionarioErrores.Keys)
+                Me._diccionarioErrores.Clear()
+                For Each p As String In propiedadesAnteriores
+                    Me.OnErrorsChanged(p)
+                Next
+            End SyncLock
             If (listaErrores Is Nothing) OrElse
                (listaErrores.Count = 0) Then
                 Return
