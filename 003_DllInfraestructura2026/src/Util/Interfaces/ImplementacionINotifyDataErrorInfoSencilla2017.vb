@@ -154,7 +154,7 @@ Namespace Util.Interfaces
       If (solicitarEvento = True) Then
         ' The event carries the error key as its property name, not the name of a bound property.
         RaiseEvent ErrorsChanged(Me,
-                                 New System.ComponentModel.DataErrorsChangedEventArgs(paramClaveError.ToString))
+                                 New System.ComponentModel.DataErrorsChangedEventArgs(paramClaveError))
 
       End If  ' Hay que propagar el Error
 
@@ -221,7 +221,10 @@ Namespace Util.Interfaces
     Public Function GetErrors(paramPropertyName As String) As System.Collections.IEnumerable Implements System.ComponentModel.INotifyDataErrorInfo.GetErrors
       ' The same text is returned for every property name, including Nothing for entity-level
       ' errors.
-      Return Me.ErrorDescripcionMultilinea
+      If String.IsNullOrEmpty(Me.ErrorDescripcionMultilinea) Then
+        Return New String() {}
+      End If
+      Return New String() {Me.ErrorDescripcionMultilinea}
     End Function
 
     ''' <summary>
