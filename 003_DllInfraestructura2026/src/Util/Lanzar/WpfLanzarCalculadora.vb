@@ -33,14 +33,14 @@ Namespace Util.Lanzar
                     Return New ValidationResult2026(False, sw.ToString)
                 End Using
             End If
-            ' Any failure while launching is not returned as a result. It is rethrown below as
+            ' An exception thrown while launching is not returned as a result. It is rethrown below as
             ' InvalidOperationException, so callers must catch it.
             Try
                 Using TareaCQS = New Util.Command.InternetProcessStartUrlCommnad()
                     '----- Intento ejecutar la calculadora 
                     TareaCQS.Execute(miFIcalculadora.FullName)
                     '---- Leo el resultado de la operación 
-                    Return New ValidationResult2026(True, TareaCQS.ResultadoOperacion.ErrorContent.ToString)
+                    Return New ValidationResult2026(TareaCQS.ResultadoOperacion.IsValid, TareaCQS.ResultadoOperacion.ErrorContent.ToString)
                 End Using
             Catch ex As Exception
                 Dim elMensajeDelError = String.Empty
