@@ -63,7 +63,7 @@ Namespace Util.Lanzar
                             '----- Itento a mandar un email con las sugerencias
                             u2.Execute(urlDataE)
                             '---- Leo el resultado de la operación 
-                            rdo = New ValidationResult2026(True, u2.ResultadoOperacion.ErrorContent.ToString)
+                            rdo = New ValidationResult2026(u2.ResultadoOperacion.IsValid, u2.ResultadoOperacion.ErrorContent.ToString)
                         End Using
                     Else
                         ' Without a connection the mail client is never opened.
