@@ -70,6 +70,7 @@ Namespace Util.Lanzar
                     ' Only the name is reused, with a .html extension; e.g. "tmpA1B2.tmp" leads to
                     ' "tmpA1B2.html" in the same folder.
                     fiFicheroNombre = Path.GetTempFileName()
+                    File.Delete(fiFicheroNombre)
                     '--- Obtengo la ruta de la aplicacion
                     TareaCQS.WriteLine("Fichero Temporal - Obtengo la ruta de la aplicacion")
 
@@ -163,13 +164,13 @@ Namespace Util.Lanzar
                         sw.WriteLine(" <!-- Inicio etiqueta PRE (C&#243;digo Coloreado con etiquetas span) --> ")
                         sw.WriteLine("<pre Class={0}Pre_Class{0}>", Apostrofo)
                         sw.WriteLine()
-                        ' A Nothing text shows a placeholder line. Other text is written as is, so
-                        ' any "<" or "&" in it is read as HTML markup.
+                        ' A Nothing text shows a placeholder line. Other text is HTML-encoded, so
+                        ' any "<" or "&" in it is shown as text.
                         If paramTexto Is Nothing Then
                             sw.WriteLine("Texto con valor Nothing")
                         Else
                             '----- Monto el cuerpo
-                            sw.WriteLine(paramTexto)
+                            sw.WriteLine(System.Net.WebUtility.HtmlEncode(paramTexto))
                         End If
                         sw.WriteLine()
                         sw.WriteLine("</pre>")
@@ -227,6 +228,7 @@ Namespace Util.Lanzar
                         Else
                             '-------- Algo ha hecho NO PERMITA LANZAR EL NAVEGADOR.
                             TareaCQS.WriteLine("Lanzar el navegador con la pagina Web - PROBLEMA - No se ha hecho")
+                            Throw New InvalidOperationException("No se ha podido lanzar el navegador")
                         End If
                     End Using
                     ' Waits one second so the browser can read the file before the Finally block
@@ -243,7 +245,7 @@ Namespace Util.Lanzar
                     TareaCQS.WriteLine("FECHA (UTC)  : " & DateTime.Now.ToUniversalTime().ToString(Globalization.CultureInfo.CurrentCulture))
                     TareaCQS.WriteLine("DESCRIPCION  : ")
                     TareaCQS.WriteLine("Proceso de lanzar un texto en el navegador por defecto")
-                    TareaCQS.WriteLine("Problemas al cargar la página [{0}] ", fiFichero.FullName)
+                    TareaCQS.WriteLine("Problemas al cargar la página [{0}] ", fiFichero?.FullName)
                     TareaCQS.WriteLine("MENSAJE DEL SISTEMA : ")
                     TareaCQS.WriteLine(ex.Message)
                     TareaCQS.Flush()
@@ -254,8 +256,8 @@ Namespace Util.Lanzar
                     ' This wait also runs on the error path, before deletion.
                     Thread.Sleep(1000)
                     TareaCQS.WriteLine("Borrando fichero temporal del disco ")
-                    fiFichero.Refresh()
                     If fiFichero IsNot Nothing Then
+                        fiFichero.Refresh()
                         If fiFichero.Exists = True Then
                             fiFichero.Delete()
                             fiFichero = Nothing
