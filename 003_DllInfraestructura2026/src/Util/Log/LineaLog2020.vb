@@ -38,7 +38,8 @@ Namespace Util.Log
             ' The pattern yields exactly 22 characters: the date is 4 + 1 + 2 + 1 + 2 = 10, the
             ' spaced T is 3, HH:mm:ss is 8 and Z is 1, giving 10 + 3 + 8 + 1 = 22. This matches
             ' TamañoCadenaHora, so the column needs no padding.
-            Hora = String.Format(CultureInfo.CurrentCulture, "{0,4:0000}-{1,2:00}-{2,2:00} T {3,2:00}:{4,2:00}:{5,2:00}Z", DateTime.UtcNow.Year, DateTime.UtcNow.Month, DateTime.UtcNow.Day, DateTime.UtcNow.Hour, DateTime.UtcNow.Minute, DateTime.UtcNow.Second)
+            Dim Ahora As DateTime = DateTime.UtcNow
+            Hora = String.Format(CultureInfo.CurrentCulture, "{0,4:0000}-{1,2:00}-{2,2:00} T {3,2:00}:{4,2:00}:{5,2:00}Z", Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
             ' The defaults are the Information type and an empty location and text; the overloads
             ' below replace only the values they receive.
             EntryType = MyEventLogEntryType.Information
@@ -166,6 +167,7 @@ Namespace Util.Log
             ' reads Sin descripción, and exactly one row is produced.
             If String.IsNullOrWhiteSpace(Me.TextoDelEvento) Then
                 Me.TextoDelEvento = "Sin descripción"
+                ArrayLineasLog = New String() {Me.TextoDelEvento}
                 ContadorLineas = 1
             End If
             Dim RetornoMsg As String = String.Empty
@@ -218,9 +220,8 @@ Namespace Util.Log
                         If String.IsNullOrWhiteSpace(Me.TextoDelEvento) Then
                             '/// No hacemos nada
                         Else
-                            ' In the single-row case the whole text property is written, not a
-                            ' split piece.
-                            swe.Write(CadenaFormatoTextoDelEvento, Me.TextoDelEvento)
+                            ' In the single-row case the only split piece is written.
+                            swe.Write(CadenaFormatoTextoDelEvento, ArrayLineasLog(0))
                         End If
                         '/// Buffer
                         swe.Flush()
