@@ -110,9 +110,9 @@ Namespace Util.Log
             MyBase.campoObjEscritor = New System.IO.StreamWriter(MyBase.NombreDeFicheroLogUsadoFI.FullName, True)
             '/// Ahora hay que comprobar si se han escrito las cabeceras
             If ExisteFichero = False Then
-                ' The flag is Shared, so headers are written once per process: only into the first
-                ' new file seen by any instance, and not into later new files such as one started
-                ' after a backup.
+                ' Every new file needs its headers, including one started after a backup or by
+                ' another instance, so the Shared flag is cleared before it is checked.
+                campoCabecerasEscritas = False
                 If campoCabecerasEscritas Then
                     '/// No hacemos nada
                 Else
