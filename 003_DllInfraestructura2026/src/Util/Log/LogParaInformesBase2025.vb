@@ -310,12 +310,13 @@ Namespace Util.Log
                     If (Not WriterSW Is Nothing) Then
                         Using sw = New StringWriter
                             ' The header block is written only while the shared buffer is still
-                            ' empty. So the first entry after construction, Reset or Open gets the
-                            ' WriteCabeceras output, a blank line and then the entry. Every later
-                            ' entry gets only its own line.
+                            ' empty. It goes straight into the buffer while the lock is held, so
+                            ' the first entry after construction, Reset or Open is preceded by the
+                            ' WriteCabeceras output and a blank line. Every later entry gets only
+                            ' its own line.
                             If (WriterSW.ToString.Length = 0) Then
-                                sw.WriteLine(objLineaLog.WriteCabeceras())
-                                sw.WriteLine("")
+                                SafeWriter.WriteLine(objLineaLog.WriteCabeceras())
+                                SafeWriter.WriteLine("")
                                 sw.WriteLine(objLineaLog.WriteLineaLog())
                             Else
                                 sw.WriteLine(objLineaLog.WriteLineaLog())
@@ -329,9 +330,9 @@ Namespace Util.Log
 
                 ' Every part was written with WriteLine, so the text ends in a newline. That final
                 ' newline is removed because the caller writes the result with WriteLine again.
-                ' Without this step a blank line would appear after every entry. Example: "header,
-                ' blank, entry" is built as three lines plus a trailing newline; that newline is
-                ' cut here and the caller's WriteLine puts it back.
+                ' Without this step a blank line would appear after every entry. Example: the
+                ' entry is built as one line plus a trailing newline; that newline is cut here and
+                ' the caller's WriteLine puts it back.
                 If (resultado.EndsWith(System.Environment.NewLine) = True) Then
                     Dim longitud As Integer = resultado.Length - System.Environment.NewLine.Length
                     resultado = resultado.Substring(0, longitud)
@@ -1065,16 +1066,17 @@ Namespace Util.Log
                     swSalida.WriteLine($"------------------------------------")
                     ' Universal time with a "Z" suffix, the year padded to four digits and the
                     ' other fields to two.
-                    swSalida.WriteLine($"Fecha y hora actual : | {System.DateTime.UtcNow.Year:0000}/{System.DateTime.UtcNow.Month:00}/{System.DateTime.UtcNow.Day:00}T{System.DateTime.UtcNow.Hour:00}:{System.DateTime.UtcNow.Minute:00}:{System.DateTime.UtcNow.Second:00}Z")
+                    Dim ahora As DateTime = System.DateTime.UtcNow
+                    swSalida.WriteLine($"Fecha y hora actual : | {ahora.Year:0000}/{ahora.Month:00}/{ahora.Day:00}T{ahora.Hour:00}:{ahora.Minute:00}:{ahora.Second:00}Z")
 
                     ' Tiempo de duración del proceso -------------
                     Me.campoObjStopWatch.Stop()
 
                     Dim ts As System.TimeSpan = Me.campoObjStopWatch.Elapsed
-                    ' Days are not printed, and the last field is hundredths of a second. Example:
-                    ' 1 day 2 h 3 min 4.567 s prints "Tiempo invertido: 02:03:04.57". Here 567 /
-                    ' 10 gives the Double 56.7, and the "00" format rounds it to 57.
-                    Dim elapsedTime As String = String.Format("Tiempo invertido: {0:00}:{1:00}:{2:00}.{3:00}", ts.Hours, ts.Minutes, ts.Seconds, ts.Milliseconds / 10)
+                    ' Whole days are added to the hours, and the last field is hundredths of a
+                    ' second. Example: 1 day 2 h 3 min 4.567 s prints "Tiempo invertido:
+                    ' 26:03:04.56". Here 567 \ 10 gives the Integer 56.
+                    Dim elapsedTime As String = String.Format("Tiempo invertido: {0:00}:{1:00}:{2:00}.{3:00}", ts.Days * 24 + ts.Hours, ts.Minutes, ts.Seconds, ts.Milliseconds \ 10)
                     swSalida.WriteLine($"{elapsedTime}")
 
                     ' --------------
@@ -1898,7 +1900,7 @@ Namespace Util.Log
                 Dim semanticaAuto As String = String.Empty
                 Try
                     semanticaAuto = AuxMontarLinea(paramTexto, MyEventLogEntryType.None)
-                    Await SafeWriter.WriteLineAsync($"{paramTexto}")
+                    Await SafeWriter.WriteLineAsync(semanticaAuto)
 
                     semaforoHayDatosSinGrabar = True
 
