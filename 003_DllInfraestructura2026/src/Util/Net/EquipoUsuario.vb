@@ -89,6 +89,7 @@ Public NotInheritable Class EquipoUsuario
             Throw
         Finally
             If laClaseWindowsIdentity IsNot Nothing Then
+                laClaseWindowsIdentity.Dispose()
                 laClaseWindowsIdentity = Nothing
             End If
         End Try
