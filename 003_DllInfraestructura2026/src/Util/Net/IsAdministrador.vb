@@ -22,7 +22,7 @@ Public Class IsAdministrador
     ''' </remarks>
     Public Shared Function IsRunningAsLocalAdmin() As Boolean
         Dim lout As Boolean
-        Dim id As WindowsIdentity
+        Dim id As WindowsIdentity = Nothing
         Try
             id = WindowsIdentity.GetCurrent()
 
@@ -41,6 +41,10 @@ Public Class IsAdministrador
             Next
         Catch ex As Exception
             Throw
+        Finally
+            If id IsNot Nothing Then
+                id.Dispose()
+            End If
         End Try
 
         Return lout
