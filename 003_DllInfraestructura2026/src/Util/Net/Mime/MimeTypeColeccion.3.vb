@@ -302,10 +302,9 @@ Namespace Util.Net.Mime
             AddLocal("heif-sequence ", " image/heif-sequence ")
             AddLocal("hej2k ", " image/hej2k ")
             AddLocal("hsj2 ", " image/hsj2 ")
-            ' The key "ief " is passed with " image/hsj2 ", and "jls " with " image/ief ". The
-            ' unpadded "ief" key further down is passed with "image/ief".
-            AddLocal("ief ", " image/hsj2 ")
-            AddLocal("jls ", " image/ief ")
+            ' The unpadded "ief" key further down is also passed with "image/ief".
+            AddLocal("ief ", " image/ief ")
+            AddLocal("jls ", " image/jls ")
             AddLocal("jp2 ", " image/jp2 ")
             ' "jpg " and "jpeg " carry a trailing space. The later "jpg" and "jpeg" keys with
             ' "image/pjpeg" carry none, so these are distinct strings unless spaces are trimmed.
@@ -437,7 +436,7 @@ Namespace Util.Net.Mime
             ' strings for them carry none.
             Me.AddLocal("raw ", "image/raw")
             Me.AddLocal("cr2 ", "image/cr2")
-            Me.AddLocal("arw ", "image/arv")
+            Me.AddLocal("arw ", "image/arw")
 
 
         End Sub
