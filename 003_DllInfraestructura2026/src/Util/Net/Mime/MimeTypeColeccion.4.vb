@@ -62,7 +62,7 @@ Namespace Util.Net.Mime
             Me.AddLocal(" troff ", " text/troff ")
             Me.AddLocal(" turtle ", " text/turtle ")
             Me.AddLocal(" ulpfec ", " text/ulpfec ")
-            Me.AddLocal(" System.Uri-list ", " text/uri-list ")
+            Me.AddLocal(" uri-list ", " text/uri-list ")
             Me.AddLocal(" vcard ", " text/vcard ")
             Me.AddLocal(" vnd.a ", " text/vnd.a ")
             Me.AddLocal(" vnd.abc ", " text/vnd.abc ")
@@ -428,9 +428,9 @@ Namespace Util.Net.Mime
                     lstr_Ext = "." & lstr_Ext
                 End If
 
-                ' Lowercasing uses the current culture, so the same input can give a different key
-                ' under cultures with special casing rules, such as Turkish dotted and dotless I.
-                lstr_Ext = lstr_Ext.ToLower(CultureInfo.CurrentCulture)
+                ' Lowercasing uses the invariant culture, so the same input gives the same key
+                ' under every culture, including those with special casing rules.
+                lstr_Ext = lstr_Ext.ToLowerInvariant()
                 Return lstr_Ext
             Catch ex As Exception
                 Dim descripcion As String
@@ -513,7 +513,7 @@ Namespace Util.Net.Mime
                 ' String.Equals, so the match ignores case on both sides. Example: "PDF" becomes
                 ' ".pdf" in ControlExtension, then ".PDF" here. A stored ".Pdf" also becomes
                 ' ".PDF" and matches.
-                lstr_Ext = lstr_Ext.ToUpper
+                lstr_Ext = lstr_Ext.ToUpperInvariant()
 
                 Dim lst_Objetos As New List(Of MimeTypeVO)
 
@@ -527,7 +527,7 @@ Namespace Util.Net.Mime
                     ' Extension is compared as stored, without trimming, so any whitespace it
                     ' holds is part of the key. An entry whose Extension is Nothing throws here,
                     ' and the whole lookup ends through the Catch.
-                    Dim lstr_Item As String = item.Extension.ToUpper
+                    Dim lstr_Item As String = item.Extension.ToUpperInvariant()
                     If (String.Equals(lstr_Ext, lstr_Item) = True) Then lst_Objetos.Add(item)
                 Next
 
