@@ -44,7 +44,7 @@ Public Class MimeTipeFileInfo2026CQS
         Set(value As String)
             ' Exactly one leading dot is removed: .jpg becomes jpg, ..jpg becomes .jpg, and jpg is
             ' left unchanged.
-            If value.StartsWith("."c) Then
+            If value IsNot Nothing AndAlso value.StartsWith("."c) Then
                 value = value.Remove(0, 1)
             End If
             campoValorEntradaExtensionString = value
@@ -62,7 +62,9 @@ Public Class MimeTipeFileInfo2026CQS
             campoValorEntradaNombreFicheroFI = value
             ' Going through the property strips the dot, so foto.CR2 stores CR2. Assigning the
             ' extension directly later replaces it without touching the stored FileInfo.
-            ValorEntradaExtensionString = value.Extension
+            If value IsNot Nothing Then
+                ValorEntradaExtensionString = value.Extension
+            End If
         End Set
     End Property
 
