@@ -175,7 +175,7 @@ Namespace Util.Net.ValidationRule
                     ' Para dar diseño a una expression regular
                     ' http://expreg.com/
                     ' https://www.regextester.com/
-                    Dim expresionRegular As String = "\A(mailto:)?([\w|\-]{2,})(\.[\w|\-]{2,})*@(\w{2,}\.){1,}(\w{2,4})\Z"
+                    Dim expresionRegular As String = "\A(mailto:)?([\w\-]{2,})(\.[\w\-]{2,})*@([\w\-]{2,}\.){1,}(\w{2,4})\Z"
 
                     If String.IsNullOrEmpty(expresionRegular) Then
                         Return New ValidationResult2026(False, "La cadena con la expresión regular de validación no puede ser una cadena nula o vacía")
