@@ -162,12 +162,11 @@ Namespace Util.Net.ValidationRule
 
                 ' The host must start with smtp, pop3 or imap in any case. Then come zero or more
                 ' ".label" segments of at least three word characters, a dot, and a final label of
-                ' 2 to 4 word characters. Last is an optional ":" plus exactly three digits, ":"
+                ' at least 2 word characters. Last is an optional ":" plus two to five digits, ":"
                 ' and one digit. "smtp.correo.es:587:1" matches as smtp, ".correo", ".", "es",
-                ' ":587:1". "smtp.mi.es" fails because middle labels need three characters.
-                ' ":25:1" and ":2525:1" fail the three-digit rule, hyphens are never accepted, and
-                ' "mail.correo.es" fails the prefix. Any exception while building or matching is
-                ' caught below.
+                ' ":587:1". "smtp.mi.es" fails because middle labels need three characters, hyphens
+                ' are never accepted, and "mail.correo.es" fails the prefix. Any exception while
+                ' building or matching is caught below.
                 Try
                     ' IMPORTANTE 
                     ' La generación de  expresiones regulares en tiempo de ejecución 
@@ -178,7 +177,7 @@ Namespace Util.Net.ValidationRule
                     ' Para dar diseño a una expression regular
                     ' http://expreg.com/
                     ' https://www.regextester.com/
-                    Dim expresionRegular As String = "\A(smtp|pop3|imap)(\.\w{3,})*(\.)(\w{2,4})(:[0-9]{3}:[0-9]{1})?\Z"
+                    Dim expresionRegular As String = "\A(smtp|pop3|imap)(\.\w{3,})*(\.)(\w{2,})(:[0-9]{2,5}:[0-9]{1})?\Z"
 
                     If String.IsNullOrEmpty(expresionRegular) Then
                         Return New ValidationResult2026(False, "La cadena con la expresión regular de validación no puede ser una cadena nula o vacía")
