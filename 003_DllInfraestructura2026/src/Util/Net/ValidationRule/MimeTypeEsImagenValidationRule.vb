@@ -12,10 +12,10 @@ Public Class MimeTypeEsImagenValidationRule
     Implements IDisposable
 
     ''' <summary>
-    ''' The result starts out valid, so IsValid is True before Validate has ever been called.
+    ''' The result starts out as an invalid "not executed" result, so IsValid is False before Validate has ever been called.
     ''' </summary>
     Public Sub New()
-        Me._ResultadoValidacion = ValidationResult2026.ValidResult
+        Me.SetResultadoValidacion = Nothing
     End Sub
 #Region "Result de la validación"
     ''' <summary>
