@@ -303,7 +303,7 @@ Public Class PasswordValidationRule
             ' Both sides are compared in upper case, so "QwErTy" matches "qwerty". A password
             ' containing a longer run also contains every shorter run listed after it in its
             ' group, and each one adds its own message, e.g. "qwertyuiop" adds five. Runs shorter
-            ' than the last one in each group add nothing: "qwert", "asdf", "zxcv" and "123" pass.
+            ' than the last one in each group add nothing: "qwert", "asdf", "zxc" and "123" pass.
             lTmpCad = paramContraseña.ToUpper()
             '-----
             ' El más chungo es el teclado actual... el normal. Hago más controles
@@ -399,7 +399,7 @@ Public Class PasswordValidationRule
                                        paramContraseña,
                                        lTmpCadRef))
             End If
-            lTmpCadRef = "zxcvbnm".ToUpper()
+            lTmpCadRef = "zxcv".ToUpper()
             If lTmpCad.Contains(lTmpCadRef) Then
                 lColeccionMensajes.Add(String.Format("Problema, La contraseña [{0}] tiene los caracteres de la fila inferior del teclado [{1}]",
                                        paramContraseña,
