@@ -143,9 +143,9 @@ Namespace Util.NomFic
             End If
             '_salidaNuevoNombreFicheroGeneradoFI.Exists  No funciona siempre
             Me._SalidaNuevoNombreFicheroGeneradoFI = paramNombreFicheroFileInfo
-            Dim loginfo = New DriveInfo(paramNombreFicheroFileInfo.FullName)
+            Dim esRutaDeRed As Boolean = paramNombreFicheroFileInfo.FullName.StartsWith("\\", StringComparison.Ordinal)
             'Comprobar que es una unidad de disco del pc
-            If loginfo.DriveType = DriveType.Fixed Then
+            If esRutaDeRed = False AndAlso New DriveInfo(paramNombreFicheroFileInfo.FullName).DriveType = DriveType.Fixed Then
                 'Ok el fichero esta en el disco
             Else
                 'NO es una unidad de disco el fichero llega de la RED
