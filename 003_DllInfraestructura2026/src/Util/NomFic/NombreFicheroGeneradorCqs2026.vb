@@ -548,16 +548,16 @@ Namespace Util.NomFic
             Try
 
                 'Veamos si estoy en un DISCO EXTRAIBLE
-                Dim dris As New DriveInfo(paramNombreFicheroEjecutableFI.FullName)
+                Dim esRutaDeRed As Boolean = paramNombreFicheroEjecutableFI.FullName.StartsWith("\\", StringComparison.Ordinal)
 
-                If dris.DriveType <> DriveType.Fixed Then
+                If esRutaDeRed OrElse New DriveInfo(paramNombreFicheroEjecutableFI.FullName).DriveType <> DriveType.Fixed Then
                     rutaGenerada = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
                     rutaGenerada = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(rutaGenerada)
 
                     rutaGenerada = Path.Combine(rutaGenerada, "Log_Borrable")
                     rutaGenerada = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(rutaGenerada)
 
-                    nombreProvisional3 = paramNombreFicheroEjecutableFI.Name
+                    nombreProvisional3 = Path.GetFileNameWithoutExtension(paramSoloNuevoNombreFicheroSinExtensionString) & paramNuevaExtensionConPuntoString
                     nombreGenerado = Path.Combine(rutaGenerada, nombreProvisional3)
                     resultadoMetodo = New ValidationResult2026(True, nombreGenerado)
 
