@@ -380,8 +380,8 @@ Namespace Util.NomFic
         Return StringComparer.CurrentCultureIgnoreCase.GetHashCode(Me.NombreFicheroFI.FullName)
     End Function
 
-    Public Overloads Function Equals(ByVal obj As Object) As Boolean
-        If Not (obj.GetType() Is GetType(UnFicheroFI)) Then
+    Public Overloads Overrides Function Equals(ByVal obj As Object) As Boolean
+        If obj Is Nothing OrElse Not (obj.GetType() Is GetType(UnFicheroFI)) Then
             Return False
         Else
             If obj.GetType() Is GetType(UnFicheroFI) Then
