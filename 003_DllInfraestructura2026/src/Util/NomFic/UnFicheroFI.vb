@@ -532,9 +532,9 @@ Namespace Util.NomFic
     ''' Requires the exact type UnFicheroFI, so instances of derived classes are never equal through
     ''' this overload.
     ''' </summary>
-    Public Overloads Function Equals(obj As Object) As Boolean
+    Public Overloads Overrides Function Equals(obj As Object) As Boolean
       ' If the types are different, then they are not equal.
-      If obj.GetType IsNot GetType(UnFicheroFI) Then
+      If obj Is Nothing OrElse obj.GetType IsNot GetType(UnFicheroFI) Then
         Return False
       End If
 
