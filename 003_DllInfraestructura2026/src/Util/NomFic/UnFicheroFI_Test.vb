@@ -45,7 +45,7 @@ Namespace Util.NomFic
         ' Clone builds a separate instance with its own FileInfo, replacing the one created just
         ' above.
         copiado01 = original.Clone()
-        output.WriteLine("Copiado01 [{0}]", original.FullName)
+        output.WriteLine("Copiado01 [{0}]", copiado01.FullName)
 
         ' The shared Equals compares the two FullName values ignoring case under the current
         ' culture.
