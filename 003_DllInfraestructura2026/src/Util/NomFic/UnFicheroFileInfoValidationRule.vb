@@ -225,8 +225,8 @@ Namespace Util.NomFic
                 unidad = Path.GetPathRoot(nombreFichero.FullName)
                 ' ruta is the directory without its root. For "C:\Datos\AUX\a.txt", unidad is
                 ' "C:\" and ruta is "Datos\AUX".
-                ruta = nombreFichero.DirectoryName
-                If Not String.IsNullOrWhiteSpace(unidad) Then
+                ruta = If(nombreFichero.DirectoryName, String.Empty)
+                If Not String.IsNullOrWhiteSpace(unidad) AndAlso ruta.Length >= unidad.Length Then
                     ruta = ruta.Remove(0, unidad.Length)
                 End If
                 nombre = Path.GetFileNameWithoutExtension(nombreFichero.FullName)
