@@ -137,7 +137,7 @@ Public Class UtilFichero
                 Return False
             End If
 
-            resultado = String.Equals(item1.FullName, item2.FullName, StringComparison.CurrentCultureIgnoreCase)
+            resultado = String.Equals(item1.FullName, item2.FullName, StringComparison.OrdinalIgnoreCase)
 
         Catch ex As Exception
 
