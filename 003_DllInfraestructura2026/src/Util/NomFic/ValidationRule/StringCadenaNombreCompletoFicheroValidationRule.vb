@@ -325,7 +325,7 @@ Namespace Util.NomFic.ValidationRule
 
                     Dim vMensajeExcepcionRecibida As String = strwr.ToString()
 
-                    If vResultado.IsValid = False Then
+                    If Not String.IsNullOrWhiteSpace(vMensajeExcepcionRecibida) Then
                         Using strwr1 As New StringWriter(CultureInfo.CurrentCulture)
 
                             If Not String.IsNullOrWhiteSpace(vMensajeError) Then
