@@ -163,17 +163,16 @@ Namespace Util.NomFic.ValidationRule
             'Definir las REGLAS para validar el nombre del fichero de word
             'permitidos en todo windows
             'permitidos en todos los DBMS - sql-Server /mysql /Oracle /MariaDBMS
-            Dim vPatternValidNotExt As String = "^([\b.]*)([ñÑ\¿\¡])*([\a-zA-Z0-9])*$"
+            Dim vPatternValidNotExt As String = "^([.]*)([\wñÑ \¿!\¡\-+=,;&()#%])*$"
 
             Dim vSuccess As Boolean = True
             Dim vRegex As Regex = Nothing
 
             Try
 
-                ' The pattern is three groups that must appear in this order: leading dots and
-                ' backspace characters, then ñ, Ñ, ¿ or ¡, then the last character class. A
-                ' character from an earlier group cannot follow one from a later group. ".txt"
-                ' matches with the dot in the first group and the letters in the last.
+                ' The pattern is two groups that must appear in this order: leading dots, then
+                ' any mix of the characters listed in the report below. ".txt" matches with the
+                ' dot in the first group and the letters in the second.
                 vRegex = New Regex(vPatternValidNotExt, RegexOptions.IgnoreCase)
                 If Not vRegex.IsMatch(paramExtensionFicheroAValidar) Then
                     vSuccess = False
