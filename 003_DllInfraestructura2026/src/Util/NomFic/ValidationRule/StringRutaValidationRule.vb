@@ -123,7 +123,7 @@ Public Class StringRutaValidationRule
 
         ' Con expresiones regulares, nombres reservados
         loValidationResult = ValidarRutaDeJalvavel(loRuta)
-        ' This rejects any path that starts with a device name, whatever follows it.
+        ' This rejects any path with a folder or file part that is a device name, with or without an extension.
         If Not loValidationResult.IsValid Then Return loValidationResult
 
         ' Con expresiones regulares y revisada por mi
@@ -307,7 +307,7 @@ Public Class StringRutaValidationRule
     ''' <param name="paramRutaFichero">Cadena de texto a analizar</param>
     ''' <returns>Resultado de la validación</returns>
     Private Shared Function ValidarRutaDeJalvavel(paramRutaFichero As String) As ValidationResult2026
-        ' The result stays valid unless the path begins with one of the names in the pattern.
+        ' The result stays valid unless a part of the path is one of the names in the pattern.
         Dim loValidationResult As ValidationResult2026 = New ValidationResult2026(True, Nothing)
 
         ' no puede contener ni empezar con estos nombres
@@ -336,17 +336,17 @@ Public Class StringRutaValidationRule
         '      "LPT9" or
         '      "CLOCK$")
 
-        Dim lcadExpresionBase As String = "^(CON|PRN|AUX|NUL|COM[1-9]|LPT[1-9]|CLOCK\$)"
-        ' The pattern is anchored only at the start, with no word boundary. "CON", "com3" and
-        ' "LPT1.txt" match, but so do "Contabilidad" and "auxiliar\x". A name that appears after a
-        ' folder, as in "C:\CON", does not match. IgnoreCase makes the lowercase forms match.
+        Dim lcadExpresionBase As String = "(^|[\\/:])(CON|PRN|AUX|NUL|COM[1-9]|LPT[1-9]|CLOCK\$)(\.[^\\/]*)?([\\/]|$)"
+        ' The pattern matches a whole part of the path, between separators. "CON", "com3" and
+        ' "LPT1.txt" match, and so does a name after a folder, as in "C:\CON", but "Contabilidad"
+        ' and "auxiliar\x" do not. IgnoreCase makes the lowercase forms match.
         Dim lbesValida As Boolean = True
         Dim leRegex As Regex = Nothing
         Try
             'Inicializo la expresión regular y la ignorecase por si acaso
             leRegex = New Regex(lcadExpresionBase, RegexOptions.IgnoreCase)
 
-            ' Here lbesValida ends True only when the path starts with a reserved name. The True
+            ' Here lbesValida ends True only when the path contains a reserved name. The True
             ' value is what produces the failed result below.
             If Not leRegex.IsMatch(paramRutaFichero) Then lbesValida = False
 
