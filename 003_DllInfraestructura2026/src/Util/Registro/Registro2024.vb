@@ -53,11 +53,12 @@ Namespace Util.Registro
                     ' the module holding this class; for example, a module Lib.dll gives the
                     ' subkey Lib.
                     Dim SoloNombreAplicacionString As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-                    ' The value name is the local time from Date.Now to the millisecond, in the
-                    ' form yyyy/MM/ddTHH:mm:ss:fff followed by a fixed Z. Two messages written in
-                    ' the same millisecond get the same name, and the later SetValue replaces the
-                    ' earlier text.
-                    Dim FechaHoraString As String = $"{Date.Now.Year:0000}/{Date.Now.Month:00}/{Date.Now.Day:00}T{Date.Now.Hour:00}:{Date.Now.Minute:00}:{Date.Now.Second:00}:{Date.Now.Millisecond:000}Z"
+                    ' The value name is the local time from a single Date.Now reading to the
+                    ' millisecond, in the form yyyy/MM/ddTHH:mm:ss:fff followed by a fixed Z. Two
+                    ' messages written in the same millisecond get the same name, and the later
+                    ' SetValue replaces the earlier text.
+                    Dim Ahora As Date = Date.Now
+                    Dim FechaHoraString As String = $"{Ahora.Year:0000}/{Ahora.Month:00}/{Ahora.Day:00}T{Ahora.Hour:00}:{Ahora.Minute:00}:{Ahora.Second:00}:{Ahora.Millisecond:000}Z"
                     ' Default inherits the parent key's permission check mode.
                     ' RegistryOptions.None makes a non-volatile key, so the stored messages
                     ' persist across restarts.
