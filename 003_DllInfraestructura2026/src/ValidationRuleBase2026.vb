@@ -49,12 +49,12 @@ Public MustInherit Class ValidationRuleBase2026
             If Not localDiccionarioErrores(propertyName).Contains(unError) Then
                 localDiccionarioErrores(propertyName).Add(unError)
             End If
-            ' ErrorsChanged is raised even when the message was a duplicate, and it is raised
-            ' while the write lock is still held.
-            OnErrorsChanged(propertyName)
         Finally
             rwLock.ExitWriteLock()
         End Try
+        ' ErrorsChanged is raised even when the message was a duplicate, and it is raised
+        ' after the write lock has been released.
+        OnErrorsChanged(propertyName)
     End Sub
 
     Public Sub Clear()
@@ -78,10 +78,10 @@ Public MustInherit Class ValidationRuleBase2026
             rwLock.EnterWriteLock()
             ' Removing a key that is absent does nothing, but ErrorsChanged is still raised.
             localDiccionarioErrores.Remove(propertyName)
-            OnErrorsChanged(propertyName)
         Finally
             rwLock.ExitWriteLock()
         End Try
+        OnErrorsChanged(propertyName)
     End Sub
 
     ''' <summary>
@@ -132,7 +132,11 @@ Public MustInherit Class ValidationRuleBase2026
     ' The indexer will return the errors for the requested property.
     Public ReadOnly Property Item(propertyName As String) As String Implements IDataErrorInfo.Item
         Get
-            Return GetErrors(propertyName).ToString
+            Dim localErrores As List(Of String) = TryCast(GetErrors(propertyName), List(Of String))
+            If localErrores Is Nothing Then
+                Return String.Empty
+            End If
+            Return String.Join(Environment.NewLine, localErrores)
         End Get
     End Property
 
@@ -163,8 +167,8 @@ Implements INotifyDataErrorInfo.ErrorsChanged
                 Return localDiccionarioErrores.Values
             End If
             If (localDiccionarioErrores.ContainsKey(propertyName)) Then
-                ' Returns the stored list itself, not a copy. An unknown name returns Nothing.
-                Return localDiccionarioErrores(propertyName)
+                ' Returns a copy of the stored list. An unknown name returns Nothing.
+                Return New List(Of String)(localDiccionarioErrores(propertyName))
             End If
             Return Nothing
         Finally
