@@ -86,7 +86,7 @@ Public Class WindowMenuHerramientasOpciones
           oIniFile.WriteValue(ParaSeccion, "Height", Me.RestoreBounds.Height)
         End If
         oIniFile.WriteValue(ParaSeccion, "Topmost", Me.Topmost)
-        oIniFile.WriteValue(ParaSeccion, "WindowState", Me.WindowState.ToString())
+        oIniFile.WriteValue(ParaSeccion, "WindowState", CInt(Me.WindowState).ToString())
         oIniFile.Flush()
       End Using
     Catch ex As Exception
