@@ -48,10 +48,9 @@ Public Class WrapperEnsamblado
 
     Public Function ObtenerLaVersionDelEnsamblado() As FileVersionInfo
         If CampoFileVersionInfoAssembly Is Nothing Then
-            ' The name field must already be filled, so call
-            ' ObtenerNombreCompletoDelEnsambladoString or ObtenerRutaDelEnsamblado first; this
-            ' method does not fill it.
-            CampoFileVersionInfoAssembly = FileVersionInfo.GetVersionInfo(CampoNombreCompletoDelEnsambladoString)
+            ' The name is taken through ObtenerNombreCompletoDelEnsambladoString, which fills it
+            ' when it is still empty.
+            CampoFileVersionInfoAssembly = FileVersionInfo.GetVersionInfo(ObtenerNombreCompletoDelEnsambladoString())
             If CampoFileVersionInfoAssembly Is Nothing Then Throw New FileNotFoundException("No he podido calcular (extraer) la ruta del ensamblado")
         End If
         Return CampoFileVersionInfoAssembly
