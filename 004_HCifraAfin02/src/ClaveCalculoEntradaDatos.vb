@@ -222,9 +222,9 @@ Public Class ClaveCalculoEntradaDatos
     ' gives shift 2.
     If lngNumeroCoprimos > 100 Then
       lngDesplazamiento = ListaDesplazamientosPermitidos.Item(98)
-    ElseIf lngNumeroCoprimos > 80 Then
+    ElseIf lngNumeroCoprimos > 81 Then
       lngDesplazamiento = ListaDesplazamientosPermitidos.Item(81)
-    ElseIf lngNumeroCoprimos > 70 Then
+    ElseIf lngNumeroCoprimos > 73 Then
       lngDesplazamiento = ListaDesplazamientosPermitidos.Item(73)
     ElseIf lngNumeroCoprimos > 50 Then
       lngDesplazamiento = ListaDesplazamientosPermitidos.Item(44)
