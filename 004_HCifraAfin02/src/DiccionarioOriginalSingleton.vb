@@ -22,7 +22,7 @@ Public Class DiccionarioOriginalSingleton
     ''' and the encrypted alphabet is built from those indices.
     ''' </summary>
     Private Shared campoObjSingleton As DiccionarioOriginalSingleton = Nothing
-    Private Shared campoMutex As Mutex = Nothing
+    Private Shared campoMutex As Mutex = New Mutex
 #End Region
 
 #Region "2. Métodos"
@@ -33,11 +33,8 @@ Public Class DiccionarioOriginalSingleton
     ''' </summary>
     Public Shared Sub KillInstance()
         'AnyMoreInstances -kill the instance(s) 
-        If (campoMutex IsNot Nothing) Then
-            ' KillInstance is public here, so any code can force the next GetInstance to build
-            ' and reload the alphabet.
-            campoMutex = Nothing
-        End If
+        ' KillInstance is public here, so any code can force the next GetInstance to build
+        ' and reload the alphabet.
         If (campoObjSingleton IsNot Nothing) Then
             campoObjSingleton = Nothing
         End If
@@ -60,9 +57,6 @@ Public Class DiccionarioOriginalSingleton
                         campoObjSingleton = New DiccionarioOriginalSingleton
                     End If
                     campoMutex.ReleaseMutex()
-                    If campoMutex IsNot Nothing Then
-                        campoMutex = Nothing
-                    End If
                 End If
             Catch ex As Exception
                 Using sw As New StringWriter
