@@ -65,7 +65,7 @@ Public Class Euclides
 	''' Calculo del MCD utilizando el algoritmo Euclides
 	''' </summary>
 	''' <param name="paramNumeroUno">numero, de cualquier signo, </param>
-	''' <param name="paramNumeroDos">numero, de cualquier signo, que no puede ser el cero (0) </param>
+	''' <param name="paramNumeroDos">numero, de cualquier signo, incluido el cero (0) </param>
 	''' <returns>Devuelve un valor positivo o, a lo sumo, el cero (0)</returns>
 	''' <remarks></remarks>
 	Public Shared Function CalculoMaximoComunDivisor(paramNumeroUno As Integer, paramNumeroDos As Integer) As Integer
@@ -93,10 +93,10 @@ Public Class Euclides
         numeroMaximoAbsoluto = Math.Abs(numeroMaximo)
         numeroMinimoAbsoluto = Math.Abs(numeroMinimo)
 
-        ' The throw depends on the lesser signed value being 0, as in (0, 5) or (5, 0). The pair
-        ' (-3, 0) does not throw and returns 3.
+        ' When the lesser signed value is 0, as in (0, 5) or (5, 0), the MCD is the other magnitude.
+        ' The pair (-3, 0) goes through the loop and also returns 3.
         If numeroMinimoAbsoluto = 0 Then
-            Throw New DivideByZeroException("El cero (0) no es un valor valido como divisor en el calculo del MCD.")
+            Return numeroMaximoAbsoluto
         End If
 
         '  numeroMayor = Math.Floor(numeroMayor / numeroMenor) * numeroMenor + resto
