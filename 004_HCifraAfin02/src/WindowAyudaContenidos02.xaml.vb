@@ -124,7 +124,7 @@ Partial Public Class WindowAyudaContenidos02
 
                 ' Zoom is a percentage, and the reader coerces any value outside its MinZoom to
                 ' MaxZoom range.
-                ElDocumentoMostrado.Zoom = _IniFile.GetDouble(sectionName, CADENA_WIN_WINDOW_TAMAÑOFUENTE, 10)
+                ElDocumentoMostrado.Zoom = _IniFile.GetDouble(sectionName, CADENA_WIN_WINDOW_TAMAÑOFUENTE, 100)
 
             End Using
         Catch ex As Exception
