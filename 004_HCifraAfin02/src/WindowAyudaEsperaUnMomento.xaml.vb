@@ -298,7 +298,9 @@ Partial Public Class WindowAyudaEsperaUnMomento
     ''' DragMove lets the borderless window be moved by dragging anywhere on it.
     ''' </summary>
     Private Sub Window_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then
+            Me.DragMove()
+        End If
     End Sub
 
     ''' <summary>
