@@ -80,9 +80,9 @@ Partial Public Class WindowAyudaLicencia02
                 ' The default 0 is Visibility.Visible.
                 Me.Visibility = CByte(_iIniFile_Window.GetInt32(SeccionIni, CADENA_WIN_WINDOW_VISIBILITY, 0))
 
-                ' The stored zoom is applied to the reader, and 10 is used when the file has no
+                ' The stored zoom is applied to the reader, and 100 is used when the file has no
                 ' entry yet.
-                ElDocumentoMostrado.Zoom = _iIniFile_Window.GetDouble(SeccionIni, CADENA_WIN_WINDOW_TAMAÑOFUENTE, 10)
+                ElDocumentoMostrado.Zoom = _iIniFile_Window.GetDouble(SeccionIni, CADENA_WIN_WINDOW_TAMAÑOFUENTE, 100)
             End Using
         Catch ex As Exception
             Dim Mensaje As String
