@@ -310,7 +310,9 @@ Public Class WindowMuestraFotoJalvavel
     Private Sub Window_MouseDown(sender As System.Object, e As System.Windows.Input.MouseButtonEventArgs)
         ' DragMove works only while the left button is held and throws InvalidOperationException
         ' otherwise.
-        Me.DragMove()
+        If e.LeftButton = Input.MouseButtonState.Pressed Then
+            Me.DragMove()
+        End If
         e.Handled = True
     End Sub
 
