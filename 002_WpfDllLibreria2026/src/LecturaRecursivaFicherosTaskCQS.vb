@@ -312,6 +312,8 @@ Public Class LecturaRecursivaFicherosTaskCQS
             mio.WriteLine("Recibe  como parámetros [un directorio], que se va a explorar")
             mio.WriteLine("y un valor Boolean que indica si la [búsqueda es recursiva] no")
 
+            ' DirectoryInfo caches Exists after its first read, so it is refreshed before each check.
+            If DirectorioInicialDeBusquedaDI IsNot Nothing Then DirectorioInicialDeBusquedaDI.Refresh()
             ' Nothing is tested before Exists, so Exists is never read on a null reference.
             If (DirectorioInicialDeBusquedaDI Is Nothing) Then
                 mio.WriteLine("Ha ocurrido un error")
