@@ -29,9 +29,9 @@ Namespace Util.Converter.NombreFichero
                 Throw New ArgumentNullException(NameOf(paramNombreFicheroString), "(1)No se permiten  nombres de fichero vacíos o nulos")
             End If
             Dim vlSalida As String = paramNombreFicheroString
-            ' The prefix test is case-sensitive and culture-aware, so a path already starting with
-            ' the scheme in the same case is returned untouched, separators included.
-            If Not vlSalida.StartsWith(System.Uri.UriSchemeFile, StringComparison.CurrentCulture) Then
+            ' The prefix test ignores case, as ConvertBack does, so a path already starting with
+            ' the scheme in any case is returned untouched, separators included.
+            If Not vlSalida.StartsWith(System.Uri.UriSchemeFile, StringComparison.OrdinalIgnoreCase) Then
                 vlSalida = System.Uri.UriSchemeFile & vlSalida
                 vlSalida = vlSalida.Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar)
 
