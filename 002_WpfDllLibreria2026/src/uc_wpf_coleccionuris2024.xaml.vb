@@ -131,15 +131,15 @@ Partial Public Class Uc_Wpf_ColeccionUris2024
     End Function
 
     ''' <summary>
-    ''' A Nothing or empty collection leaves the current list unchanged. Otherwise the list is
-    ''' cleared and refilled, skipping empty entries. It uses ZAdd, not the ZAddSinRepetidos that
+    ''' The list is cleared, and then refilled from a collection that is not Nothing or empty,
+    ''' skipping empty entries. It uses ZAdd, not the ZAddSinRepetidos that
     ''' the add dialog uses.
     ''' </summary>
     Public Sub ZFromVO(ByVal paramUnaUriVO_Coleccion As UnaUriVO_Coleccion)
         Try
+            UcListBoxDatos.ZClear()
             If paramUnaUriVO_Coleccion IsNot Nothing AndAlso paramUnaUriVO_Coleccion.Count > 0 Then
 
-                UcListBoxDatos.ZClear()
                 For Each vCelda In paramUnaUriVO_Coleccion
 
                     If Not vCelda.IsEmpty() Then
