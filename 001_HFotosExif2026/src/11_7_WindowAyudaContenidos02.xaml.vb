@@ -158,6 +158,7 @@ Public Class WindowAyudaContenidos02
                 ' The Int32 is assigned straight to the enum property, which needs permissive
                 ' implicit conversion.
                 Me.WindowState = ZoLdr_iniFile.GetInt32(ZsNomSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' Visibility is an integer too (Visible 0, Hidden 1, Collapsed 2); a saved 1 would
                 ' open the window hidden.
                 Me.Visibility = ZoLdr_iniFile.GetInt32(ZsNomSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)

@@ -135,6 +135,7 @@ Public Class WindowAyudaEsperaUnMomento
                 ' State and visibility are stored as enum integers (for example Maximized 2,
                 ' Hidden 1) and assigned back through implicit conversion.
                 Me.WindowState = ZoLdr_iniFile.GetInt32(ZsNomSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = ZoLdr_iniFile.GetInt32(ZsNomSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
 
 

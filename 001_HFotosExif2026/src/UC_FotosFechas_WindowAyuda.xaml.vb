@@ -172,6 +172,7 @@ Public Class UC_FotosFechas_WindowAyuda
                 ' 2 Maximized; Visibility uses 0 Visible, 1 Hidden and 2 Collapsed. Closing while
                 ' maximized means reopening maximized.
                 Me.WindowState = ini.GetInt32(varia, CADENA_WIN_WINDOW_STATE, 0)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = ini.GetInt32(varia, CADENA_WIN_WINDOW_VISIBILITY, 0)
 
                 Dim result As FlowDocumentReaderViewingMode
@@ -318,8 +319,8 @@ Public Class UC_FotosFechas_WindowAyuda
                 End If
 
                 ' WindowState and Visibility are stored as integers in both branches, so the next
-                ' read's GetInt32 restores the same enum values. Minimized, for example, is stored
-                ' as 1.
+                ' read's GetInt32 restores the same enum values, except that Minimized (stored as 1)
+                ' reopens as Normal.
                 ini.WriteValue(varia, CADENA_WIN_TOP_MOST, Me.Topmost)
                 Dim val1 As Integer = Me.WindowState
                 ini.WriteValue(varia, CADENA_WIN_WINDOW_STATE, val1)

@@ -121,6 +121,7 @@ Public Class Uc_FotosDatosExif_WindowAyuda
                 ' WindowState and Visibility are stored as their integer values, so 0 means Normal
                 ' and Visible, and e.g. a stored 2 restores Maximized.
                 Me.WindowState = archivoIni.GetInt32(NombreSeccion, CADENA_WIN_WINDOW_STATE, DefaultValue:=0)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = archivoIni.GetInt32(NombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, DefaultValue:=0)
 
 

@@ -140,6 +140,7 @@ Partial Public Class WindowAyudaLicencia02
                 ' The state is stored as its integer value, so a stored 2 opens the window
                 ' maximized.
                 Me.WindowState = CType(ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, CType(System.Windows.WindowState.Normal, Integer)), System.Windows.WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
                 ' Visibility round-trips the same way, through its integer value.
                 Me.Visibility = CType(ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, CType(System.Windows.Visibility.Visible, Integer)), System.Windows.Visibility)
 
@@ -264,8 +265,7 @@ Partial Public Class WindowAyudaLicencia02
 
                 'https://www.sysadmit.com/2016/08/wpf-wpf-visual-c.html
                 Dim value As Integer = CType(Me.WindowState, System.Windows.WindowState)
-                ' Because the state is saved too, a window closed while minimized opens minimized
-                ' next time.
+                ' The state is saved too; a window closed while minimized opens normal next time.
                 ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, value)
 
                 Dim value1 As Integer = CType(Me.Visibility, System.Windows.Visibility)

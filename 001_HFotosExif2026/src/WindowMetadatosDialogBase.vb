@@ -172,8 +172,9 @@ Public Class WindowMetadatosDialogBase
 				Me.Height = ini.GetDouble(sectionName, CADENA_WIN_HEIGHT, 450)
 				Me.Topmost = ini.GetBoolean(sectionName, CADENA_WIN_TOP_MOST, False)
 				' The state is stored as an integer and cast back without a range check, so a
-				' stored 2 reopens the window maximized and a stored 1 reopens it minimized.
+				' stored 2 reopens the window maximized; a stored 1 (minimized) reopens it normal.
 				Me.WindowState = CType(ini.GetInt32(sectionName, CADENA_WIN_WINDOW_STATE, CInt(WindowState.Normal)), WindowState)
+				If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
 				' Visibility is restored the same way, as 0 Visible, 1 Hidden or 2 Collapsed.
 				Me.Visibility = CType(ini.GetInt32(sectionName, CADENA_WIN_WINDOW_VISIBILITY, CInt(System.Windows.Visibility.Visible)), System.Windows.Visibility)
 			End Using

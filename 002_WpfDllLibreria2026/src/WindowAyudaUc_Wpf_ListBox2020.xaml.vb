@@ -78,6 +78,7 @@ Public Class WindowAyudaUc_Wpf_ListBox2020
         ' When missing, this is 0, which is WindowState.Normal. The value must stay the integer
         ' written on close.
         Me.WindowState = CType(miFicheroIni.GetInt32(NOMBRE_SECCION_INI, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+        If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
         ' The saved integer is assigned straight to the Visibility enum. When missing, 0 gives
         ' Visible.
         Me.Visibility = miFicheroIni.GetInt32(NOMBRE_SECCION_INI, CADENA_WIN_WINDOW_VISIBILITY, 0)

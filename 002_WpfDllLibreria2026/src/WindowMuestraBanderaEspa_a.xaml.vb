@@ -111,6 +111,7 @@ Public Class WindowMuestraBanderaEspaña
                 ' The integer is the enum's numeric value written on close, for example 2 for
                 ' Maximized.
                 Me.WindowState = DatosIni.GetInt32(nombreClase, CADENA_WIN_WINDOW_STATE, CInt(System.Windows.WindowState.Normal))
+                If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
 
                 ' The stored value is the numeric Visibility, for example 0 for Visible and 2 for
                 ' Collapsed.

@@ -85,6 +85,7 @@ Partial Public Class WindowsVisorDeUnTexto
                 'Los valores se guardan en Ini con una llamada de tipo: objDatosDeConfiguracionAplicacion.WriteValue(...)
                 'Los datos se leen con el metodo: objDatosDeConfiguracionAplicacion.GetInt32(...)
                 WindowState = objDatosDeConfiguracionAplicacion.GetInt32(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                If WindowState = System.Windows.WindowState.Minimized Then WindowState = System.Windows.WindowState.Normal
                 ' WindowState and Visibility are stored as their enum integers and cast straight
                 ' back. For example, Maximized and Collapsed are both stored as 2.
                 Visibility = objDatosDeConfiguracionAplicacion.GetInt32(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
@@ -178,7 +179,7 @@ Partial Public Class WindowsVisorDeUnTexto
 
                 objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, CType(Topmost, Boolean))
                 ' WindowState is saved even when Minimized or Maximized, so the next open applies
-                ' that state on top of the saved restore bounds.
+                ' that state (Minimized as Normal) on top of the saved restore bounds.
                 Dim iPaso_01 As Integer = WindowState
                 objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, CType(iPaso_01, Integer))
                 Dim iPaso_02 As Integer = Visibility

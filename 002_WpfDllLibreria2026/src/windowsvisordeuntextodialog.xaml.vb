@@ -87,6 +87,7 @@ Partial Public Class WindowsVisorDeUnTextoDialog
                 'Los valores se guardan en Ini con una llamada de tipo: objDatosDeConfiguracionAplicacion.WriteValue(...)
                 'Los datos se leen con el metodo: objDatosDeConfiguracionAplicacion.GetInt32(...)
                 WindowState = objDatosDeConfiguracionAplicacion.GetInt32(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                If WindowState = System.Windows.WindowState.Minimized Then WindowState = System.Windows.WindowState.Normal
                 ' WindowState and Visibility come back from their stored enum integers, e.g. 2 for
                 ' Maximized or Collapsed.
                 Visibility = objDatosDeConfiguracionAplicacion.GetInt32(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
@@ -175,7 +176,7 @@ Partial Public Class WindowsVisorDeUnTextoDialog
 
                 objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, CType(Topmost, Boolean))
                 ' The state is saved as an integer even when Minimized or Maximized, and is
-                ' reapplied on the next open.
+                ' reapplied on the next open, Minimized as Normal.
                 Dim iPaso_01 As Integer = WindowState
                 objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, CType(iPaso_01, Integer))
                 Dim iPaso_02 As Integer = Visibility

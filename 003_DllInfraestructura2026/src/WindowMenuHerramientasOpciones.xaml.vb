@@ -66,6 +66,7 @@ Partial Public Class WindowMenuHerramientasOpciones
                 ' The stored integer is cast straight to the enum, where 0 is Normal, 1 Minimized
                 ' and 2 Maximized.
                 Me.WindowState = CType(loMiIF.GetInt32(loMiSeccionDeFicheroIniString, "WindowState", 0), WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
             End Using
         Catch ex As Exception
             ' Any failure is rethrown as a new Exception whose message frames the original one

@@ -119,6 +119,7 @@ Partial Public Class WindowAyudaContenidos02
                 ' The stored integer converts implicitly to the enum: 0 Normal, 1 Minimized, 2
                 ' Maximized.
                 Me.WindowState = _IniFile.GetInt32(sectionName, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' Same conversion for Visibility: 0 Visible, 1 Hidden, 2 Collapsed.
                 Me.Visibility = _IniFile.GetInt32(sectionName, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
 

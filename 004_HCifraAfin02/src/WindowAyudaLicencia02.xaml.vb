@@ -77,6 +77,7 @@ Partial Public Class WindowAyudaLicencia02
                 Me.Topmost = _iIniFile_Window.GetBoolean(SeccionIni, CADENA_WIN_TOP_MOST, False)
                 ' The state is stored as an integer, and the default 0 is WindowState.Normal.
                 Me.WindowState = CType(_iIniFile_Window.GetInt32(SeccionIni, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' The default 0 is Visibility.Visible.
                 Me.Visibility = CByte(_iIniFile_Window.GetInt32(SeccionIni, CADENA_WIN_WINDOW_VISIBILITY, 0))
 

@@ -79,6 +79,7 @@ Partial Public Class WindowAyudaNoHaySoporteTecnico
                 Me.Topmost = _iIniFile_Window.GetBoolean(SeccionIni, CADENA_WIN_TOP_MOST, False)
                 ' The defaults 0 for state and 0 for visibility mean Normal and Visible.
                 Me.WindowState = CType(_iIniFile_Window.GetInt32(SeccionIni, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = CByte(_iIniFile_Window.GetInt32(SeccionIni, CADENA_WIN_WINDOW_VISIBILITY, 0))
             End Using
         Catch ex As Exception

@@ -115,6 +115,7 @@ Public Class WindowMuestraFotoJalvavel
 
                 ' Stored as the enum's integer. The default 0 is WindowState.Normal.
                 Me.WindowState = CType(fichero.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' Visibility is Byte-based, so CByte throws OverflowException for a stored number
                 ' outside 0 to 255. That exception is caught below and rethrown.
                 Me.Visibility = CType(CByte(fichero.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, System.Windows.Visibility.Visible)), Visibility)
