@@ -24,7 +24,7 @@ Public Class DiccionarioCifradoSingleton
     ''' so generating an alphabet on it changes what all holders see.
     ''' </summary>
     Private Shared campoObjSingleton As DiccionarioCifradoSingleton = Nothing
-    Private Shared campoMutex As Mutex = Nothing
+    Private Shared campoMutex As Mutex = New Mutex
 #End Region
 
 #Region "2. Métodos"
@@ -34,11 +34,8 @@ Public Class DiccionarioCifradoSingleton
     ''' Si la estructura ya existe, borro todos sus datos
     ''' </summary>
     Private Shared Sub KillInstance()
-        ' Dropping both shared references makes the next GetInstance build a fresh instance
+        ' Dropping the shared instance makes the next GetInstance build a fresh instance
         ' with an empty list.
-        If (campoMutex IsNot Nothing) Then
-            campoMutex = Nothing
-        End If
         If (campoObjSingleton IsNot Nothing) Then
             campoObjSingleton = Nothing
         End If
@@ -63,9 +60,6 @@ Public Class DiccionarioCifradoSingleton
                         campoObjSingleton = New DiccionarioCifradoSingleton
                     End If
                     campoMutex.ReleaseMutex()
-                    If campoMutex IsNot Nothing Then
-                        campoMutex = Nothing
-                    End If
                 End If
             Catch ex As Exception
                 Using sw As New StringWriter
