@@ -281,8 +281,8 @@ Public Class WindowMuestraBanderaEspaña
 
     Private Sub Window_MouseDown(sender As Object, e As MouseButtonEventArgs)
         ' DragMove returns only after the mouse button is released, moving the window with the
-        ' pointer meanwhile.
-        Me.DragMove()
+        ' pointer meanwhile. It needs the left button, so other buttons do not start it.
+        If e.ChangedButton = MouseButton.Left Then Me.DragMove()
 
         ' Asignamos el valor del evento
         e.Handled = True
