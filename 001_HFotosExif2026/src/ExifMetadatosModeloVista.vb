@@ -313,16 +313,16 @@ Public Class ExifMetadatosModeloVista
             Return campoTextoInformesString
         End Get
         Set(ByVal value As String)
-            ' The comparison ignores case, so text that differs only in letter case counts as
-            ' unchanged and is not stored. Nothing and an empty string do count as different.
-            If String.Equals(campoTextoInformesString, value, StringComparison.CurrentCultureIgnoreCase) = False Then
-                OnPropertyChanging(System.Reflection.MethodBase.GetCurrentMethod().Name)
+            ' The comparison is ordinal, so text that differs only in letter case is stored and
+            ' notified. Nothing and an empty string do count as different.
+            If String.Equals(campoTextoInformesString, value, StringComparison.Ordinal) = False Then
+                OnPropertyChanging(NameOf(TextoInformesString))
 
                 ' The field changes between the two notifications, so PropertyChanging is raised
                 ' while the old text is still in place.
                 campoTextoInformesString = value
 
-                OnPropertyChanged(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                OnPropertyChanged(NameOf(TextoInformesString))
 
             End If
 
