@@ -130,7 +130,7 @@ Partial Public Class UC_ExifKeyWordsFotos
     ''' <summary>
     ''' Propiedad de dependencia. Su valor sale o entra al control multilínea interior.
     ''' </summary>
-    Public Shared ReadOnly ZTextProperty As DependencyProperty = DependencyProperty.Register("ZText", GetType(String), GetType(UC_ExifKeyWordsFotos), New PropertyMetadata("Valor por defecto", New PropertyChangedCallback(AddressOf OnZTextPropertyChanged)))
+    Public Shared ReadOnly ZTextProperty As DependencyProperty = DependencyProperty.Register("ZText", GetType(String), GetType(UC_ExifKeyWordsFotos), New PropertyMetadata(String.Empty, New PropertyChangedCallback(AddressOf OnZTextPropertyChanged)))
 
     Private Shared Sub OnZTextPropertyChanged(target As System.Windows.DependencyObject, e As System.Windows.DependencyPropertyChangedEventArgs)
         Dim MiControl = TryCast(target, UC_ExifKeyWordsFotos)
