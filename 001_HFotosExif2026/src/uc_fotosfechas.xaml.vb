@@ -369,7 +369,7 @@ Partial Public Class UC_FotosFechas
             ' The dialog title is built from the declaring type's name, giving "Control
             ' [UC_FotosFechas]".
             Dim Titulo As String = $"Control [{System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name}]"
-            System.Windows.MessageBox.Show(textoaImprimir, Titulo, MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.No, MessageBoxOptions.DefaultDesktopOnly)
+            System.Windows.MessageBox.Show(textoaImprimir, Titulo, MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
 
 
         Else

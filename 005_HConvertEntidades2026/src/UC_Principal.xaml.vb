@@ -230,7 +230,7 @@ Public Class UC_Principal
         ' Text that is only white space counts as empty, and the message is shown instead of
         ' printing.
         If String.IsNullOrWhiteSpace(ControlTextoEnClaro.ZText) Then
-            MessageBox.Show("No hay ningún texto (informe) grabado en el fichero.", $"Control [{System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name}]", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.No, MessageBoxOptions.DefaultDesktopOnly)
+            MessageBox.Show("No hay ningún texto (informe) grabado en el fichero.", $"Control [{System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name}]", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
             Exit Sub
         Else
             ControlTextoEnClaro.ZPrint()
