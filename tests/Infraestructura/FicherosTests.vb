@@ -58,6 +58,18 @@ Public Class FicherosTests
     End Sub
 
     <Fact>
+    Public Sub FileCopy_Cancelada_NoCopiaYNoEsValida()
+        Dim nuevo As New FileInfo(Path.Combine(dir, "b.txt"))
+        Using cancelar As New Threading.CancellationTokenSource(), copia As New FileCopy2024Cqs(Crear("a.txt", "uno"), nuevo)
+            cancelar.Cancel()
+            copia.TokenCancelacion = cancelar.Token
+            copia.ExecuteTrabajo()
+            Assert.False(copia.IsValid)
+        End Using
+        Assert.False(File.Exists(nuevo.FullName))
+    End Sub
+
+    <Fact>
     Public Sub FileDelete_BorraPeroConTokenCanceladoNo()
         Dim fi As FileInfo = Crear("borrar.txt", "x")
         Using cancelar As New Threading.CancellationTokenSource(), borrar As New FileDelete2026Cqs(fi)

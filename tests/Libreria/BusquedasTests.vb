@@ -81,6 +81,16 @@ Public Class BusquedasTests
     End Sub
 
     <Fact>
+    Public Sub Reglas_ConLoQueNoExistePermitido_LoAceptan()
+        Using regla As New DirectorioStringValidationRule(New OpcionesDeBusquedaVO With {.PermitirDirectoriosQueNoExistenEnDisco = True})
+            Assert.True(regla.Validate(Path.Combine(raiz.FullName, "no")).IsValid)
+        End Using
+        Using regla As New NombreFicheroStringValidationRule(New OpcionesDeBusquedaVO With {.PermitirFicherosQueNoExistenEnDisco = True})
+            Assert.True(regla.Validate(Path.Combine(raiz.FullName, "no.txt")).IsValid)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LecturaRecursiva_LeeElArbolYLoResume()
         Using tarea = LecturaRecursivaFicherosTaskCQS.CreateNew()
             tarea.DirectorioInicialDeBusquedaDI = raiz
@@ -89,6 +99,16 @@ Public Class BusquedasTests
             Assert.Equal("a.txt,b.txt", Nombres(tarea.ColeccionFicherosObservableFI))
             Assert.True(tarea.IsValid)
             Assert.Contains("Encontrados [2] Ficheros", tarea.ResultadoValidacion.ErrorContent.ToString())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LecturaRecursiva_VeLaCarpetaCreadaTrasElPrimerCanExecute()
+        Using tarea = LecturaRecursivaFicherosTaskCQS.CreateNew()
+            tarea.DirectorioInicialDeBusquedaDI = New DirectoryInfo(Path.Combine(raiz.FullName, "nueva"))
+            Assert.False(tarea.CanExecute())
+            Directory.CreateDirectory(tarea.DirectorioInicialDeBusquedaDI.FullName)
+            Assert.True(tarea.CanExecute())
         End Using
     End Sub
 

@@ -5,6 +5,7 @@ Public Class UtilUnaUriTests
     <Theory>
     <InlineData("www.ejemplo.com/docs/a.html", "parte2", "http://www.ejemplo.com/docs/a.html#parte2")>
     <InlineData("juan@ejemplo.com", Nothing, "mailto:juan@ejemplo.com")>
+    <InlineData("http://juan@www.ejemplo.com/docs/a.html", "parte2", "http://juan@www.ejemplo.com/docs/a.html#parte2")>
     Public Sub MakeAbsoluta_CompletaElEsquemaYElAncla(llegada As String, ancla As String, esperada As String)
         Assert.Equal(esperada, UtilUnaUri.MakeAbsoluta(llegada, ancla))
     End Sub
