@@ -60,9 +60,9 @@ Namespace Util.Lanzar
 
                 Using objProceso = New InternetProcessStartUrlCommnad
                     CType(objProceso, DelegateCommand).Execute(fichEjecutar.FullName)
-                    ' Success is always True once Execute returns. What the command reports is
-                    ' carried only as text, and a Nothing ErrorContent throws into the Catch.
-                    Return New ValidationResult2026(True, objProceso.ResultadoOperacion.ErrorContent.ToString())
+                    ' The flag is the command's own outcome, and its report travels in the text. A
+                    ' Nothing ErrorContent throws into the Catch.
+                    Return New ValidationResult2026(objProceso.ResultadoOperacion.IsValid, objProceso.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
             Catch ex As Exception

@@ -56,9 +56,9 @@ Namespace Util.Lanzar
 
                 Using objProceso = New InternetProcessStartUrlCommnad
                     CType(objProceso, DelegateCommand).Execute(fichEjecutar.FullName)
-                    ' True is fixed once Execute returns, and the command's result lives only in
-                    ' the text. A Nothing ErrorContent throws and is wrapped below.
-                    Return New ValidationResult2026(True, objProceso.ResultadoOperacion.ErrorContent.ToString())
+                    ' The flag is the command's own outcome, and its report travels in the text. A
+                    ' Nothing ErrorContent throws and is wrapped below.
+                    Return New ValidationResult2026(objProceso.ResultadoOperacion.IsValid, objProceso.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
             Catch ex As Exception

@@ -58,9 +58,9 @@ Namespace Util.Lanzar
                 ' objProceso is disposed when the Using ends, after the return value is built.
                 Using objProceso = New InternetProcessStartUrlCommnad
                     CType(objProceso, DelegateCommand).Execute(fichEjecutar.FullName)
-                    ' After Execute the flag is always True, and the command's own result is only
-                    ' in the text. A Nothing ErrorContent makes ToString throw into the Catch.
-                    Return New ValidationResult2026(True, objProceso.ResultadoOperacion.ErrorContent.ToString())
+                    ' The flag is the command's own outcome, and its report travels in the text. A
+                    ' Nothing ErrorContent makes ToString throw into the Catch.
+                    Return New ValidationResult2026(objProceso.ResultadoOperacion.IsValid, objProceso.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
             Catch ex As Exception

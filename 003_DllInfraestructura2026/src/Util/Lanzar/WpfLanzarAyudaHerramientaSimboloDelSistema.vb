@@ -59,9 +59,9 @@ Namespace Util.Lanzar
                 ' return value exists.
                 Using objProceso = New InternetProcessStartUrlCommnad
                     CType(objProceso, DelegateCommand).Execute(fichEjecutar.FullName)
-                    ' The flag is always True here. What the command reports is only in the text,
-                    ' and a Nothing ErrorContent throws into the Catch.
-                    Return New ValidationResult2026(True, objProceso.ResultadoOperacion.ErrorContent.ToString())
+                    ' The flag is the command's own outcome, and its report travels in the text. A
+                    ' Nothing ErrorContent throws into the Catch.
+                    Return New ValidationResult2026(objProceso.ResultadoOperacion.IsValid, objProceso.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
             Catch ex As Exception

@@ -59,9 +59,9 @@ Namespace Util.Lanzar
                 ' objProceso is disposed after the return value is built.
                 Using objProceso = New InternetProcessStartUrlCommnad
                     CType(objProceso, DelegateCommand).Execute(fichEjecutar.FullName)
-                    ' The flag is True for any return from Execute, and the command's result is
-                    ' only in the text. A Nothing ErrorContent throws and is wrapped below.
-                    Return New ValidationResult2026(True, objProceso.ResultadoOperacion.ErrorContent.ToString())
+                    ' The flag is the command's own outcome, and its report travels in the text. A
+                    ' Nothing ErrorContent throws and is wrapped below.
+                    Return New ValidationResult2026(objProceso.ResultadoOperacion.IsValid, objProceso.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
             Catch ex As Exception
