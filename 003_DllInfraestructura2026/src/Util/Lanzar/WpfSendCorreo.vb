@@ -152,7 +152,8 @@ Namespace Util.Lanzar
         If asunto = ASUNTO_POR_DEFECTO Then
           ' Builds "Texto enviado: yyyy/MM/dd T HH:mm:ss " with a trailing space, then escapes it
           ' like any other subject.
-          asunto = Uri.EscapeDataString($"Texto enviado: { Date.Now.Year,4:0000}/{ Date.Now.Month,2:00}/{ Date.Now.Day,2:00} T { Date.Now.Hour,2:00}:{ Date.Now.Minute,2:00}:{ Date.Now.Second,2:00} ")
+          Dim ahora As Date = Date.Now
+          asunto = Uri.EscapeDataString($"Texto enviado: { ahora.Year,4:0000}/{ ahora.Month,2:00}/{ ahora.Day,2:00} T { ahora.Hour,2:00}:{ ahora.Minute,2:00}:{ ahora.Second,2:00} ")
         Else
           ' Escaping keeps characters such as "&", "?" or spaces from breaking the query string;
           ' "a&b" becomes "a%26b".
