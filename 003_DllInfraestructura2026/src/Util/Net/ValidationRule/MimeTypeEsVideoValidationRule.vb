@@ -34,8 +34,8 @@ Namespace Util.Net.ValidationRule
             End Set
         End Property
         ''' <summary>
-        ''' A new instance reports True here, because the constructor seeds ValidResult before any
-        ''' Validate call.
+        ''' A new instance reports False here, because the constructor seeds a "not executed"
+        ''' result before any Validate call.
         ''' </summary>
         Public ReadOnly Property IsValid() As Boolean
             Get
@@ -52,9 +52,9 @@ Namespace Util.Net.ValidationRule
         Public Sub New()
             MyBase.New
 
-            ' Until the first Validate call, IsValid is True and ResultadoValidacion holds
-            ' ValidResult.
-            Me._ResultadoValidacion = ValidationResult2026.ValidResult
+            ' Until the first Validate call, IsValid is False and ResultadoValidacion holds the
+            ' "not executed" result.
+            Me.SetResultadoValidacion = Nothing
         End Sub
         ''' <summary>
         ''' The error name is written before the video name, even though the parameters come in the
