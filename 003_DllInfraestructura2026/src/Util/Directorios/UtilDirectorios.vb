@@ -39,7 +39,7 @@ Namespace Util.Directorios
       If item1 Is Nothing OrElse item2 Is Nothing Then Return item1 Is item2
       Return String.Equals(RutaQuitarDelFinalElCaracterDirectorySeparatorChar(item1.FullName),
                            RutaQuitarDelFinalElCaracterDirectorySeparatorChar(item2.FullName),
-                           StringComparison.CurrentCultureIgnoreCase)
+                           StringComparison.OrdinalIgnoreCase)
     End Function
 
     ''' <summary>

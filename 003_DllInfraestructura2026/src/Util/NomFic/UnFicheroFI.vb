@@ -82,7 +82,7 @@ Namespace Util.NomFic
         End If
 
         If campoNombreFicheroFI IsNot Nothing AndAlso value IsNot Nothing Then
-          If Not String.Equals(campoNombreFicheroFI.FullName, value.FullName, StringComparison.CurrentCultureIgnoreCase) Then
+          If Not String.Equals(campoNombreFicheroFI.FullName, value.FullName, StringComparison.OrdinalIgnoreCase) Then
             campoNombreFicheroFI = New System.IO.FileInfo(value.FullName)
             cambiado = True
           End If
@@ -484,7 +484,7 @@ Namespace Util.NomFic
 
         ' FullName comes from FileInfo, which resolves relative paths against the current
         ' directory when built, so this compares resolved full paths.
-        Return String.Equals(item1.NombreFicheroFI.FullName, item2.NombreFicheroFI.FullName, StringComparison.CurrentCultureIgnoreCase)
+        Return String.Equals(item1.NombreFicheroFI.FullName, item2.NombreFicheroFI.FullName, StringComparison.OrdinalIgnoreCase)
 
       Catch ex As Exception
         ' Por cualquier error, devolvemos false
@@ -508,7 +508,7 @@ Namespace Util.NomFic
         If item1 Is Nothing AndAlso item2 IsNot Nothing Then Return False
         If item1 IsNot Nothing AndAlso item2 Is Nothing Then Return False
 
-        Return String.Equals(item1.FullName, item2.FullName, StringComparison.CurrentCultureIgnoreCase)
+        Return String.Equals(item1.FullName, item2.FullName, StringComparison.OrdinalIgnoreCase)
 
       Catch ex As Exception
         ' Por cualquier error, devolvemos false
@@ -518,14 +518,14 @@ Namespace Util.NomFic
     End Function
 
     ''' <summary>
-    ''' Uses the same current-culture ignore-case comparer as Equals, so paths differing only in
+    ''' Uses the same ordinal ignore-case comparer as Equals, so paths differing only in
     ''' case hash alike; an empty instance hashes to 0.
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
       If campoNombreFicheroFI Is Nothing Then
         Return 0
       End If
-      Return StringComparer.CurrentCultureIgnoreCase.GetHashCode(campoNombreFicheroFI.FullName)
+      Return StringComparer.OrdinalIgnoreCase.GetHashCode(campoNombreFicheroFI.FullName)
     End Function
 
     ''' <summary>

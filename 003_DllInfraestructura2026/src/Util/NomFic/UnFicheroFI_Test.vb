@@ -47,8 +47,7 @@ Namespace Util.NomFic
         copiado01 = original.Clone()
         output.WriteLine("Copiado01 [{0}]", copiado01.FullName)
 
-        ' The shared Equals compares the two FullName values ignoring case under the current
-        ' culture.
+        ' The shared Equals compares the two FullName values ignoring case, ordinally.
         If UnFicheroFI.Equals(copiado01, original) Then
           output.WriteLine("[UnFicheroFI] - Copiado01 -  Iguales [True]   - OK ")
         Else
