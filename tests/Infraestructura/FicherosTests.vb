@@ -110,6 +110,7 @@ Public Class FicherosTests
         Crear("app_Back.log", "antiguo")
         Using copia As New FileHacerCopiaDeSeguridad2025Cqs(fi)
             copia.Execute()
+            Assert.True(copia.IsValid)
         End Using
         Assert.False(File.Exists(fi.FullName))
         Assert.Equal("actual", File.ReadAllText(Path.Combine(dir, "app_Back.log")))
@@ -133,6 +134,20 @@ Public Class FicherosTests
         Assert.Equal("foto - copia (2).jpg", generar("foto.jpg"))
         Crear("foto - copia (2).jpg", "")
         Assert.Equal("foto - copia (3).jpg", generar("foto.jpg"))
+        Crear("foto - copia (3).jpg", "")
+        Crear("foto - copia (3) - copia.jpg", "")
+        Assert.Equal("foto - copia (4) - copia.jpg", generar("foto - copia (3).jpg"))
+        Crear("informe copia (final).txt", "")
+        Crear("informe copia (final) - copia.txt", "")
+        Assert.Equal("informe copia (final) - copia (2).txt", generar("informe copia (final).txt"))
+    End Sub
+
+    <Fact>
+    Public Sub GenerarNombreFichero_FueraDeUnaUnidadFijaUsaElNombrePedido()
+        Dim ejecutable As New FileInfo(Path.Combine(dir, "no_existe", "App.dll"))
+        Dim resultado = Dll_Infraestructura2026.Util.NomFic.NombreFicheroGeneradorCqs2026.GenerarNombreFichero(ejecutable, "Informe", ".log", False)
+        Assert.True(resultado.IsValid)
+        Assert.EndsWith("Informe.log", CStr(resultado.ErrorContent))
     End Sub
 
 End Class

@@ -4,6 +4,7 @@ Public Class ReglasTextoTests
 
     <Theory>
     <InlineData("correo", "nombre.apellido@servidor.es", True)>
+    <InlineData("correo", "nombre@mi-empresa.es", True)>
     <InlineData("correo", "nombre@@servidor", False)>
     <InlineData("smtp", "smtp.correo.es", True)>
     <InlineData("smtp", "mail.correo.es", False)>
