@@ -140,14 +140,14 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
         Try
 
             Dim fichero As String
-            Dim varia As String
+            Dim nombreSeccion As String
 
             ' The file name is the running module's name without extension, and the section is the
             ' class name. Windows of the same module share one file but keep separate sections,
             ' and GuardarDatosVentanaEnIni must build the same two strings for its values to be
             ' read back.
             fichero = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-            varia = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
+            nombreSeccion = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
             Using ini As Dll_Infraestructura2026.Util.Ini.IIniFile =
             New Dll_Infraestructura2026.Util.Ini.IniFileXml(fichero)
@@ -155,24 +155,24 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                 ' Position is restored only when the stored Left is above zero and the window does
                 ' not centre on its owner. A saved Left of 0 or -1200 leaves both Left and Top at
                 ' their startup values.
-                If ini.GetDouble(varia, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
-                    Me.Left = ini.GetDouble(varia, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                If ini.GetDouble(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
+                    Me.Left = ini.GetDouble(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     ' Top gets no check of its own. A stored Left of 300 with no Top key gives Top
                     ' 20.
-                    Me.Top = ini.GetDouble(varia, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                    Me.Top = ini.GetDouble(nombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
                 End If
 
                 ' Width and Height are applied on every run, whatever the position test decided.
-                Me.Width = ini.GetDouble(varia, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
-                Me.Height = ini.GetDouble(varia, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                Me.Width = ini.GetDouble(nombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                Me.Height = ini.GetDouble(nombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
 
-                Me.Topmost = ini.GetBoolean(varia, CADENA_WIN_TOP_MOST, False)
+                Me.Topmost = ini.GetBoolean(nombreSeccion, CADENA_WIN_TOP_MOST, False)
 
                 ' The stored integers become WPF enum values. For WindowState, 0 is Normal, 1
                 ' Minimized and 2 Maximized; for Visibility, 0 is Visible, 1 Hidden and 2
                 ' Collapsed. A window closed while maximized reopens maximized.
-                Me.WindowState = ini.GetInt32(varia, CADENA_WIN_WINDOW_STATE, 0)
-                Me.Visibility = ini.GetInt32(varia, CADENA_WIN_WINDOW_VISIBILITY, 0)
+                Me.WindowState = ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0)
+                Me.Visibility = ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0)
 
                 Dim result As FlowDocumentReaderViewingMode
                 Dim resultado2 As Boolean
@@ -182,7 +182,7 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                 ' The mode is saved by enum name, such as "Scroll". TryParse ignores case and also
                 ' accepts numbers, so the default "0" gives Page. Text matching neither form falls
                 ' back to 0, which is Page too.
-                valor = ini.GetString(varia, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, "0")
+                valor = ini.GetString(nombreSeccion, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, "0")
                 resultado2 = [Enum].TryParse(valor, True, result)
                 If resultado2 Then
                     Me.ZViewingMode = result
@@ -193,7 +193,7 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
 
                 ' Text such as "112" parses under the current culture. Anything unparsable becomes
                 ' 100, and in both cases Zzoom rounds the value before it reaches the reader.
-                valor = ini.GetString(varia, CADENA_WIN_ZOOM, "100")
+                valor = ini.GetString(nombreSeccion, CADENA_WIN_ZOOM, "100")
                 resultado2 = Double.TryParse(valor, valor2)
                 If resultado2 Then
                     Me.Zzoom = valor2
@@ -265,10 +265,10 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
         Try
 
             Dim fichero As String
-            Dim varia As String
+            Dim nombreSeccion As String
 
             fichero = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-            varia = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
+            nombreSeccion = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
             Using ini As Dll_Infraestructura2026.Util.Ini.IIniFile =
             New Dll_Infraestructura2026.Util.Ini.IniFileXml(fichero)
@@ -277,10 +277,10 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                 ' Otherwise RestoreBounds, the window's normal-state rectangle, is saved, so a
                 ' maximized window still reopens with its normal size when restored.
                 If Me.WindowState = WindowState.Normal Then
-                    ini.WriteValue(varia, CADENA_WIN_LEFT, Me.Left)
-                    ini.WriteValue(varia, CADENA_WIN_TOP, Me.Top)
-                    ini.WriteValue(varia, CADENA_WIN_WIDTH, Me.Width)
-                    ini.WriteValue(varia, CADENA_WIN_HEIGHT, Me.Height)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_LEFT, Me.Left)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_TOP, Me.Top)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, Me.Width)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, Me.Height)
                 Else
                     ' Tenemos que evitar valores    "NOT A NUMBER"
                     ' en el fichero INI
@@ -292,27 +292,27 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                         ' Rect.Empty holds +Infinity in X and Y and -Infinity in Width and Height,
                         ' which is why each check tests both signs. Any infinite coordinate is
                         ' replaced by its default; for example, an infinite Left is written as 20.
-                        ini.WriteValue(varia, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
 
                     If System.Double.IsPositiveInfinity(Me.RestoreBounds.Top) OrElse System.Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        ini.WriteValue(varia, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_TOP, Me.RestoreBounds.Top)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If
 
                     If System.Double.IsPositiveInfinity(Me.RestoreBounds.Width) OrElse System.Double.IsNegativeInfinity(Me.RestoreBounds.Width) Then
-                        ini.WriteValue(varia, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
                     End If
 
                     If System.Double.IsPositiveInfinity(Me.RestoreBounds.Height) OrElse System.Double.IsNegativeInfinity(Me.RestoreBounds.Height) Then
-                        ini.WriteValue(varia, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
                     End If
 
                 End If
@@ -320,22 +320,22 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                 ' WindowState and Visibility are written as integers in both branches. GetInt32 on
                 ' the next read turns them back into the same enum values, so Maximized travels as
                 ' 2.
-                ini.WriteValue(varia, CADENA_WIN_TOP_MOST, Me.Topmost)
-                Dim val1 As Integer = If(Me.WindowState = WindowState.Minimized, WindowState.Normal, Me.WindowState)
-                ini.WriteValue(varia, CADENA_WIN_WINDOW_STATE, val1)
-                Dim val2 As Integer = Me.Visibility
-                ini.WriteValue(varia, CADENA_WIN_WINDOW_VISIBILITY, val2)
+                ini.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
+                Dim estadoVentana As Integer = If(Me.WindowState = WindowState.Minimized, WindowState.Normal, Me.WindowState)
+                ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, estadoVentana)
+                Dim visibilidad As Integer = Me.Visibility
+                ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, visibilidad)
 
                 Dim valor As String
                 ' The mode goes out by name, for example "TwoPage", which the case-insensitive
                 ' TryParse on read accepts.
                 valor = Me.ZViewingMode.ToString
-                ini.WriteValue(varia, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, valor)
+                ini.WriteValue(nombreSeccion, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, valor)
                 Dim valor2 As String
                 ' Zzoom already returns a whole number, so the text carries no decimal separator
                 ' and parses back under any culture. A reader zoom of 112.5 is written as "113".
                 valor2 = String.Format("{0}", Me.Zzoom)
-                ini.WriteValue(varia, CADENA_WIN_ZOOM, valor2)
+                ini.WriteValue(nombreSeccion, CADENA_WIN_ZOOM, valor2)
 
 
                 ini.Flush()

@@ -141,14 +141,14 @@ Public Class UC_FotosFechas_WindowAyuda
         Try
 
             Dim fichero As String
-            Dim varia As String
+            Dim nombreSeccion As String
 
             ' The file comes from the module name without extension, and the section from the
             ' class name. Windows in the same module share the file but not the section, and the
             ' save routine derives both strings the same way so its entries land where this read
             ' looks.
             fichero = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-            varia = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
+            nombreSeccion = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
             Using ini As Dll_Infraestructura2026.Util.Ini.IIniFile =
             New Dll_Infraestructura2026.Util.Ini.IniFileXml(fichero)
@@ -156,24 +156,24 @@ Public Class UC_FotosFechas_WindowAyuda
                 ' Position is applied only when the stored Left exceeds zero and startup is not
                 ' CenterOwner. A saved Left of 0 or -800 keeps the startup placement for both Left
                 ' and Top.
-                If ini.GetDouble(varia, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
-                    Me.Left = ini.GetDouble(varia, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                If ini.GetDouble(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
+                    Me.Left = ini.GetDouble(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     ' Top is taken without its own test. Left 250 with no Top key gives Top 20.
-                    Me.Top = ini.GetDouble(varia, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                    Me.Top = ini.GetDouble(nombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
                 End If
 
                 ' Size is applied on every run, whichever way the position test went.
-                Me.Width = ini.GetDouble(varia, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
-                Me.Height = ini.GetDouble(varia, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                Me.Width = ini.GetDouble(nombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                Me.Height = ini.GetDouble(nombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
 
-                Me.Topmost = ini.GetBoolean(varia, CADENA_WIN_TOP_MOST, False)
+                Me.Topmost = ini.GetBoolean(nombreSeccion, CADENA_WIN_TOP_MOST, False)
 
                 ' The integers map to WPF enum values. WindowState uses 0 Normal, 1 Minimized and
                 ' 2 Maximized; Visibility uses 0 Visible, 1 Hidden and 2 Collapsed. Closing while
                 ' maximized means reopening maximized.
-                Me.WindowState = ini.GetInt32(varia, CADENA_WIN_WINDOW_STATE, 0)
+                Me.WindowState = ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0)
                 If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
-                Me.Visibility = ini.GetInt32(varia, CADENA_WIN_WINDOW_VISIBILITY, 0)
+                Me.Visibility = ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0)
 
                 Dim result As FlowDocumentReaderViewingMode
                 Dim resultado2 As Boolean
@@ -183,7 +183,7 @@ Public Class UC_FotosFechas_WindowAyuda
                 ' The stored text is an enum name such as "Page". TryParse ignores case and
                 ' accepts numeric text, so "0" yields Page, and unmatched text falls back to 0,
                 ' also Page.
-                valor = ini.GetString(varia, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, "0")
+                valor = ini.GetString(nombreSeccion, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, "0")
                 resultado2 = [Enum].TryParse(valor, True, result)
                 If resultado2 Then
                     Me.ZViewingMode = result
@@ -194,7 +194,7 @@ Public Class UC_FotosFechas_WindowAyuda
 
                 ' Numeric text such as "95" parses under the current culture. Unparsable text
                 ' gives 100, and in either case Zzoom rounds before the reader receives it.
-                valor = ini.GetString(varia, CADENA_WIN_ZOOM, "100")
+                valor = ini.GetString(nombreSeccion, CADENA_WIN_ZOOM, "100")
                 resultado2 = Double.TryParse(valor, valor2)
                 If resultado2 Then
                     Me.Zzoom = valor2
@@ -266,10 +266,10 @@ Public Class UC_FotosFechas_WindowAyuda
         Try
 
             Dim fichero As String
-            Dim varia As String
+            Dim nombreSeccion As String
 
             fichero = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-            varia = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
+            nombreSeccion = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
             Using ini As Dll_Infraestructura2026.Util.Ini.IIniFile =
             New Dll_Infraestructura2026.Util.Ini.IniFileXml(fichero)
@@ -278,10 +278,10 @@ Public Class UC_FotosFechas_WindowAyuda
                 ' RestoreBounds supplies the normal-state rectangle, so restoring after the next
                 ' start returns to the normal size.
                 If Me.WindowState = WindowState.Normal Then
-                    ini.WriteValue(varia, CADENA_WIN_LEFT, Me.Left)
-                    ini.WriteValue(varia, CADENA_WIN_TOP, Me.Top)
-                    ini.WriteValue(varia, CADENA_WIN_WIDTH, Me.Width)
-                    ini.WriteValue(varia, CADENA_WIN_HEIGHT, Me.Height)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_LEFT, Me.Left)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_TOP, Me.Top)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, Me.Width)
+                    ini.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, Me.Height)
                 Else
                     ' Tenemos que evitar valores    "NOT A NUMBER"
                     ' en el fichero INI
@@ -293,27 +293,27 @@ Public Class UC_FotosFechas_WindowAyuda
                         ' Rect.Empty has +Infinity for X and Y and -Infinity for Width and Height,
                         ' hence both signs are tested. Each infinite coordinate is replaced by its
                         ' default, so an infinite Width is written as 460.
-                        ini.WriteValue(varia, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
 
                     If System.Double.IsPositiveInfinity(Me.RestoreBounds.Top) OrElse System.Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        ini.WriteValue(varia, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_TOP, Me.RestoreBounds.Top)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If
 
                     If System.Double.IsPositiveInfinity(Me.RestoreBounds.Width) OrElse System.Double.IsNegativeInfinity(Me.RestoreBounds.Width) Then
-                        ini.WriteValue(varia, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
                     End If
 
                     If System.Double.IsPositiveInfinity(Me.RestoreBounds.Height) OrElse System.Double.IsNegativeInfinity(Me.RestoreBounds.Height) Then
-                        ini.WriteValue(varia, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                     Else
-                        ini.WriteValue(varia, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
+                        ini.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
                     End If
 
                 End If
@@ -321,22 +321,22 @@ Public Class UC_FotosFechas_WindowAyuda
                 ' WindowState and Visibility are stored as integers in both branches, so the next
                 ' read's GetInt32 restores the same enum values, except that Minimized (stored as 1)
                 ' reopens as Normal.
-                ini.WriteValue(varia, CADENA_WIN_TOP_MOST, Me.Topmost)
-                Dim val1 As Integer = Me.WindowState
-                ini.WriteValue(varia, CADENA_WIN_WINDOW_STATE, val1)
-                Dim val2 As Integer = Me.Visibility
-                ini.WriteValue(varia, CADENA_WIN_WINDOW_VISIBILITY, val2)
+                ini.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
+                Dim estadoVentana As Integer = Me.WindowState
+                ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, estadoVentana)
+                Dim visibilidad As Integer = Me.Visibility
+                ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, visibilidad)
 
                 Dim valor As String
                 ' Saved by name, for example "Scroll", which the case-insensitive TryParse on read
                 ' turns back into the enum.
                 valor = Me.ZViewingMode.ToString
-                ini.WriteValue(varia, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, valor)
+                ini.WriteValue(nombreSeccion, CADENA_WIN_FLOW_DOCUMENT_READER_VIEWING_MODE, valor)
                 Dim valor2 As String
                 ' Zzoom returns a rounded value, so the text has no fractional part and reads back
                 ' identically under any culture. A zoom of 99.5 is saved as "100".
                 valor2 = String.Format("{0}", Me.Zzoom)
-                ini.WriteValue(varia, CADENA_WIN_ZOOM, valor2)
+                ini.WriteValue(nombreSeccion, CADENA_WIN_ZOOM, valor2)
 
 
                 ini.Flush()

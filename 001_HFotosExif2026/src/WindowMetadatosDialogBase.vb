@@ -263,10 +263,10 @@ Public Class WindowMetadatosDialogBase
 				' stores state 2 plus the restore rectangle, so the next opening maximizes, and
 				' restoring the window returns it to that rectangle.
 				ini.WriteValue(sectionName, CADENA_WIN_TOP_MOST, Me.Topmost)
-				Dim val1 As Integer = CInt(Me.WindowState)
-				ini.WriteValue(sectionName, CADENA_WIN_WINDOW_STATE, val1)
-				Dim val2 As Integer = CInt(Me.Visibility)
-				ini.WriteValue(sectionName, CADENA_WIN_WINDOW_VISIBILITY, val2)
+				Dim estadoVentana As Integer = CInt(Me.WindowState)
+				ini.WriteValue(sectionName, CADENA_WIN_WINDOW_STATE, estadoVentana)
+				Dim visibilidad As Integer = CInt(Me.Visibility)
+				ini.WriteValue(sectionName, CADENA_WIN_WINDOW_VISIBILITY, visibilidad)
 				' Flush runs once, after every value is written, before the Using block disposes
 				' the settings object.
 				ini.Flush()

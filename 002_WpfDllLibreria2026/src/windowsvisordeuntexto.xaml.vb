@@ -180,10 +180,10 @@ Partial Public Class WindowsVisorDeUnTexto
                 objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, CType(Topmost, Boolean))
                 ' WindowState is saved even when Minimized or Maximized, so the next open applies
                 ' that state (Minimized as Normal) on top of the saved restore bounds.
-                Dim iPaso_01 As Integer = WindowState
-                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, CType(iPaso_01, Integer))
-                Dim iPaso_02 As Integer = Visibility
-                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_VISIBILITY, CType(iPaso_02, Integer))
+                Dim estadoVentana As Integer = WindowState
+                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, estadoVentana)
+                Dim visibilidad As Integer = Visibility
+                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_VISIBILITY, visibilidad)
                 objDatosDeConfiguracionAplicacion.Flush()
             End Using
         Catch ex As Exception

@@ -177,10 +177,10 @@ Partial Public Class WindowsVisorDeUnTextoDialog
                 objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, CType(Topmost, Boolean))
                 ' The state is saved as an integer even when Minimized or Maximized, and is
                 ' reapplied on the next open, Minimized as Normal.
-                Dim iPaso_01 As Integer = WindowState
-                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, CType(iPaso_01, Integer))
-                Dim iPaso_02 As Integer = Visibility
-                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_VISIBILITY, CType(iPaso_02, Integer))
+                Dim estadoVentana As Integer = WindowState
+                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_STATE, estadoVentana)
+                Dim visibilidad As Integer = Visibility
+                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_WINDOW_VISIBILITY, visibilidad)
                 objDatosDeConfiguracionAplicacion.Flush()
             End Using
         Catch ex As Exception

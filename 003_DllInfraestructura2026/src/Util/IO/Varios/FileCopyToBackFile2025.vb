@@ -271,8 +271,8 @@ Namespace Util.IO.Varios
 
             Dim informeProceso As String = String.Empty
             ' Failure flag shared by the delete and copy steps: True means a step failed. Once
-            ' set, later steps are skipped, and the final result is built from Not mmm.
-            Dim mmm As Boolean = False
+            ' set, later steps are skipped, and the final result is built from Not hayErrores.
+            Dim hayErrores As Boolean = False
 
             ' The whole report is built in memory and becomes the text of the final
             ' ValidationResult2026.
@@ -338,15 +338,15 @@ Namespace Util.IO.Varios
                         writer.WriteLine("A1) Fichero BAK borrado OK")
                         ' A failed or cancelled delete sets the flag, which skips the copy and
                         ' marks the whole backup as failed.
-                        mmm = Not miFileDelete2026Cqs.IsValid
-                        writer.WriteLine("A2) Hay errores [{0}]", mmm)
+                        hayErrores = Not miFileDelete2026Cqs.IsValid
+                        writer.WriteLine("A2) Hay errores [{0}]", hayErrores)
                         writer.WriteLine("A3) {0}", miFileDelete2026Cqs.ResultadoValidacion.ErrorContent.ToString())
                     End Using
 
                 End If
 
                 ' B) Copiar el fichero Original en el Back
-                If Not mmm Then
+                If Not hayErrores Then
                     writer.WriteLine("B) Copiar el fichero (si existe) en el Fichero BAK ")
                     ' If the original does not exist, nothing is copied and the flag stays False,
                     ' so the run counts as successful even though no back file is made.
@@ -361,9 +361,9 @@ Namespace Util.IO.Varios
                             ' The copy is validated first, and ExecuteTrabajo runs only when that
                             ' validation passes.
                             miFileCopy2024Cqs.Validate()
-                            mmm = Not miFileCopy2024Cqs.IsValid
-                            writer.WriteLine("B1) Hay errores [{0}]", mmm)
-                            If Not mmm Then
+                            hayErrores = Not miFileCopy2024Cqs.IsValid
+                            writer.WriteLine("B1) Hay errores [{0}]", hayErrores)
+                            If Not hayErrores Then
                                 miFileCopy2024Cqs.ExecuteTrabajo()
                                 writer.WriteLine("B2) Fichero BAK copiado OK")
                             End If
@@ -375,7 +375,7 @@ Namespace Util.IO.Varios
                     End If
                 End If
 
-                If Not mmm Then
+                If Not hayErrores Then
                     ' Set only when both steps succeeded or were skipped because their file did
                     ' not exist.
                     Me.campoSemaforoCopiaSeguridadRealizada = True
@@ -392,7 +392,7 @@ Namespace Util.IO.Varios
             ' Replaces the file-name validation with the backup outcome: IsValid now means the
             ' backup worked, and the report text travels with it until the next Validate call
             ' overwrites it.
-            Me.ResultadoValidacion = New ValidationResult2026(Not mmm, informeProceso)
+            Me.ResultadoValidacion = New ValidationResult2026(Not hayErrores, informeProceso)
 
         End Sub
 
