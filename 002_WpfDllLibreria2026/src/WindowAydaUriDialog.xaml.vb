@@ -101,16 +101,16 @@ Class WindowAydaUriDialog
             Using myIni As New IniFileXml(strNombreProc)
                 With myIni
                     ' Cargamos posicion y estado ventana
-                    If CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0)) > 0.0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
-                        Left = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0))
-                        Top = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_TOP, 0.0))
+                    If .GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0) > 0.0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
+                        Left = .GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0)
+                        Top = .GetDouble(strNombreSeccion, CADENA_WIN_TOP, 0.0)
                     End If
 
                     ' A missing key gives 450 by 450 here. That differs from the XAML size of 700
                     ' by 450 and from the 700 by 400 fallbacks used when saving.
-                    Width = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_WIDTH, 450.0))
-                    Height = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_HEIGHT, 450.0))
-                    Topmost = CBool(.GetBoolean(strNombreSeccion, CADENA_WIN_TOP_MOST, False))
+                    Width = .GetDouble(strNombreSeccion, CADENA_WIN_WIDTH, 450.0)
+                    Height = .GetDouble(strNombreSeccion, CADENA_WIN_HEIGHT, 450.0)
+                    Topmost = .GetBoolean(strNombreSeccion, CADENA_WIN_TOP_MOST, False)
                     ' The stored integer is cast straight to the enum: 0 Normal, 1 Minimized, 2
                     ' Maximized. No range check is made here, and a missing key gives Normal.
                     WindowState = CType(.GetInt32(strNombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)

@@ -97,16 +97,16 @@ Public Class WindowAyudaWindowEntraUriDialog
             Using myIni As New IniFileXml(strNombreProc)
                 With myIni
                     ' Cargamos posicion y estado ventana
-                    If CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0)) > 0.0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
-                        Me.Left = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0))
-                        Me.Top = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_TOP, 0.0))
+                    If .GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0) > 0.0 AndAlso Me.WindowStartupLocation <> WindowStartupLocation.CenterOwner Then
+                        Me.Left = .GetDouble(strNombreSeccion, CADENA_WIN_LEFT, 0.0)
+                        Me.Top = .GetDouble(strNombreSeccion, CADENA_WIN_TOP, 0.0)
                     End If
 
                     ' With no stored key, the size becomes 450 by 450. That is neither the XAML
                     ' 700 by 450 nor the 700 by 400 fallbacks used when saving.
-                    Me.Width = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_WIDTH, 450.0))
-                    Me.Height = CDbl(.GetDouble(strNombreSeccion, CADENA_WIN_HEIGHT, 450.0))
-                    Me.Topmost = CBool(.GetBoolean(strNombreSeccion, CADENA_WIN_TOP_MOST, False))
+                    Me.Width = .GetDouble(strNombreSeccion, CADENA_WIN_WIDTH, 450.0)
+                    Me.Height = .GetDouble(strNombreSeccion, CADENA_WIN_HEIGHT, 450.0)
+                    Me.Topmost = .GetBoolean(strNombreSeccion, CADENA_WIN_TOP_MOST, False)
                     ' The integer is cast directly to WindowState: 0 Normal, 1 Minimized, 2
                     ' Maximized. No range check happens here, and a missing key gives Normal.
                     Me.WindowState = CType(.GetInt32(strNombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)

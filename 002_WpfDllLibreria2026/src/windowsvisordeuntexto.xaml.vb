@@ -177,7 +177,7 @@ Partial Public Class WindowsVisorDeUnTexto
 
                 End If
 
-                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, CType(Topmost, Boolean))
+                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, Topmost)
                 ' WindowState is saved even when Minimized or Maximized, so the next open applies
                 ' that state (Minimized as Normal) on top of the saved restore bounds.
                 Dim estadoVentana As Integer = WindowState

@@ -174,7 +174,7 @@ Partial Public Class WindowsVisorDeUnTextoDialog
 
                 End If
 
-                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, CType(Topmost, Boolean))
+                objDatosDeConfiguracionAplicacion.WriteValue(psCurrentMethodDeclaringTypeName, CADENA_WIN_TOP_MOST, Topmost)
                 ' The state is saved as an integer even when Minimized or Maximized, and is
                 ' reapplied on the next open, Minimized as Normal.
                 Dim estadoVentana As Integer = WindowState
