@@ -170,8 +170,10 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
 
                 ' The stored integers become WPF enum values. For WindowState, 0 is Normal, 1
                 ' Minimized and 2 Maximized; for Visibility, 0 is Visible, 1 Hidden and 2
-                ' Collapsed. A window closed while maximized reopens maximized.
+                ' Collapsed. A window closed while maximized reopens maximized; one closed while
+                ' minimized reopens normal.
                 Me.WindowState = ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = ini.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0)
 
                 Dim result As FlowDocumentReaderViewingMode
@@ -321,7 +323,7 @@ Partial Public Class UC_FotosFechasCambiaTodoElDirectorio_WindowsAyuda
                 ' the next read turns them back into the same enum values, so Maximized travels as
                 ' 2.
                 ini.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
-                Dim estadoVentana As Integer = If(Me.WindowState = WindowState.Minimized, WindowState.Normal, Me.WindowState)
+                Dim estadoVentana As Integer = Me.WindowState
                 ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, estadoVentana)
                 Dim visibilidad As Integer = Me.Visibility
                 ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, visibilidad)

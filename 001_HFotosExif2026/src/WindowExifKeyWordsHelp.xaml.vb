@@ -161,16 +161,13 @@ Public Class WindowExifKeyWordsHelp
                                                    WindowExifKeyWordsHelp.CADENA_WIN_TOP_MOST,
                                                    False)
 
-                ' The stored integer is cast to the enum: 0 Normal, 1 Minimized, 2
+                ' The stored integer is cast straight to the enum: 0 Normal, 1 Minimized, 2
                 ' Maximized, matching what GuardarDatosVentanaEnIni writes. A saved Minimized
                 ' state opens as Normal.
-                Dim estadoLeido As System.Windows.WindowState = CType(ficheroINI.GetInt32(SeccionIniStr,
+                Me.WindowState = CType(ficheroINI.GetInt32(SeccionIniStr,
                                                            WindowExifKeyWordsHelp.CADENA_WIN_WINDOW_STATE,
-                                                           0), System.Windows.WindowState)
-                If estadoLeido = System.Windows.WindowState.Minimized Then
-                    estadoLeido = System.Windows.WindowState.Normal
-                End If
-                Me.WindowState = estadoLeido
+                                                           0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' The same integer cast is used for Visibility: 0 Visible, 1 Hidden, 2
                 ' Collapsed.
                 Me.Visibility = CType(ficheroINI.GetInt32(SeccionIniStr,

@@ -154,9 +154,8 @@ Friend Class Window_Wpf_EntraFechaDialog
 
                 ' The stored integer is converted to the enum: 0 is Normal (the default), 1 is
                 ' Minimized and 2 is Maximized.
-                Dim LocalWindowStateLeido As System.Windows.WindowState = CType(LocalFicheroIniXml.GetInt32(LocalNombreSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), System.Windows.WindowState)
-                If LocalWindowStateLeido = System.Windows.WindowState.Minimized Then LocalWindowStateLeido = System.Windows.WindowState.Normal
-                Me.WindowState = LocalWindowStateLeido
+                Me.WindowState = LocalFicheroIniXml.GetInt32(LocalNombreSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
                 ' The stored integer is converted the same way: 0 is Visible, 1 is Hidden and 2 is
                 ' Collapsed.
                 Me.Visibility = LocalFicheroIniXml.GetInt32(LocalNombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
