@@ -371,8 +371,8 @@ Public Class UnAutorVO
             ' before the first.
             Dim haySeparador As Boolean
             haySeparador = False
-            ' Length is read directly, so the fields are expected to be set; the string
-            ' constructors and Reset leave them empty rather than Nothing.
+            ' Length is read directly on Nombre, which starts empty. Companyia and Comentarios
+            ' may still be Nothing after CreateNew or Create, so they are tested with IsNullOrEmpty.
             If Me.Nombre.Length > 0 Then
                 s.Write("    ")
                 s.Write(" name=" & Me.Nombre)
@@ -397,7 +397,7 @@ Public Class UnAutorVO
                 haySeparador = True
             End If
 
-            If Me.Companyia.Length > 0 Then
+            If Not String.IsNullOrEmpty(Me.Companyia) Then
                 If haySeparador Then
                     s.WriteLine("; ")
                 End If
@@ -407,7 +407,7 @@ Public Class UnAutorVO
             End If
 
             ' The last entry does not set haySeparador, since nothing follows it.
-            If Me.Comentarios.Length > 0 Then
+            If Not String.IsNullOrEmpty(Me.Comentarios) Then
                 If haySeparador Then
                     s.WriteLine("; ")
                 End If
@@ -531,14 +531,14 @@ Public Class UnAutorVO
             s_Autor.Append(" email=" & Me.CorreoE.ZUriGenerada)
         End If
 
-        If Me.Companyia.Length > 0 Then
+        If Not String.IsNullOrEmpty(Me.Companyia) Then
             s_Autor.Append("; ")
             s_Autor.Append(vbNewLine)
             s_Autor.Append("    ")
             s_Autor.Append(" cia=" & Dll_Infraestructura2026.Util.Converter.ConvertEntidades.MontarTextoParaNodoXhtml(Me.Companyia))
         End If
 
-        If Me.Comentarios.Length > 0 Then
+        If Not String.IsNullOrEmpty(Me.Comentarios) Then
             s_Autor.Append("; ")
             s_Autor.Append(vbNewLine)
             s_Autor.Append("    ")
@@ -653,14 +653,14 @@ EndExit:
             s_Autor.Append(" email=" & Me.CorreoE.ZUriGenerada)
         End If
 
-        If Me.Companyia.Length > 0 Then
+        If Not String.IsNullOrEmpty(Me.Companyia) Then
             s_Autor.Append("; ")
             s_Autor.Append(vbNewLine)
             s_Autor.Append("    ")
             s_Autor.Append(" cia=" & Dll_Infraestructura2026.Util.Converter.ConvertEntidades.MontarTextoParaNodoXhtml(Me.Companyia))
         End If
 
-        If Me.Comentarios.Length > 0 Then
+        If Not String.IsNullOrEmpty(Me.Comentarios) Then
             s_Autor.Append("; ")
             s_Autor.Append(vbNewLine)
             s_Autor.Append("    ")
