@@ -437,7 +437,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
             ' The exception is not passed on. Handlers of this event receive plain EventArgs, so
             ' they cannot see the error message.
-            RaiseEvent ZEventoSaveFileSoap(Me, New EventArgs)
+            RaiseEvent ZEventoLoadFileSoap(Me, New EventArgs)
 
         End Try
 
@@ -498,7 +498,7 @@ Partial Public Class Uc_Wpf_ListBox2024
 
             ' The exception is dropped here. The host sees only an EventArgs notification, with no
             ' details of what failed.
-            RaiseEvent ZEventoLoadFileSoap(Me, New EventArgs)
+            RaiseEvent ZEventoSaveFileSoap(Me, New EventArgs)
 
         End Try
 
@@ -1913,7 +1913,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                 Me.ZAdd(unObjetoNuevo)
             Else
                 ' ***   Ok lo quitamos  ***
-                Me.ListBoxDatos.Items.Remove(unObjetoViejo)
+                Me.ListBoxDatos.Items.RemoveAt(IndiceEncontrado)
                 ' If removing the old entry emptied the list, the new one is simply added as the
                 ' only entry.
                 If Me.ListBoxDatos.Items.Count = 0 Then
