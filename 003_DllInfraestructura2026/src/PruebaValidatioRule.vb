@@ -14,8 +14,8 @@ Public NotInheritable Class PruebaValidatioRule
         MyBase.New
     End Sub
     ''' <summary>
-    ''' Errors go into the base-class dictionary, which this method never clears, so the result
-    ''' also reflects any errors recorded earlier on the same instance.
+    ''' Errors go into the base-class dictionary, which this method never clears; Validate clears
+    ''' it first, so a binding's later run does not keep the errors of an earlier one.
     ''' </summary>
     Public Function Validate2026(paramFechaTomaExif As ExifMetadatosModelo) As ValidationResult2026
         If paramFechaTomaExif.RutaEntradaFI Is Nothing Then
@@ -111,6 +111,8 @@ Public NotInheritable Class PruebaValidatioRule
         ' This is WPF's ValidationResult, distinct from ValidationResult2026. It stays
         ' ValidResult unless errors are found.
         Dim localResultado As ValidationResult = ValidationResult.ValidResult
+        ' The binding reuses this instance, so the errors of its last run are dropped first.
+        MyBase.Clear()
         ' Starts as an empty model and is replaced by the cast value when the cast succeeds.
         Dim localObjAvalidar = New ExifMetadatosModelo
         ' A null culture falls back to the current culture for the message writers.
