@@ -447,12 +447,15 @@ Public Class CopiarDirectorioCQS
                 Next
             End If
 
-            ' Reached only when every file of this level was handled without cancellation.
-            Me.SetResultadoValidacion = ValidationResult2026.ValidResult
-            Me.TaskStatus = TaskStatus.RanToCompletion
-            Me.IsBusy = False
+            ' Reached only when every file of this level was handled without cancellation. A
+            ' subfolder that failed or was cancelled keeps its status and result.
+            If Me.TaskStatus <> TaskStatus.Faulted AndAlso Me.TaskStatus <> TaskStatus.Canceled Then
+                Me.SetResultadoValidacion = ValidationResult2026.ValidResult
+                Me.TaskStatus = TaskStatus.RanToCompletion
+                Me.IsBusy = False
 
-            Me.SetResultadoValidacion = New ValidationResult2026(True, $"[Auxiliar Copia del directorio] - Terminado sin problemas")
+                Me.SetResultadoValidacion = New ValidationResult2026(True, $"[Auxiliar Copia del directorio] - Terminado sin problemas")
+            End If
         Catch ex As Exception
             'La excepcion se dispara y se gestionA en la funcion asincrona que lo invoca
             Me.TaskStatus = TaskStatus.Faulted
@@ -756,9 +759,14 @@ Public Class CopiarDirectorioCQS
             'Lanzo la copia de forma asincrona
             Await System.Threading.Tasks.Task.Run(Sub() AuxCopyDirectory(Me.ValorEntradaDirectorioOriginalDI, Me.ValorEntradaDirectorioDestinoDI, Me.ValorEntradaFormaDeHacerlaCopiaE))
 
-            Me.TaskStatus = TaskStatus.RanToCompletion
+            ' A cancel or a failure inside the copy keeps its status; a failure keeps its result.
+            If Me.TaskStatus = TaskStatus.Canceled Then
+                Me.SetResultadoValidacion = New ValidationResult2026(False, " [copia del directorio] - Tarea cancelada por el usuario")
+            ElseIf Me.TaskStatus <> TaskStatus.Faulted Then
+                Me.TaskStatus = TaskStatus.RanToCompletion
+                Me.SetResultadoValidacion = New ValidationResult2026(True, "[copia del directorio] - Terminado sin problemas")
+            End If
             Me.IsBusy = False
-            Me.SetResultadoValidacion = New ValidationResult2026(True, "[copia del directorio] - Terminado sin problemas")
         Catch ex As Exception
             Me.TaskStatus = TaskStatus.Faulted
             Me.IsBusy = False
