@@ -63,11 +63,11 @@ Public Class ExifMetadatosModelo
             End If
 
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
-            If Not String.Equals(Me.campoTitle, value, StringComparison.CurrentCultureIgnoreCase) Then
+            If Not String.Equals(Me.campoTitle, value, StringComparison.Ordinal) Then
 
-                ' This line is reached only when the new text differs under a current-culture,
-                ' case-insensitive comparison. Changing "sunset" to "Sunset" therefore leaves the
-                ' flag false, so SaveMetadatosExif does not write that edit.
+                ' This line is reached only when the new text differs under an ordinal
+                ' comparison, so changing "sunset" to "Sunset" raises the flag and
+                ' SaveMetadatosExif writes that edit.
                 Me.campoTitle = value
 
                 ' The flag is raised before PropertyChanged fires, so a handler that calls
@@ -90,7 +90,7 @@ Public Class ExifMetadatosModelo
 
     ''' <summary>
     ''' Subject follows the same rules as Title: blank input maps to "", changes that differ only in
-    ''' letter case are ignored, and the flag is cleared by Reset and after a load.
+    ''' letter case count, and the flag is cleared by Reset and after a load.
     ''' </summary>
     Private semaforoModificacionSubject As Boolean
 
@@ -107,7 +107,7 @@ Public Class ExifMetadatosModelo
             End If
 
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
-            If Not String.Equals(Me.campoSubject, value, StringComparison.CurrentCultureIgnoreCase) Then
+            If Not String.Equals(Me.campoSubject, value, StringComparison.Ordinal) Then
 
                 Me.campoSubject = value
 
@@ -202,7 +202,7 @@ Public Class ExifMetadatosModelo
     Private campoComment As String
 
     ''' <summary>
-    ''' Comment uses the same blank-to-empty and case-insensitive change rules as Title, with its
+    ''' Comment uses the same blank-to-empty and case-sensitive change rules as Title, with its
     ''' own flag read by SaveMetadatosExif.
     ''' </summary>
     Private semaforoModificacionComment As Boolean
@@ -219,7 +219,7 @@ Public Class ExifMetadatosModelo
             End If
 
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
-            If Not String.Equals(campoComment, value, StringComparison.CurrentCultureIgnoreCase) Then
+            If Not String.Equals(campoComment, value, StringComparison.Ordinal) Then
 
                 Me.campoComment = value
 
@@ -317,7 +317,7 @@ Public Class ExifMetadatosModelo
 
     ''' <summary>
     ''' ApplicationName follows the same rules as Title: blank maps to "", and an edit that only
-    ''' changes letter case is not recorded.
+    ''' changes letter case is recorded.
     ''' </summary>
     Private semaforoModificacionApplicationName As Boolean
 
@@ -332,7 +332,7 @@ Public Class ExifMetadatosModelo
             End If
 
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
-            If Not String.Equals(campoApplicationName, value, StringComparison.CurrentCultureIgnoreCase) Then
+            If Not String.Equals(campoApplicationName, value, StringComparison.Ordinal) Then
 
                 Me.campoApplicationName = value
 
@@ -365,7 +365,7 @@ Public Class ExifMetadatosModelo
             End If
 
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
-            If Not String.Equals(campoCopyright, value, StringComparison.CurrentCultureIgnoreCase) Then
+            If Not String.Equals(campoCopyright, value, StringComparison.Ordinal) Then
 
                 Me.campoCopyright = value
 
@@ -402,7 +402,7 @@ Public Class ExifMetadatosModelo
             End If
 
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
-            If Not String.Equals(campoCameraManufacturer, value, StringComparison.CurrentCultureIgnoreCase) Then
+            If Not String.Equals(campoCameraManufacturer, value, StringComparison.Ordinal) Then
 
                 Me.campoCameraManufacturer = value
 
@@ -439,7 +439,7 @@ Public Class ExifMetadatosModelo
             End If
 
             'Asigmaciones simples, se modifica el campo que respalda la propiedad
-            If Not String.Equals(campoCameraModel, value, StringComparison.CurrentCultureIgnoreCase) Then
+            If Not String.Equals(campoCameraModel, value, StringComparison.Ordinal) Then
 
                 Me.campoCameraModel = value
 
@@ -1019,9 +1019,10 @@ Public Class ExifMetadatosModelo
                     paramSW.WriteLine($"Exif [Comment] Carga OK - [{Me.Comment}]")
                 End If
 
-                ' If the metadata holds no authors, the setter ignores the Nothing and Author
-                ' keeps its current value. The flag is cleared in either case.
-                Me.Author = metadataLectura.Author
+                ' If the metadata holds no authors, an empty collection is assigned, since the
+                ' setter ignores Nothing and would keep the previous image's authors. The flag is
+                ' cleared in either case.
+                Me.Author = If(metadataLectura.Author, New ReadOnlyCollection(Of String)(New List(Of String)))
                 'Reset de la bandera
                 Me.semaforoModificacionAuthor = False
                 'Algun mensaje
