@@ -107,8 +107,8 @@ Public Class Clave
   ''' <summary>Constructor clonador</summary>
   Public Sub New(paramObjClave As Clave)
     ' This constructor does not chain to New(), so no new dictionary is created. Both dictionaries
-    ' are shared by reference with the source, and disposing either instance disposes them for the
-    ' other. ResultadoValidacion is not copied, so the clone is validated afresh.
+    ' move from the source to the clone, so disposing the source no longer disposes them.
+    ' ResultadoValidacion is not copied, so the clone is validated afresh.
     ArgumentNullException.ThrowIfNull(paramObjClave, NameOf(paramObjClave))
 
     'Inicialización
@@ -118,6 +118,8 @@ Public Class Clave
     'El diccionario original y el cifrado Debemos cambiar su titularidad del padre a este hijo
     Me.DiccionarioOriginal = paramObjClave.DiccionarioOriginal
     Me.DiccionarioCifrado = paramObjClave.DiccionarioCifrado
+    paramObjClave.DiccionarioOriginal = Nothing
+    paramObjClave.DiccionarioCifrado = Nothing
   End Sub
 
 #End Region

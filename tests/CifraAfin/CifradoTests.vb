@@ -49,6 +49,17 @@ Public Class CifradoTests
         Assert.Throws(Of ArgumentException)(Function() New H_CifraAfin02.ClaveCalculoEntradaDatos("   "))
     End Sub
 
+    <Fact>
+    Public Sub Clave_Clonada_SigueCifrandoTrasDisponerLaOriginal()
+        Const texto As String = "En un lugar de la Mancha"
+        Dim original = NuevaClave("Medina")
+        Dim clon As New H_CifraAfin02.Clave(original)
+        original.Dispose()
+        Dim cqs As New H_CifraAfin02.CifraTextoCQS(clon, texto)
+        cqs.Execute()
+        Assert.Equal(Cifra("Medina", texto), cqs.SalidaTextoCifrado)
+    End Sub
+
 End Class
 
 End Namespace
