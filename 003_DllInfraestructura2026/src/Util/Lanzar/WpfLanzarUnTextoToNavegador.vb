@@ -223,7 +223,7 @@ Namespace Util.Lanzar
                         TareaCQS.WriteLine("Lanzar el navegador con la pagina Web - CanExecute [{0}]", lc.CanExecute())
                         If lc.CanExecute() Then
                             lc.Execute()
-                            seHaProducidoError = True
+                            seHaProducidoError = False
                             TareaCQS.WriteLine("Lanzar el navegador con la pagina Web - Hecho")
                         Else
                             '-------- Algo ha hecho NO PERMITA LANZAR EL NAVEGADOR.
@@ -231,9 +231,9 @@ Namespace Util.Lanzar
                             Throw New InvalidOperationException("No se ha podido lanzar el navegador")
                         End If
                     End Using
-                    ' Waits one second so the browser can read the file before the Finally block
-                    ' deletes it. Together with the wait in Finally, the success path blocks about
-                    ' two seconds.
+                    ' Waits one second after the launch. The page is not deleted on this path, since
+                    ' a browser that starts slowly reads it later. Together with the wait in Finally,
+                    ' the success path blocks about two seconds.
                     Thread.Sleep(1000)
                     ' The success path returns here, with a valid result and empty content. The
                     ' code after the Try block runs only after a caught exception.
@@ -251,12 +251,12 @@ Namespace Util.Lanzar
                     TareaCQS.Flush()
                     seHaProducidoError = True
                 Finally
-                    '--- Me aseguro de borrar el fichero temporal 
+                    '--- Me aseguro de borrar el fichero temporal (solo si no se lanzó el navegador)
                     TareaCQS.WriteLine("Entrando en Finally ")
                     ' This wait also runs on the error path, before deletion.
                     Thread.Sleep(1000)
                     TareaCQS.WriteLine("Borrando fichero temporal del disco ")
-                    If fiFichero IsNot Nothing Then
+                    If seHaProducidoError AndAlso fiFichero IsNot Nothing Then
                         fiFichero.Refresh()
                         If fiFichero.Exists = True Then
                             fiFichero.Delete()
