@@ -51,4 +51,11 @@ Public Class InformesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Async Function LogParaInformes_ErrorDeFormatoEnUnaEscrituraAsincrona_LlegaAQuienLaEspera() As Task
+        Using informe As New InformePrueba()
+            Await Assert.ThrowsAsync(Of LogParaInformesBaseException2025)(Function() informe.WriteErrorAsync("{0} {1}", "solo uno"))
+        End Using
+    End Function
+
 End Class

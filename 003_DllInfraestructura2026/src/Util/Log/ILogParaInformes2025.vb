@@ -51,23 +51,23 @@ Namespace Util.Log
         Sub WriteEntry(paramFormato As String, ByVal ParamArray ParamArgs As Object())
 
         'ESCRITURA EN LOG (ASÍNCRONO)
-        Sub WriteErrorAsync(paramTexto As String)
+        Function WriteErrorAsync(paramTexto As String) As System.Threading.Tasks.Task
         ''' <summary>
-        ''' The Async members are Subs, not Task functions, so the caller cannot await them or
-        ''' catch their exceptions.
+        ''' The Async members return a Task, so the caller can await them and catch their
+        ''' exceptions.
         ''' </summary>
-        Sub WriteErrorAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object())
-        Sub WriteEntryFailureAuditAsync(paramTexto As String)
-        Sub WriteEntryFailureAuditAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object())
-        Sub WriteEntryInformationAsync(paramTexto As String)
-        Sub WriteEntryInformationAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object())
-        Sub WriteEntrySuccessAuditAsync(paramTexto As String)
-        Sub WriteEntrySuccessAuditAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object())
-        Sub WriteEntryWarningAsync(paramTexto As String)
-        Sub WriteEntryWarningAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object())
-        Sub WriteEntryAsync(paramTexto As String)
-        Sub WriteEntryAsync(paramEntryType As MyEventLogEntryType, paramFormato As String, ParamArray paramArgs As Object())
-        Sub WriteEntryAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object())
+        Function WriteErrorAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object()) As System.Threading.Tasks.Task
+        Function WriteEntryFailureAuditAsync(paramTexto As String) As System.Threading.Tasks.Task
+        Function WriteEntryFailureAuditAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object()) As System.Threading.Tasks.Task
+        Function WriteEntryInformationAsync(paramTexto As String) As System.Threading.Tasks.Task
+        Function WriteEntryInformationAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object()) As System.Threading.Tasks.Task
+        Function WriteEntrySuccessAuditAsync(paramTexto As String) As System.Threading.Tasks.Task
+        Function WriteEntrySuccessAuditAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object()) As System.Threading.Tasks.Task
+        Function WriteEntryWarningAsync(paramTexto As String) As System.Threading.Tasks.Task
+        Function WriteEntryWarningAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object()) As System.Threading.Tasks.Task
+        Function WriteEntryAsync(paramTexto As String) As System.Threading.Tasks.Task
+        Function WriteEntryAsync(paramEntryType As MyEventLogEntryType, paramFormato As String, ParamArray paramArgs As Object()) As System.Threading.Tasks.Task
+        Function WriteEntryAsync(paramFormato As String, ByVal ParamArray ParamArgs As Object()) As System.Threading.Tasks.Task
 
         'MÉTODOS PARA MANTENER SEGURA LA CLASE [DiccionarioContadores]
         Shadows Function ToString() As String

@@ -1447,10 +1447,9 @@ Namespace Util.Log
         ''' 
         ''' Incrementa el contador especííco <c>Error</c>
         ''' </remarks>
-        Public Async Sub WriteErrorAsync(ByVal paramTexto As String) Implements ILogParaInformes2025.WriteErrorAsync
-            ' This is an Async Sub, so the caller cannot await it and cannot catch what it throws.
-            ' An exception from the catch below is raised on the captured synchronization context,
-            ' not in the caller.
+        Public Async Function WriteErrorAsync(ByVal paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteErrorAsync
+            ' The returned task carries an exception from the catch below, so the caller can
+            ' await it and catch it.
             If (String.IsNullOrWhiteSpace(paramTexto)) Then
                 Return
             End If
@@ -1481,7 +1480,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
         ''' <summary>
         ''' <para><paramref name="paramFormato">Almacena un formato como una cadena</paramref></para>
@@ -1502,8 +1501,8 @@ Namespace Util.Log
         ''' 
         ''' Incrementa el contador específico <c>Error</c>
         ''' </remarks>
-        Public Async Sub WriteErrorAsync(ByVal paramFormato As String,
-                                    ByVal ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteErrorAsync
+        Public Async Function WriteErrorAsync(ByVal paramFormato As String,
+                                    ByVal ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteErrorAsync
 
             If SafeWriter Is Nothing Then
 
@@ -1528,7 +1527,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 #End Region
 
 
@@ -1548,7 +1547,7 @@ Namespace Util.Log
         ''' 
         ''' Incrementa el contador específico       <c>total de Warning</c>
         ''' </remarks>
-        Public Async Sub WriteEntryWarningAsync(ByVal paramTexto As String) Implements ILogParaInformes2025.WriteEntryWarningAsync
+        Public Async Function WriteEntryWarningAsync(ByVal paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryWarningAsync
             If (String.IsNullOrWhiteSpace(paramTexto)) Then
                 Return
             End If
@@ -1574,7 +1573,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
 
         ''' <summary>
@@ -1595,8 +1594,8 @@ Namespace Util.Log
         ''' 
         ''' Incrementa el contador específico       <c>total de Warning</c>
         ''' </remarks>
-        Public Async Sub WriteEntryWarningAsync(ByVal paramFormato As String,
-                                               ByVal ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryWarningAsync
+        Public Async Function WriteEntryWarningAsync(ByVal paramFormato As String,
+                                               ByVal ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryWarningAsync
 
             If SafeWriter Is Nothing Then
 
@@ -1621,7 +1620,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
 #End Region
 
@@ -1636,7 +1635,7 @@ Namespace Util.Log
         ''' 
         ''' NO incrementa el contador genérico       <c>total de tratados</c>
         ''' </remarks>
-        Public Async Sub WriteEntryFailureAuditAsync(ByVal paramTexto As String) Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
+        Public Async Function WriteEntryFailureAuditAsync(ByVal paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
             If (String.IsNullOrWhiteSpace(paramTexto)) Then
                 Return
             End If
@@ -1661,7 +1660,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
 
         ''' <summary>
@@ -1677,8 +1676,8 @@ Namespace Util.Log
         ''' Equivale al uso de    string.Format(paramFormato, ParamArgs)
         ''' NO incrementa el contador genérico       <c>total de tratados</c>
         ''' </remarks>
-        Public Async Sub WriteEntryFailureAuditAsync(ByVal paramFormato As String,
-                                                     ByVal ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
+        Public Async Function WriteEntryFailureAuditAsync(ByVal paramFormato As String,
+                                                     ByVal ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
 
             If SafeWriter Is Nothing Then
 
@@ -1700,7 +1699,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
 #End Region
 
@@ -1722,7 +1721,7 @@ Namespace Util.Log
         ''' 
         ''' Incrementa el contador específico       <c>total de Information</c>
         ''' </remarks>
-        Public Async Sub WriteEntryInformationAsync(ByVal paramTexto As String) Implements ILogParaInformes2025.WriteEntryInformationAsync
+        Public Async Function WriteEntryInformationAsync(ByVal paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryInformationAsync
 
             If (String.IsNullOrWhiteSpace(paramTexto)) Then
                 Return
@@ -1749,7 +1748,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
         ''' <summary>
         ''' </summary>
@@ -1770,8 +1769,8 @@ Namespace Util.Log
         ''' 
         ''' Incrementa el contador específico       <c>total de Information</c>
         ''' </remarks>
-        Public Async Sub WriteEntryInformationAsync(ByVal paramFormato As String,
-                                                    ByVal ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryInformationAsync
+        Public Async Function WriteEntryInformationAsync(ByVal paramFormato As String,
+                                                    ByVal ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryInformationAsync
 
             If SafeWriter Is Nothing Then
 
@@ -1795,7 +1794,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
 #End Region
 
@@ -1810,7 +1809,7 @@ Namespace Util.Log
         ''' 
         ''' NO incrementa el contador genérico       <c>total de tratados</c>
         ''' </remarks>
-        Public Async Sub WriteEntrySuccessAuditAsync(ByVal paramTexto As String) Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
+        Public Async Function WriteEntrySuccessAuditAsync(ByVal paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
 
             If (String.IsNullOrWhiteSpace(paramTexto)) Then
                 Return
@@ -1834,7 +1833,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
         ''' <summary>
         ''' </summary>
@@ -1849,8 +1848,8 @@ Namespace Util.Log
         ''' Equivale al uso de    string.Format(paramFormato, ParamArgs)
         ''' NO incrementa el contador genérico       <c>total de tratados</c>
         ''' </remarks>
-        Public Async Sub WriteEntrySuccessAuditAsync(ByVal paramFormato As String,
-                                                     ByVal ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
+        Public Async Function WriteEntrySuccessAuditAsync(ByVal paramFormato As String,
+                                                     ByVal ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
 
             If SafeWriter Is Nothing Then
 
@@ -1872,7 +1871,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
 #End Region
 
@@ -1887,7 +1886,7 @@ Namespace Util.Log
         ''' 
         ''' NO INCREMENTA NINGUN CONTADOR 
         ''' </remarks>
-        Public Overloads Async Sub WriteEntryAsync(ByVal paramTexto As String) Implements ILogParaInformes2025.WriteEntryAsync
+        Public Overloads Async Function WriteEntryAsync(ByVal paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryAsync
             ' Blank text is ignored as in the synchronous version, and no counter changes.
             If (String.IsNullOrWhiteSpace(paramTexto)) Then
                 Return
@@ -1908,7 +1907,7 @@ Namespace Util.Log
                     Throw New LogParaInformesBaseException2025(Me, NameOf(WriteEntryError), semanticaAuto, ex)
                 End Try
             End If
-        End Sub
+        End Function
 
         ''' <summary>
         ''' <para><paramref name="paramFormato">Almacena un formato como una cadena</paramref></para>
@@ -1922,8 +1921,8 @@ Namespace Util.Log
         ''' 
         ''' NO INCREMENTA NINGUN CONTADOR 
         ''' </remarks>
-        Public Overloads Async Sub WriteEntryAsync(ByVal paramFormato As String,
-                                                   ByVal ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryAsync
+        Public Overloads Async Function WriteEntryAsync(ByVal paramFormato As String,
+                                                   ByVal ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryAsync
 
             If SafeWriter Is Nothing Then
 
@@ -1942,7 +1941,7 @@ Namespace Util.Log
                 End Try
             End If
 
-        End Sub
+        End Function
 
         ''' <summary>
         ''' <para><paramref name="paramEntryType">Se incorpora a la línea la semántica del mensaej</paramref></para>
@@ -1956,9 +1955,9 @@ Namespace Util.Log
         ''' Equivale al uso de    string.Format(paramFormato, ParamArgs)  
         '''           
         ''' </remarks>
-        Public Overloads Async Sub WriteEntryAsync(ByVal paramEntryType As MyEventLogEntryType,
+        Public Overloads Async Function WriteEntryAsync(ByVal paramEntryType As MyEventLogEntryType,
                                                   ByVal paramFormato As String,
-                                                  ByVal ParamArray paramArgs() As Object) Implements ILogParaInformes2025.WriteEntryAsync
+                                                  ByVal ParamArray paramArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryAsync
 
             If SafeWriter Is Nothing Then
 
@@ -2020,7 +2019,7 @@ Namespace Util.Log
                 End Try
 
             End If
-        End Sub
+        End Function
 
 #End Region
 
@@ -2038,10 +2037,10 @@ Namespace Util.Log
         ''' <b>Da las máximas garantías de que se grabarán los valores en disco</b>
         ''' </summary>
         ''' <remarks><b>EMPIRICO: hay garantías de que el fichero NO VA A ESTAR AUSENTE Y GRABADO</b></remarks>
-        Public Async Sub SaveAsync()
+        Public Async Function SaveAsync() As System.Threading.Tasks.Task
             ' Same rules as Save(). Only the final write is awaited; the directory and backup
-            ' steps finish before the first Await. Being an Async Sub, the caller cannot learn
-            ' when the file is complete.
+            ' steps finish before the first Await. The returned task tells the caller when the
+            ' file is complete.
             If Me.semaforoHayDatosSinGrabar = True Then
 
                 Dim InformeFinal As String = Me.ToString()
@@ -2076,7 +2075,7 @@ Namespace Util.Log
                     End Using
                 End If
             End If
-        End Sub
+        End Function
 
         ''' <summary>
         ''' Guarda los valores en el fichero de entrada que le haya indicado el cliente y deja disponible su uso posterior,
@@ -2089,7 +2088,7 @@ Namespace Util.Log
         ''' <b>Da las máximas garantías de que se grabarán los valores en disco</b>
         ''' </summary>
         ''' <remarks><b>EMPIRICO: hay garantías de que el fichero NO VA A ESTAR AUSENTE Y GRABADO</b></remarks>
-        Public Async Sub SaveAsync(ByVal paramNombreFicheroFileInfo As FileInfo)
+        Public Async Function SaveAsync(ByVal paramNombreFicheroFileInfo As FileInfo) As System.Threading.Tasks.Task
             ' Same steps as SaveAsync() with a file given by the caller. A Nothing file is ignored
             ' and the pending flag stays set.
             If Me.semaforoHayDatosSinGrabar = True Then
@@ -2124,7 +2123,7 @@ Namespace Util.Log
                     End Using
                 End If
             End If
-        End Sub
+        End Function
 
 
 #End Region ' Gestión del fichero

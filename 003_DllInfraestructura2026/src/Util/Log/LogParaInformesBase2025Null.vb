@@ -103,49 +103,61 @@ Namespace Util.Log
 
 
         ''' <summary>
-        ''' These Async variants are Subs that return at once. Nothing is scheduled and nothing can
-        ''' be awaited.
+        ''' These Async variants return a task that is already complete. Nothing is scheduled.
         ''' </summary>
-        Public Sub WriteErrorAsync(paramTexto As String) Implements ILogParaInformes2025.WriteErrorAsync
-        End Sub
+        Public Function WriteErrorAsync(paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteErrorAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
 
-        Public Sub WriteErrorAsync(paramFormato As String, ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteErrorAsync
-        End Sub
+        Public Function WriteErrorAsync(paramFormato As String, ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteErrorAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
 
-        Public Sub WriteEntryWarningAsync(paramTexto As String) Implements ILogParaInformes2025.WriteEntryWarningAsync
-        End Sub
+        Public Function WriteEntryWarningAsync(paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryWarningAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
 
-        Public Sub WriteEntryWarningAsync(paramFormato As String, ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryWarningAsync
-        End Sub
-
-
-        Public Sub WriteEntryFailureAuditAsync(paramTexto As String) Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
-        End Sub
-
-        Public Sub WriteEntryFailureAuditAsync(paramFormato As String, ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
-        End Sub
-
-        Public Sub WriteEntryInformationAsync(paramTexto As String) Implements ILogParaInformes2025.WriteEntryInformationAsync
-        End Sub
-
-        Public Sub WriteEntryInformationAsync(paramFormato As String, ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryInformationAsync
-        End Sub
-
-        Public Sub WriteEntrySuccessAuditAsync(paramTexto As String) Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
-        End Sub
-
-        Public Sub WriteEntrySuccessAuditAsync(paramFormato As String, ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
-        End Sub
-
-        Public Sub WriteEntryAsync(paramTexto As String) Implements ILogParaInformes2025.WriteEntryAsync
-        End Sub
-
-        Sub WriteEntryAsync(paramEntryType As MyEventLogEntryType, paramFormato As String, ParamArray paramArgs() As Object) Implements ILogParaInformes2025.WriteEntryAsync
-        End Sub
+        Public Function WriteEntryWarningAsync(paramFormato As String, ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryWarningAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
 
 
-        Public Sub WriteEntryAsync(paramFormato As String, ParamArray ParamArgs() As Object) Implements ILogParaInformes2025.WriteEntryAsync
-        End Sub
+        Public Function WriteEntryFailureAuditAsync(paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+        Public Function WriteEntryFailureAuditAsync(paramFormato As String, ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+        Public Function WriteEntryInformationAsync(paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryInformationAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+        Public Function WriteEntryInformationAsync(paramFormato As String, ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryInformationAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+        Public Function WriteEntrySuccessAuditAsync(paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+        Public Function WriteEntrySuccessAuditAsync(paramFormato As String, ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+        Public Function WriteEntryAsync(paramTexto As String) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+        Function WriteEntryAsync(paramEntryType As MyEventLogEntryType, paramFormato As String, ParamArray paramArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
+
+
+        Public Function WriteEntryAsync(paramFormato As String, ParamArray ParamArgs() As Object) As System.Threading.Tasks.Task Implements ILogParaInformes2025.WriteEntryAsync
+            Return System.Threading.Tasks.Task.CompletedTask
+        End Function
 
 #End Region
 
