@@ -645,9 +645,9 @@ Partial Public Class Uc_Wpf_ListBox2024
                 ' Takes the entry object by index so the same object can be put back in; nothing
                 ' is copied.
                 kItem = Me.ListBoxDatos.Items.Item(kPosicion)
-                ' Removing by object shifts the later entries up by one. With C taken out of
+                ' Removing by index shifts the later entries up by one. With C taken out of
                 ' A,B,C,D the list becomes A,B,D.
-                Me.ListBoxDatos.Items.Remove(kItem)
+                Me.ListBoxDatos.Items.RemoveAt(kPosicion)
                 ' Inserting at 0 puts the entry in front of all others, so A,B,D becomes C,A,B,D.
                 Me.ListBoxDatos.Items.Insert(kNuevaPost, kItem)
                 ' Selects the moved entry at its new index 0. The clear at the end of the method
@@ -745,7 +745,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                 kItem = Me.ListBoxDatos.Items.Item(kPosicion)
                 ' Removal shifts the later entries up. For the list A,B,C,D with C at index 2,
                 ' removing C gives A,B,D.
-                Me.ListBoxDatos.Items.Remove(kItem)
+                Me.ListBoxDatos.Items.RemoveAt(kPosicion)
                 ' Inserting at index 1 gives A,C,B,D, so C and B have traded places.
                 Me.ListBoxDatos.Items.Insert(kNuevaPosicion, kItem)
                 ' The moved entry stays selected, so pressing "<" again keeps moving it up.
@@ -834,7 +834,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                 ' Mueve objeto seleccionado de Posicion en la cola al elemento siguiente.
                 kItem = Me.ListBoxDatos.Items.Item(kPosicion)
                 ' For the list A,B,C,D with B at index 1, removing B gives A,C,D.
-                Me.ListBoxDatos.Items.Remove(kItem)
+                Me.ListBoxDatos.Items.RemoveAt(kPosicion)
                 ' Inserting at index 2 gives A,C,B,D, so B and C have traded places.
                 Me.ListBoxDatos.Items.Insert(kNuevaPosicion, kItem)
                 ' Keeps the moved entry selected so that ">" can be pressed again.
@@ -911,7 +911,7 @@ Partial Public Class Uc_Wpf_ListBox2024
                 kItem = Me.ListBoxDatos.Items.Item(kPosicion)
                 ' Uses the target computed before removal. With A,B,C,D and B selected the target
                 ' is 3, and removing B gives A,C,D.
-                Me.ListBoxDatos.Items.Remove(kItem)
+                Me.ListBoxDatos.Items.RemoveAt(kPosicion)
                 ' Insert at 3 on a three-entry list appends at the end, giving A,C,D,B. The moved
                 ' entry is not re-selected, because the last line clears the selection anyway.
                 Me.ListBoxDatos.Items.Insert(kNuevaPost, kItem)
@@ -2414,6 +2414,13 @@ Partial Public Class Uc_Wpf_ListBox2024
                         ' If the result is not an ArrayList, CType throws InvalidCastException,
                         ' which is wrapped by the Catch and leaves the list unchanged.
                         UnArrayLrst = CType(kDeserializa.ValorSalidaObjetoQueSeDeserializa, ArrayList)
+                        ' System.Text.Json gives each entry as a JsonElement. Text entries go back to
+                        ' String, the type the hosts read when an entry is edited.
+                        For kIndice As Integer = 0 To UnArrayLrst.Count - 1
+                            If TypeOf UnArrayLrst(kIndice) Is System.Text.Json.JsonElement AndAlso CType(UnArrayLrst(kIndice), System.Text.Json.JsonElement).ValueKind = System.Text.Json.JsonValueKind.String Then
+                                UnArrayLrst(kIndice) = CType(UnArrayLrst(kIndice), System.Text.Json.JsonElement).GetString()
+                            End If
+                        Next
                         ' Replaces the entries with the loaded ones. An empty array in the file
                         ' leaves the old entries in place, because ZFromArrayList skips empty
                         ' input.
