@@ -447,9 +447,11 @@ Public Class CopiarDirectorioCQS
                 Next
             End If
 
-            ' Reached only when every file of this level was handled without cancellation. A
-            ' subfolder that failed or was cancelled keeps its status and result.
-            If Me.TaskStatus <> TaskStatus.Faulted AndAlso Me.TaskStatus <> TaskStatus.Canceled Then
+            ' Reached only when every file of this level was handled without cancellation. Only
+            ' the top level reports completion, so a poller does not stop while subfolders are
+            ' still copying, and a subfolder that failed or was cancelled keeps its status and result.
+            If paramDirectorioOriginalDI Is Me.ValorEntradaDirectorioOriginalDI AndAlso
+               Me.TaskStatus <> TaskStatus.Faulted AndAlso Me.TaskStatus <> TaskStatus.Canceled Then
                 Me.SetResultadoValidacion = ValidationResult2026.ValidResult
                 Me.TaskStatus = TaskStatus.RanToCompletion
                 Me.IsBusy = False
