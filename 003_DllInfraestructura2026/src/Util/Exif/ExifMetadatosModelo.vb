@@ -851,6 +851,12 @@ Public Class ExifMetadatosModelo
     ''' </remarks>
     Public Sub LoadMetadatosExif()
 
+        ' The image of an earlier load is dropped first, so a failed load leaves nothing that
+        ' SaveMetadatosExif could write under the new file's name.
+        Me.decoderLectura = Nothing
+        Me.frameLectura = Nothing
+        Me.metadataLectura = Nothing
+
         ' Precondition failures store a failed result before throwing, so a caller that catches
         ' the exception can still read ResultadoValidacion.
         If Me.RutaEntradaFI Is Nothing Then
