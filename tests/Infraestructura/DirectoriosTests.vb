@@ -45,6 +45,36 @@ Public Class DirectoriosTests
         Assert.Single(Directory.GetFiles(destino))
     End Sub
 
+    ''' <summary>Cancela al segundo aviso de progreso, el que da la copia al entrar en la carpeta.</summary>
+    Private NotInheritable Class CancelaEnElSegundoAviso
+        Implements IProgress(Of Dll_Infraestructura2026.Util.Numeros.PorcentajeRealizadoEventArgs)
+        Public ReadOnly Fuente As New Threading.CancellationTokenSource()
+        Private avisos As Integer
+        Public Sub Report(value As Dll_Infraestructura2026.Util.Numeros.PorcentajeRealizadoEventArgs) Implements IProgress(Of Dll_Infraestructura2026.Util.Numeros.PorcentajeRealizadoEventArgs).Report
+            avisos += 1
+            If avisos = 2 Then Fuente.Cancel()
+        End Sub
+    End Class
+
+    <FactEnWindows>
+    Public Sub CopiarDirectorio_CanceladaDuranteLaCopia_NoSeDaPorBuena()
+        Dim origen As String = Path.Combine(dir, "origen")
+        Directory.CreateDirectory(origen)
+        File.WriteAllText(Path.Combine(origen, "a.txt"), "a")
+        Dim aviso As New CancelaEnElSegundoAviso()
+        Using terminado As New Threading.ManualResetEventSlim(),
+              copia As New CopiarDirectorioCQS(New DirectoryInfo(origen & Path.DirectorySeparatorChar), New DirectoryInfo(Path.Combine(dir, "destino")),
+                                               CopiarDirectorioCQS.FormaDeHacerlaCopiaE.CopiaRecursiva)
+            copia.Progress = aviso
+            copia.TokenCancelacion = aviso.Fuente.Token
+            AddHandler copia.ZTaskTerminada, Sub() terminado.Set()
+            copia.Execute()
+            Assert.True(terminado.Wait(TimeSpan.FromSeconds(30)))
+            Assert.False(copia.IsValid)
+            Assert.Equal(Threading.Tasks.TaskStatus.Canceled, copia.TaskStatus)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub Equals_ComparanRutasNoReferencias()
         Dim ruta As String = Path.Combine(dir, "Datos")
